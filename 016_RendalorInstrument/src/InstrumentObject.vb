@@ -1057,6 +1057,8 @@ Public Class InstrumentObject
     Public Enum State
         _OFF = 0
         _ON = 1
+        [OFF] = _OFF
+        [ON] = _ON
     End Enum
     Public Shared Function ConvertToHertz(ByVal value As Decimal, ByVal units As FrequencyUnit) As Decimal
         If units = FrequencyUnit.GHz Then
