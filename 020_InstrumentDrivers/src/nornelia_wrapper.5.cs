@@ -4,15 +4,8 @@ using System.Runtime.InteropServices;
 
 namespace InstrumentDrivers
 {
-  [Serializable]
   public partial class nornelia : IDisposable
   {
-    /// <summary>
-    /// Left out of serialization, so a deserialized copy holds a default HandleRef and is not bound
-    /// to any instrument session until it is given a new handle.
-    /// </summary>
-    [NonSerialized]
-    private HandleRef _handle;
 
     /// <summary>
     /// Addresses one load standard by the triple Channel, Sel_Port and Load. The numbering and
