@@ -262,11 +262,11 @@ Public Class Rendalor_Handheld_SH
     End Sub
 
     Public Overridable Function GetDateTime() As Date
-        Dim query As String = "SENSe:BASE:Time?"
+        Dim queryCommand As String = "SENSe:BASE:Time?"
         Dim currentDateTime As Date
 
         Dim responseString As String = String.Empty
-        Query(query, responseString)
+        Query(queryCommand, responseString)
 
         Dim responseString_Double As Double
         Try
@@ -278,7 +278,7 @@ Public Class Rendalor_Handheld_SH
             ' adjustment. Fractional seconds are kept.
             currentDateTime = dt.AddSeconds(responseString_Double)
         Catch ex As Exception
-            Throw New InstrumentException("Invalid number of seconds", query, ex)
+            Throw New InstrumentException("Invalid number of seconds", queryCommand, ex)
         End Try
         Return currentDateTime
     End Function

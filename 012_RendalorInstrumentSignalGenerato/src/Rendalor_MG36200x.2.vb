@@ -690,8 +690,8 @@ Partial Public Class Rendalor_MG36200x
         '' command string
         Dim command As String = "DEBug:RETry:SET "
 
-        ' Any state other than ENABLED sends 0.
-        If retryLock = State.ENABLED Then
+        ' Any state other than _ON sends 0.
+        If retryLock = State._ON Then
             command &= "1"
         Else
             command &= "0"

@@ -210,9 +210,9 @@ Partial Public Class Rendalor_MG36200x
         ' to the exception.
         Select Case resp.ToUpper
             Case "ON"
-                Return State.ON_
+                Return State._ON
             Case "OFF"
-                Return State.OFF_
+                Return State._OFF
             Case Else
                 Throw New InstrumentException("Invalid response received from 'GetRFBlankingState' method (Response = " _
                                               & resp & ")", ":OUTPut:BLANking:STATe?")
@@ -396,9 +396,9 @@ Partial Public Class Rendalor_MG36200x
         ' reply carrying spaces or a line ending throws.
         Select Case resp.ToUpper
             Case "0", "OFF"
-                Return State.OFF_
+                Return State._OFF
             Case "1", "ON"
-                Return State.ON_
+                Return State._ON
             Case Else
                 Throw New InstrumentException("Invalid response received from 'GetSynthesizerLockState' method (Response = " _
                                               & resp & ")", ":DIAGnostic:DEBug:CPU:SYNThesis:LOCK?")
@@ -415,9 +415,9 @@ Partial Public Class Rendalor_MG36200x
 
         Select Case resp.ToUpper
             Case "0", "OFF"
-                Return State.OFF_
+                Return State._OFF
             Case "1", "ON"
-                Return State.ON_
+                Return State._ON
             Case Else
                 Throw New InstrumentException("Invalid response received from 'GetReferenceLockState' method (Response = " _
                                               & resp & ")", ":DIAGnostic:DEBug:CPU:REF:LOCK?")
@@ -433,9 +433,9 @@ Partial Public Class Rendalor_MG36200x
 
         Select Case resp.ToUpper
             Case "0", "OFF"
-                Return State.OFF_
+                Return State._OFF
             Case "1", "ON"
-                Return State.ON_
+                Return State._ON
             Case Else
                 Throw New InstrumentException("Invalid response received from 'GetPLLState' method (Response = " _
                                               & resp & ")", ":DIAGnostic:DEBug:CPU:REFerence:LOCK?")
@@ -473,9 +473,9 @@ Partial Public Class Rendalor_MG36200x
         ' numeric and word forms are accepted.
         Select Case resp.ToUpper
             Case "ON", "1"
-                Return State.ON_
+                Return State._ON
             Case "OFF", "0"
-                Return State.OFF_
+                Return State._OFF
             Case Else
                 Throw New InstrumentException("Invalid response received from 'GetPhaseNoiseAmplifierState' method (Response = " _
                                               & resp & ")", ":OUTPut:PNAmplifier:STATe?")
@@ -587,9 +587,9 @@ Partial Public Class Rendalor_MG36200x
 
         Select Case szResp.ToUpper
             Case "ON", "1"
-                Return State.ON_
+                Return State._ON
             Case "OFF", "0"
-                Return State.OFF_
+                Return State._OFF
             Case Else
                 Throw New InstrumentException("Invalid response received from 'GetPowerAttenuationAutoState' method (Response = " _
                                                  & szResp & ")", ":SOURce:AM:STATe?")

@@ -163,7 +163,7 @@ Partial Public Class Rendalor_MG36200x
             End If
 
             '2.1 - Target ON But Actually OFF 
-            If L_FIXED = InstrumentObject.State.ON_ Then
+            If L_FIXED = InstrumentObject.State._ON Then
                 If Not bitMask5IsSet Then
                     ' 0x20 = 32 = 2^5, the mask for bit 5. It is added only when the bit reads
                     ' clear, so the sum cannot carry into a neighbouring bit.
@@ -190,7 +190,7 @@ Partial Public Class Rendalor_MG36200x
             End If
 
             '2.1 - Target ON But Actually OFF 
-            If L_LVL_DIP = InstrumentObject.State.ON_ Then
+            If L_LVL_DIP = InstrumentObject.State._ON Then
                 If Not bitMask6IsSet Then
                     ' 0x40 = 64 = 2^6, the mask for bit 6. As with bit 5, it is added only when
                     ' bit 6 reads clear.
@@ -217,7 +217,7 @@ Partial Public Class Rendalor_MG36200x
             End If
 
             '2.1 - Target ON But Actually OFF 
-            If L_LVL_R1 = InstrumentObject.State.ON_ Then
+            If L_LVL_R1 = InstrumentObject.State._ON Then
                 ' 0x400 = 1024 = 2^10, the mask for bit 10. It is added only when the bit reads
                 ' clear.
                 DebugRegSetBitMaskCmd = "#H400"
@@ -245,7 +245,7 @@ Partial Public Class Rendalor_MG36200x
             End If
 
             '2.1 - Target ON But Actually OFF 
-            If L_LVL_R2 = InstrumentObject.State.ON_ Then
+            If L_LVL_R2 = InstrumentObject.State._ON Then
                 ' 0x800 = 2048 = 2^11, the mask for bit 11. It is added only when the bit reads
                 ' clear.
                 DebugRegSetBitMaskCmd = "#H800"
@@ -413,9 +413,9 @@ Partial Public Class Rendalor_MG36200x
         End Select
 
         Select Case stateSET
-            Case InstrumentObject.State.ON_
+            Case InstrumentObject.State._ON
                 DebugSetLoopControlCmd &= LoopNum.ToString & " SET"
-            Case InstrumentObject.State.OFF_
+            Case InstrumentObject.State._OFF
                 DebugSetLoopControlCmd &= LoopNum.ToString & " CLEar"
         End Select
 
@@ -533,9 +533,9 @@ Partial Public Class Rendalor_MG36200x
 
         Dim DebugYTOCwFilterCmd As String = "DIAGnostic:DEBug:YTO:CWFilter"
         Select Case state
-            Case InstrumentObject.State.ON_
+            Case InstrumentObject.State._ON
                 DebugYTOCwFilterCmd &= " 1"
-            Case InstrumentObject.State.OFF_
+            Case InstrumentObject.State._OFF
                 DebugYTOCwFilterCmd &= " 0"
         End Select
 
@@ -696,7 +696,7 @@ Partial Public Class Rendalor_MG36200x
         'TD-1999
 
         ''Return INT vs EXT 
-        Dim ReturnVal As InstrumentObject.State = InstrumentObject.State.OFF_
+        Dim ReturnVal As InstrumentObject.State = InstrumentObject.State._OFF
         Dim actualRefType As Rendalor_MG36200x.ReferenceType = Rendalor_MG36200x.ReferenceType.INTernal
 
         ' The reply is uppercased but not trimmed. ON_ means the reported reference type equals
@@ -714,9 +714,9 @@ Partial Public Class Rendalor_MG36200x
 
         End Select
         If actualRefType = RefTypeRequest Then
-            ReturnVal = InstrumentObject.State.ON_
+            ReturnVal = InstrumentObject.State._ON
         Else
-            ReturnVal = InstrumentObject.State.OFF_
+            ReturnVal = InstrumentObject.State._OFF
         End If
 
         Return ReturnVal
@@ -729,9 +729,9 @@ Partial Public Class Rendalor_MG36200x
 
         Dim DebugYTOCwFilterCmd As String = ":DIAG:DEB:REF:PLL:STATE"
         Select Case state
-            Case InstrumentObject.State.ON_
+            Case InstrumentObject.State._ON
                 DebugYTOCwFilterCmd &= " ON"
-            Case InstrumentObject.State.OFF_
+            Case InstrumentObject.State._OFF
                 DebugYTOCwFilterCmd &= " OFF"
         End Select
 
@@ -747,9 +747,9 @@ Partial Public Class Rendalor_MG36200x
 
         Dim DebugYTOCwFilterCmd As String = ":DIAG:DEB:REF:CAL:STATE"
         Select Case state
-            Case InstrumentObject.State.ON_
+            Case InstrumentObject.State._ON
                 DebugYTOCwFilterCmd &= " ON"
-            Case InstrumentObject.State.OFF_
+            Case InstrumentObject.State._OFF
                 DebugYTOCwFilterCmd &= " OFF"
         End Select
 
@@ -790,10 +790,10 @@ Partial Public Class Rendalor_MG36200x
             ' After trimming, ON/OFF or 1/0 are accepted in any case.
             Select Case response.ToUpper
                 Case "ON", "1"
-                    Return Tuple.Create(selectRefOsc, InstrumentObject.State.ON_)
+                    Return Tuple.Create(selectRefOsc, InstrumentObject.State._ON)
 
                 Case "OFF", "0"
-                    Return Tuple.Create(selectRefOsc, InstrumentObject.State.OFF_)
+                    Return Tuple.Create(selectRefOsc, InstrumentObject.State._OFF)
 
                 Case Else
                     Throw New InstrumentException("Invalid response received from 'GetReferenceOscState' method (Response = " & response & ")", msg)
@@ -824,10 +824,10 @@ Partial Public Class Rendalor_MG36200x
             ' This check also skips the write for any RefOscState value that has no Case.
             If Not String.IsNullOrEmpty(msg) Then
                 Select Case selectedRefOsc.Item2
-                    Case InstrumentObject.State.ON_
+                    Case InstrumentObject.State._ON
                         msg &= " ON"
 
-                    Case InstrumentObject.State.OFF_
+                    Case InstrumentObject.State._OFF
                         msg &= " OFF"
 
                 End Select
@@ -941,10 +941,10 @@ Partial Public Class Rendalor_MG36200x
 
         Select Case response.ToUpper
             Case "ON", "1"
-                Return InstrumentObject.State.ON_
+                Return InstrumentObject.State._ON
 
             Case "OFF", "0"
-                Return InstrumentObject.State.OFF_
+                Return InstrumentObject.State._OFF
 
             Case Else
                 Throw New InstrumentException("Invalid response received from 'GetReferenceRubidiumState' method (Response = " & response & ")", ":SOURce:ROSCillator:RUBidium:STATe?")

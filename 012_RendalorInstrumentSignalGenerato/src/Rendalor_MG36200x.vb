@@ -7,8 +7,6 @@ Partial Public Class Rendalor_MG36200x
    Inherits Rendalor.Instrument.SignalGenerator.SignalGenerator_Base
    Implements IRendalorSignalGenerator
 
-   Protected Const EMPIRICAL_DELAY As Integer = 100
-   Protected Const LONG_EMPIRICAL_DELAY As Integer = 1500
 
    Private SIMULATION_DEFAULT_IDN_RESPONSE As String = "Rendalor,MG36221A,12345678,V1.00"
 
@@ -368,9 +366,9 @@ Partial Public Class Rendalor_MG36200x
    ''' <summary>
    ''' Set the Frequency (Hz) of the signal generator
    ''' </summary>
-   Public Overrides Sub SetFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.GHz)
-      ' The number is read in the given unit, and the default unit is GHz. For example,
-      ' SetFreq(2.5) sends ":SOURce:FREQuency:CW 2.5 GHz".
+   Public Overrides Sub SetFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
+      ' The number is read in the given unit, and the default unit is Hz, as in the base. For example,
+      ' SetFreq(2.5, GHz) sends ":SOURce:FREQuency:CW 2.5 GHz".
       WriteOPC(":SOURce:FREQuency:CW " & frequency.ToString & " " & unit.ToString, 60)
    End Sub
 

@@ -169,7 +169,7 @@ Public Class Rendalor_MG3690x
         ' the next command.
         Thread.Sleep(500)
     End Sub
-    Public Overrides Sub SetFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         ' The unit mnemonic is the upper-cased enum member name cut to its first two letters.
         ' Renaming FrequencyUnit members therefore changes the command text sent.
         Dim tempUnit As String = UCase(unit.ToString)
@@ -251,7 +251,7 @@ Public Class Rendalor_MG3690x
     ''' <remarks></remarks>
     Public Overrides Sub SetPulseModulationState(ByVal state As State)
         Dim localCommand As String = String.Empty
-        If state = State.ON_ Then
+        If state = State._ON Then
             ' Pulse ON needs a source recorded earlier by SetPulseModulationSource,
             ' SetInternalPulseModulationState or SetExternalPulseModulationState. Until then
             ' the field is Nothing and this throws. OFF always sends P0, whatever the source.
@@ -390,7 +390,7 @@ Public Class Rendalor_MG3690x
         Select Case onOff
             Case State.OFF
                 argument = "1"
-            Case State.ON_
+            Case State._ON
                 argument = "0"
         End Select
         Me.Write("RO" & argument.ToString)
@@ -483,7 +483,7 @@ Public Class Rendalor_MG3690x
     ''' <remarks></remarks>
     Public Overrides Sub SetStepAttenuatorCouplingState(ByVal attenState As State)
         'Alternate method to ON 0| OFF 1 
-        If attenState = State.ON_ Then
+        If attenState = State._ON Then
             Me.Write("AT0")
         Else
             Me.Write("AT1")
@@ -610,7 +610,7 @@ Public Class Rendalor_MG3690x
         Select Case onOff
             Case State.OFF
                 localCommand = "P0"
-            Case State.ON_
+            Case State._ON
                 localCommand = "XP"
                 Me.currentPulseModulationSource = "EXT"
         End Select
@@ -622,7 +622,7 @@ Public Class Rendalor_MG3690x
         Select Case onOff
             Case State.OFF
                 localCommand = "P0"
-            Case State.ON_
+            Case State._ON
                 localCommand = "IP"
                 Me.currentPulseModulationSource = "INT"
         End Select
@@ -728,7 +728,7 @@ Public Class Rendalor_MG3690x
         Select Case onOff
             Case State.OFF
                 localCommand = "FM0"
-            Case State.ON_
+            Case State._ON
                 localCommand = "FM9"
         End Select
         Me.Write(localCommand)
@@ -781,7 +781,7 @@ Public Class Rendalor_MG3690x
         Select Case onOff
             Case State.OFF
                 localCommand = "AM0"
-            Case State.ON_
+            Case State._ON
                 localCommand = "AM7"
         End Select
         Me.Write(localCommand)
@@ -1081,7 +1081,7 @@ Public Class Rendalor_MG3690x
 
     Public Overridable Sub SetFMEnableLineState(ByVal state As State) Implements IRendalorSignalGenerator.SetFMEnableLineState
         Try
-            If (state = state.ON_) Then
+            If (state = state._ON) Then
                 Me.WriteOPC("IO 101,50,4096,0;", 60)
             Else
                 Me.WriteOPC("IO 101,50,0,4096;", 60)
@@ -1108,7 +1108,7 @@ Public Class Rendalor_MG3690x
 
     Public Overridable Sub SetCWFilterModeState(ByVal state As State) Implements IRendalorSignalGenerator.SetCWFilterModeState
         Try
-            If (state = State.ON_) Then
+            If (state = State._ON) Then
                 Me.WriteOPC("IO 101,50,256,0;", 60)
             Else
                 Me.WriteOPC("IO 101,50,0,256;", 60)
@@ -1122,7 +1122,7 @@ Public Class Rendalor_MG3690x
 
     Public Overridable Sub SetEXTFMModeState(ByVal state As State) Implements IRendalorSignalGenerator.SetEXTFMModeState
         Try
-            If (state = state.ON_) Then
+            If (state = state._ON) Then
                 Me.WriteOPC("FMU;RF1", 60)
             Else
                 ' Switching external FM off also sets F1 to 2000 MHz before turning RF off.

@@ -81,16 +81,16 @@ Public Class VectorSignalGeneratorFactory
         Dim vectorSignalGeneratorList As New List(Of IVectorSignalGenerator)
 
         Try
-            For Each signalGenerator In equipment
+            For Each equipmentItem In equipment
                 Dim tmpModelNum As ModelNumber
                 ' Entries with an unknown model are skipped silently and do not count toward
                 ' requiredEquipment.
-                If (IsModelNumberValid(signalGenerator(0).ToString, tmpModelNum)) Then
+                If (IsModelNumberValid(equipmentItem(0).ToString, tmpModelNum)) Then
 
                     ' The interface name is parsed ignoring case. An unknown name throws and
                     ' is wrapped below.
-                    Dim interfaceType As InstrumentObject.HWInterfaceType = System.Enum.Parse(GetType(InstrumentObject.HWInterfaceType), signalGenerator(1).ToString, True)
-                    Dim tmpAddress As String = signalGenerator(2).ToString
+                    Dim interfaceType As InstrumentObject.HWInterfaceType = System.Enum.Parse(GetType(InstrumentObject.HWInterfaceType), equipmentItem(1).ToString, True)
+                    Dim tmpAddress As String = equipmentItem(2).ToString
 
                     vectorSignalGeneratorList.Add(Create(tmpModelNum, interfaceType, tmpAddress))
                 End If
