@@ -9,55 +9,55 @@ Public Interface IPowerMeter
     ''' <param name="channelNumber">Channel number to be read</param>
     ''' <param name="triggerImmediately">Override to take reading immediately</param>
     ''' <returns>Power Measurement from the Power sensor</returns>
-    Function GetChannelReading(ByVal channelNumber As PowerMeter_Base.ChannelNumber, Optional ByVal triggerImmediately As Boolean = False) As Decimal
+    Overloads Function GetChannelReading(ByVal channelNumber As PowerMeter_Base.ChannelNumber, Optional ByVal triggerImmediately As Boolean = False) As Decimal
 
     ''' <summary>
     ''' Returns the calibration factor frequency of the sensor
     ''' </summary>
     ''' <param name="sensorUsed">Frequency of this sensor is returned</param>
     ''' <returns>Calibration factor frequency in Hz</returns>
-    Function GetCalFactorFreq(ByVal sensorUsed As PowerMeter_Base.SensorPort) As Long
+    Overloads Function GetCalFactorFreq(ByVal sensorUsed As PowerMeter_Base.SensorPort) As Long
 
     ''' <summary>
     ''' Trigger immediate and return immediate value of the specified channel
     ''' </summary>
     ''' <param name="channelNumber">Specifies the channel to take reading from</param>
     ''' <returns>Returns the power value of the state of the sensor at the time this method is called</returns>
-    Function TriggerImmediate(ByVal channelNumber As PowerMeter_Base.ChannelNumber) As Decimal
+    Overloads Function TriggerImmediate(ByVal channelNumber As PowerMeter_Base.ChannelNumber) As Decimal
 
     ''' <summary>
     ''' Zeroes the specified sensor
     ''' </summary>
     ''' <param name="sensorUsed">Specifies the sensor to use for zeroing</param>
-    Sub Zero(ByVal sensorUsed As PowerMeter_Base.SensorPort)
+    Overloads Sub Zero(ByVal sensorUsed As PowerMeter_Base.SensorPort)
 
     ''' <summary>
     ''' Sets the calibration factor frequency of the sensor
     ''' </summary>
     ''' <param name="sensorUsed">Specifies the frequency of this sensor will be set</param>
     ''' <param name="frequencyInHz">Specifies the frequency to be set</param>
-    Sub SetCalFactorFreq(ByVal sensorUsed As PowerMeter_Base.SensorPort, ByVal frequencyInHz As Long)
+    Overloads Sub SetCalFactorFreq(ByVal sensorUsed As PowerMeter_Base.SensorPort, ByVal frequencyInHz As Long)
 
     ''' <summary>
     ''' Set trigger level of the Power Meter
     ''' </summary>
     ''' <param name="channelNumber">Specified the channel number to be set</param>
     ''' <param name="level">Specifies the trigger level to be set to</param>
-    Sub SetTriggerLevel(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal level As Double)
+    Overloads Sub SetTriggerLevel(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal level As Double)
 
     ''' <summary>
     ''' Set the trigger delay of the Power Meter
     ''' </summary>
     ''' <param name="channelNumber">Specifies the channel number to be set</param>
     ''' <param name="delayInSec">Specifies the delay to be set in seconds</param>
-    Sub SetTriggerDelay(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal delayInSec As Double)
+    Overloads Sub SetTriggerDelay(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal delayInSec As Double)
 
     ''' <summary>
     ''' Set the trigger edge of the Power Meter
     ''' </summary>
     ''' <param name="channelNumber">Specifies the channel number to be set</param>
     ''' <param name="edgeType">Specifies the edge type to use.  Use 0 for rising edge and 1 for falling edge.</param>
-    Sub SetTriggerEdge(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal edgeType As Integer)
+    Overloads Sub SetTriggerEdge(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal edgeType As Integer)
 
     ''' <summary>
     ''' Sets the Averaging type of a sensor
@@ -72,7 +72,7 @@ Public Interface IPowerMeter
     '''                  readings.
     ''' </param>
     ''' <param name="avgValue">Specifies a range from 1 to 1024 to be used with MANUAL averaging type.</param>
-    Sub SetAveraging(ByVal sensorUsed As PowerMeter_Base.SensorPort, Optional ByVal avgType As PowerMeter_Base.AveragingType = PowerMeter_Base.AveragingType.AUTO, Optional ByVal avgValue As Integer = -1)
+    Overloads Sub SetAveraging(ByVal sensorUsed As PowerMeter_Base.SensorPort, Optional ByVal avgType As PowerMeter_Base.AveragingType = PowerMeter_Base.AveragingType.AUTO, Optional ByVal avgValue As Integer = -1)
 
     ''' <summary>
     ''' Sets the Power Meter in a specified mode
@@ -85,7 +85,7 @@ Public Interface IPowerMeter
     ''' TDDMS_1TCS_40TDD             TDD MSR mode to be used with two sensors and DUTY CYCLE 
     ''' RFID_CPN                     RFID mode to be used with one sensor
     ''' </param>
-    Sub SetOperationMode(ByVal mode As PowerMeter_Base.OperationMode)
+    Overloads Sub SetOperationMode(ByVal mode As PowerMeter_Base.OperationMode)
 
     ''' <summary>
     ''' Sets the trigger source to use a specified method
@@ -97,28 +97,28 @@ Public Interface IPowerMeter
     ''' EXT - Arms the trigger from the TTL trigger
     ''' LEV - Arms the trigger from the Level trigger
     ''' </param>
-    Sub SetTriggerSource(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal source As PowerMeter_Base.TriggerSource)
+    Overloads Sub SetTriggerSource(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal source As PowerMeter_Base.TriggerSource)
 
     ''' <summary>
     ''' Sets the trigger arming state of a particular channel of the Power Meter to enabled or disabled
     ''' </summary>
     ''' <param name="channelNumber">Specifies the channel number to change</param>
     ''' <param name="armState">Arming state of channel could be Enabled or Disabled</param>
-    Sub SetTriggerArmingState(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal armState As InstrumentObject.State)
+    Overloads Sub SetTriggerArmingState(ByVal channelNumber As PowerMeter_Base.ChannelNumber, ByVal armState As InstrumentObject.State)
 
     ''' <summary>
     ''' Sets the CW duty cycle value of the sensor
     ''' </summary>
     ''' <param name="sensorUsed">Specifies which sensor needs to be set</param>
     ''' <param name="dutyCycle">Specifies the CW duty cycle value </param>
-    Sub SetCwDutyCycle(ByVal sensorUsed As PowerMeter_Base.SensorPort, ByVal dutyCycle As Double)
+    Overloads Sub SetCwDutyCycle(ByVal sensorUsed As PowerMeter_Base.SensorPort, ByVal dutyCycle As Double)
 
     ''' <summary>
     ''' Returns the CW duty cycle value of the sensor
     ''' </summary>
     ''' <param name="sensorUsed">Specifies which sensor needs to be read</param>
     ''' <returns>The CW duty cycle value of the sensor</returns>
-    Function GetCwDutyCycle(ByVal sensorUsed As PowerMeter_Base.SensorPort) As Double
+    Overloads Function GetCwDutyCycle(ByVal sensorUsed As PowerMeter_Base.SensorPort) As Double
 
     ''' <summary>
     ''' Returns the Manufacturer name, Model Number, Sensor serial number and Calibration that has been done

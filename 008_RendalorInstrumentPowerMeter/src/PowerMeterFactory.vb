@@ -15,7 +15,7 @@ Public Class PowerMeterFactory
    ''' <param name="interfaceType">The connection type</param>
    ''' <param name="address">The address of the instrument relative to the interface type</param>
    ''' <returns>A Power Meter instance (if supported)</returns>
-   Public Function CreateIInstrument(modelNum As String, interfaceType As Rendalor.Instrument.InstrumentObject.HWInterfaceType, address As String) As Rendalor.Common.IInstrument Implements Rendalor.Instrument.IInstrumentFactory.CreateIInstrument
+   Public Function CreateIInstrument(modelNum As String, interfaceType As Rendalor.Instrument.InstrumentObject.HWInterfaceType, address As String) As IInstrument Implements Rendalor.Instrument.IInstrumentFactory.CreateIInstrument
       Dim modelNumber As ModelNumber
       If IsModelNumberValid(modelNum, modelNumber) Then
          Return Create(modelNumber, interfaceType, address)

@@ -108,7 +108,7 @@ Public Class RS_NRP_Z5x
 		End Set
 	End Property
 
-	Public ReadOnly Property ESBReceived() As Boolean Implements IInstrumentIO.ESBReceived
+	Public ReadOnly Property ESBReceived() As Boolean
 		Get
 			Throw New NotSupportedException("Unsupported method in Rohde and Schwarz NRP-Z5x sensor.")
 		End Get
@@ -122,7 +122,7 @@ Public Class RS_NRP_Z5x
 		Throw New NotSupportedException("Unsupported method in Rohde and Schwarz NRP-Z5x sensor.")
 	End Function
 
-	Public Function GetOptions() As String
+	Public Function GetOptions() As String Implements IInstrumentIO.GetOptions
 		Throw New NotSupportedException("Unsupported method in Rohde and Schwarz NRP-Z5x sensor.")
 	End Function
 
@@ -197,7 +197,7 @@ Public Class RS_NRP_Z5x
 		End Set
 	End Property
 
-	Public ReadOnly Property MAVReceived() As Boolean Implements IInstrumentIO.MAVReceived
+	Public ReadOnly Property MAVReceived() As Boolean
 		Get
 			Throw New NotSupportedException("Unsupported method in Rohde and Schwarz NRP-Z5x sensor.")
 		End Get
@@ -352,7 +352,7 @@ Public Class RS_NRP_Z5x
 		End Set
 	End Property
 
-	Public Sub SetInstrumentTimeout(ByVal timeoutValue As Integer) Implements IInstrumentIO.SetTimeout
+	Public Sub SetInstrumentTimeout(ByVal timeoutValue As Integer) Implements IInstrumentIO.SetInstrumentTimeout
 		'not supported
 		Throw New NotSupportedException("Unsupported method in Rohde and Schwarz NRP-Z5x sensor.")
 	End Sub
@@ -398,7 +398,7 @@ Public Class RS_NRP_Z5x
 		End Set
 	End Property
 
-	Public ReadOnly Property SRQReceived() As Boolean Implements IInstrumentIO.SRQReceived
+	Public ReadOnly Property SRQReceived() As Boolean
 		Get
 			Throw New NotSupportedException("Unsupported method in Rohde and Schwarz NRP-Z5x sensor.")
 		End Get
@@ -434,7 +434,7 @@ Public Class RS_NRP_Z5x
 	''' <summary>
 	''' timeout in msecs
 	''' </summary>
-	Public Property Timeout() As Integer Implements IInstrumentIO.Timout
+	Public Property Timeout() As Integer Implements IInstrumentIO.Timeout
 		Get
 			Return _timeOutInMilliSec
 		End Get
