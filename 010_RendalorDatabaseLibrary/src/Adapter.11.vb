@@ -33,6 +33,19 @@ Partial Public Class Adapter
         MeasurementFileOther = 5
         MeasurementFileMultiCols = 6
         MeasurementFileAggregate = 7
+        Alignment = 8
+        Calibration = 9
+        Manufacturing = 10
+        Operational = 11
+        ' Names the callers use for the types above.
+        ArbMeasurementFile = MeasurementFile
+        MEAS_FILE_DATA_SERIES = MeasurementFile
+        OneMeasurementManyTestPoints = TestPoints
+        TEST_POINT_XY = TestPoints
+        TestPointTextList = MeasurementFileOther
+        TEXT = MeasurementFileOther
+        OneTestManyTestPointsFixedMeasurements = MeasurementFileMultiCols
+        TEXT_DATA_SERIES = MeasurementFileMultiCols
     End Enum
 
 #End Region

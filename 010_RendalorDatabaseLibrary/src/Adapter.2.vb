@@ -614,7 +614,7 @@ Partial Public Class Adapter
         End If
 
         Dim sqlString As String
-        ' Only tests whose TestListModID equals ModeIdentifier.Initialize and whose station flag
+        ' Only tests whose TestListModID equals TestListModifiers.Initialization and whose station flag
         ' is True are returned.
         sqlString = "SELECT " & fields & _
         " FROM ((((Tests INNER JOIN TestGroup ON Tests.GroupID=TestGroup.GroupID) INNER JOIN TestListModifiers ON Tests.TestListModID=TestListModifiers.TestListModID)" & _
@@ -623,7 +623,7 @@ Partial Public Class Adapter
         " INNER JOIN (Specifications INNER JOIN (ModelSpecsJoin INNER JOIN Models ON Models.ModelID=ModelSpecsJoin.ModelID)" & _
         " ON ModelSpecsJoin.SpecsID=Specifications.SpecsID) ON Specifications.TestID=Tests.TestID" & _
         " WHERE Models.ModelDescription='" & productModel.Replace("'", "''") & "' AND " & station.ToString & "Test=" & DBBool(True, Nothing) & _
-        " AND Tests.TestListModID=" & CStr(ModeIdentifier.Initialize) & _
+        " AND Tests.TestListModID=" & CStr(TestListModifiers.Initialization) & _
         " ORDER BY " & station.ToString & "Sequence"
 
         ' JOIN the GroupID, ReportTitle in TestGroup and CalSequence, RepSequence in Tests

@@ -29,11 +29,20 @@ Partial Public Class Adapter
         Service
         Pilot
         Utility
+        ' Stations the callers name beyond the four above. Each name gives its own columns
+        ' (<name>Test, <name>Sequence), so none of them shares a value.
+        Engineering
+        Troubleshooting
+        Calibration
+        VNACommon
+        OCASSEMBLYMODULE
     End Enum
 
     Public Enum TestFlow As Integer
         Model1 = 1
         Model2
+        Simple = Model1
+        Aggregate = Model2
     End Enum
 
     Public Enum ServiceTestType As Integer
@@ -60,6 +69,9 @@ Partial Public Class Adapter
         GroupDependent
         Initialization
         OptionalTest
+        Required = RunAlways
+        Optional_ = OptionalTest
+        MustInitialize = Initialization
     End Enum
 
     <Flags()> _
@@ -79,6 +91,47 @@ Partial Public Class Adapter
         Abandoned = 128
         Hold = 258
         Engineering = 512
+        Demo = 1024
+        Dummy = 2048
+        Quarantine = 4096
+        Evaluation = 8192
+        Trade_In = 16384
+        ' Names the callers use for the statuses above.
+        PreCalibration = PreCal
+        PreCalProduct = PreCal
+        IntegratedCalibrationStep1 = PreCal
+        Recalibrate = PreCal
+        Recalled = PreCal
+        MidCalProduct = MidCal
+        RepairAndAdjustment = MidCal
+        Calibration = MidCal
+        Repair = MidCal
+        OnRepair = MidCal
+        PostCalProduct = PostCal
+        IntegratedCalibrationStep2 = PostCal
+        Alignment = PostCal
+        Complete = CalCompleted
+        ProductComplete = CalCompleted
+        TestPassedServiceCal = CalCompleted
+        Begining = Uninitialized
+        Prototype = Uninitialized
+        FullyTested = Production
+        Produced = Production
+        Modified = Production
+        ManualTest = Production
+        Troubleshooting = Production
+        Retest = Production
+        Completed = Production
+        Simulation = Production
+        TestPassed = Production
+        TestPassedWithAlarmCal = Production
+        Released = Shipped
+        OnHold = Hold
+        Obsolete = Abandoned
+        Engineering_RD = Engineering
+        DevelopmentUnit = Engineering
+        Reserved = Engineering
+        AllStatus = -1
     End Enum
 
     Public Enum CalibrationStatus As Integer
@@ -87,6 +140,31 @@ Partial Public Class Adapter
         PostCal
         Complete
         Aborted
+    End Enum
+
+    ''' <summary>
+    ''' Column names of the Calibrations table (used through ToString).
+    ''' </summary>
+    Public Enum Calibration As Integer
+        ModelID
+        RendalorReference
+        Customer
+        SerialNumber
+        CalStatus
+        CalDate
+        PreCalProductID
+    End Enum
+
+    ''' <summary>
+    ''' Column names of the Products table (used through ToString).
+    ''' </summary>
+    Public Enum Product As Integer
+        ModelID
+        SerialNumber
+        Options
+        FWVersion
+        FirstPassYield
+        ProductStatus
     End Enum
 #End Region
 

@@ -1070,8 +1070,8 @@ ErrHandler:
             Return False
         Finally
             ' ReleaseComObject drops the runtime wrapper's hold at once instead of waiting for a
-            ' collection.
-            Runtime.InteropServices.Marshal.ReleaseComObject(cat)
+            ' collection. A catalog that is not a COM object has no wrapper to release.
+            If Runtime.InteropServices.Marshal.IsComObject(cat) Then Runtime.InteropServices.Marshal.ReleaseComObject(cat)
             cat = Nothing
             GC.Collect()
             GC.WaitForPendingFinalizers()
@@ -1201,7 +1201,7 @@ ErrHandler:
             SendError(ex.TransactionString & vbCrLf & ex.ToString)
             Return False
         Finally
-            Runtime.InteropServices.Marshal.ReleaseComObject(accessCat)
+            If Runtime.InteropServices.Marshal.IsComObject(accessCat) Then Runtime.InteropServices.Marshal.ReleaseComObject(accessCat)
             accessCat = Nothing
             ' 1 is the ADO open state.
             If accessCon.State = 1 Then ' Open state

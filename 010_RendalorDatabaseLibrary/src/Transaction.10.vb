@@ -5,6 +5,10 @@ Partial Public Class Transaction
     Public Enum TransactionType
         MSAccess
         SQL
+        Access = MSAccess
+        SqlServer = SQL
+        Old = MSAccess
+        DST = MSAccess
     End Enum
 
     Public Class TransactionException

@@ -7,12 +7,6 @@ Imports System.Data.SqlClient
 
 Partial Public Class Transaction
 
-#Region "Properties"
-
-    Private transType As TransactionType
-
-#End Region
-
 #Region "Methods"
 
     Protected Function NonQuery(ByVal commandText As String) As Integer

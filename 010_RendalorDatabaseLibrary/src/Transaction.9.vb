@@ -46,7 +46,7 @@ Partial Public Class Transaction
 
         For Each SrcTable As DataTable In targetDataSet.Tables
             Dim message As String = SrcTable.TableName & " " & SrcTable.Rows.Count.ToString() & " rows ...." & vbCrLf
-            statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.Text_Information.AppendText(message)))
+            statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.TxtStatus.AppendText(message)))
             Dim n As Integer
             Dim allIndexRows() As DataRow
             If SrcTable.Rows.Count = 0 Then
@@ -154,7 +154,7 @@ Partial Public Class Transaction
 
             For Each SrcTable As DataTable In targetDataSet.Tables
                 Dim message As String = SrcTable.TableName & " " & SrcTable.Rows.Count.ToString() & " rows ...." & vbCrLf
-                statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.Text_Information.AppendText(message)))
+                statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.TxtStatus.AppendText(message)))
                 Dim n2 As Integer
                 If SrcTable.Rows.Count = 0 Then
                     'table is empty, nothing to update
@@ -298,7 +298,7 @@ Partial Public Class Transaction
                         ' 12000. cntr restarts per batch, and cntr2 counts the whole table.
                         If cntr = 5000 Or cntr2 = SrcTable.Rows.Count Then
                             Dim startMessage As String = "   .... " & SrcTable.TableName & " inserting " & cntr2.ToString() & vbCrLf
-                            statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.Text_Information.AppendText(startMessage)))
+                            statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.TxtStatus.AppendText(startMessage)))
                             If transType = TransactionType.SQL Then
                                 strSqlStatement = strSQLCmd
                                 cmd.Connection = cnn
@@ -310,7 +310,7 @@ Partial Public Class Transaction
                                 Windows.Forms.Application.DoEvents()
                             End If
                             Dim endMessage As String = "   .... " & SrcTable.TableName & " inserted " & cntr2.ToString() & vbCrLf & vbCrLf
-                            statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.Text_Information.AppendText(endMessage)))
+                            statusWindow.BeginInvoke(New System.Action(Sub() statusWindow.TxtStatus.AppendText(endMessage)))
                             If Not cmd Is Nothing Then
                                 If cmd.Parameters.Count > 0 Then
                                     cmd.Parameters.Clear()
