@@ -6,7 +6,6 @@ Partial Public Class Rendalor_HandHeld_SH
     ' ********************************************************************************************
     ' Access Constants
     ' ********************************************************************************************
-    Private Const MAX_DATA_TRANSFER_SIZE As Long = 524287 ' Max # of bytes that can be transferred at one time based on the instrument software
 
     Public Overridable Sub SelfTest(ByRef response As String, ByRef selfTestResult As MBSelfTestStruct)
 

@@ -172,7 +172,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
     End Sub
 
-    Public Overridable Sub SetAMFMDemodFrequency(ByVal frequency As [Decimal], Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overridable Sub SetAMFMDemodFrequency(ByVal frequency As [Decimal], Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         Write(("SENSe:MEASure:AMFMdemod:FREQuency " & InstrumentObject.ConvertToHertz(frequency, units)))
     End Sub
 

@@ -838,7 +838,7 @@ Partial Public Class Rendalor_HandHeld_SH
         'Install empirical delay
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
         ' Socket links get an extra 1500 ms, making 2000 ms in all after this command.
-        If Me.InterfaceType = InstrumentObject.HWInterfaceType.SocketSTB Then System.Threading.Thread.Sleep(LONG_EMPIRICAL_DELAY)
+        If Me.InterfaceType = InstrumentObject.HWInterfaceType.TcpipSocket Then System.Threading.Thread.Sleep(LONG_EMPIRICAL_DELAY)
 
     End Sub
 

@@ -100,7 +100,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
         ' Only Ethernet connections get an extra 1.5 s after the attenuator download ends.
         ' Other interfaces return immediately.
-        If (Me.InterfaceType = HWInterfaceType.ENET) Then
+        If (Me.InterfaceType = HWInterfaceType.Tcpip) Then
             Thread.Sleep(LONG_EMPIRICAL_DELAY)
         End If
 

@@ -2674,7 +2674,7 @@ Public Class Rendalor_Handheld
             Me.SuppressEndEnabled = True
             ReDim data(NumOfBytes - 1)
             Me.ReadByte(MUX_BOARD_RESPONSE_LENGTH, data)
-            If (Me.LastStatus <> LastStatusType.SuccessMaxCount) Then
+            If (Me.LastStatus <> VisaStatusCode.SuccessMaxCountRead) Then
                 Throw New InstrumentException("Last Status: " & LastStatus.ToString())
             End If
 

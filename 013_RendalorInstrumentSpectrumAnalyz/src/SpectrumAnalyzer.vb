@@ -283,16 +283,16 @@ Public Class Rendalor_MS266xx
     ''' The unit is the FrequencyUnit member name, appended straight after the number with no
     ''' space between them.
     ''' </summary>
-    Public Overrides Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(MS266xx_CMD_START_FREQ + " " & frequency.ToString & units.ToString(), 60)
     End Sub
-    Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(MS266xx_CMD_STOP_FREQ + " " & frequency.ToString & units.ToString(), 60)
     End Sub
-    Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(MS266xx_CMD_FREQ_SPAN + " " & frequency.ToString & units.ToString(), 60)
     End Sub
-    Public Overrides Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(MS266xx_CMD_CENTER_FREQ + " " & frequency.ToString & units.ToString(), 60)
     End Sub
 #End Region
@@ -353,7 +353,7 @@ Public Class Rendalor_MS266xx
     ''' <summary>
     ''' As with the frequency setters, the unit member name follows the value with no space.
     ''' </summary>
-    Public Overrides Sub SetRBW(ByVal RBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetRBW(ByVal RBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(MS266xx_CMD_RBW + " " & RBWValue.ToString + units.ToString(), 60)
     End Sub
 
@@ -367,7 +367,7 @@ Public Class Rendalor_MS266xx
         End If
     End Sub
 
-    Public Overrides Sub SetVBW(ByVal VBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetVBW(ByVal VBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(MS266xx_CMD_VBW + " " & VBWValue.ToString + units.ToString(), 60)
     End Sub
 
@@ -712,7 +712,7 @@ Public Class Rendalor_MS2830x
 
 #Region "Frequency Span"
 
-    Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString & units.ToString, 60)
     End Sub
 
@@ -723,7 +723,7 @@ Public Class Rendalor_MS2830x
     ''' [Shared (Internal and External)]
     ''' Sets the center frequency
     ''' </summary>
-    Public Overrides Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString & units.ToString(), 60)
     End Sub
 
@@ -734,7 +734,7 @@ Public Class Rendalor_MS2830x
     '''  Set the RBW value and unit. Specifies a discrete value for the resolution bandwidth when the resolution bandwidth
     '''  is manually adjusted.
     ''' </summary>
-    Public Overrides Sub SetRBW(ByVal RBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetRBW(ByVal RBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(":SENSe:BANDwidth:RESolution " & RBWValue.ToString + units.ToString, 60)
     End Sub
 
@@ -742,7 +742,7 @@ Public Class Rendalor_MS2830x
     ''' <summary>
     ''' Set the VBW value and unit.
     ''' </summary>
-    Public Overrides Sub SetVBW(ByVal VBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetVBW(ByVal VBWValue As Long, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(":SENSe:BANDwidth:VIDeo " & VBWValue.ToString + units.ToString, 60)
     End Sub
 
@@ -750,11 +750,11 @@ Public Class Rendalor_MS2830x
 
 #Region "Start and Stop Freq"
 
-    Public Overrides Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString & units.ToString, 60)
     End Sub
 
-    Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz)
+    Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
         WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString & units.ToString, 60)
     End Sub
 

@@ -545,4 +545,79 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
         ' trigger settings sent earlier are lost.
         WriteOPC(":SYSTem:PRESet", 60)
     End Sub
+
+    ' Implements ISpectrumAnalyzer.SetExtRefState
+    Public Overridable Sub SetExtRefState(ByVal state As State) Implements ISpectrumAnalyzer.SetExtRefState
+        ' Any state other than ON selects the internal reference. IsLockedToExtRef reads the
+        ' same source back.
+        If state = state.ON Then
+            WriteOPC(":SENSe:ROSCillator:SOURce EXT", 60)
+        Else
+            WriteOPC(":SENSe:ROSCillator:SOURce INT", 60)
+        End If
+    End Sub
+
+    ' Implements ISpectrumAnalyzer.SetDataPoints
+    Public Overridable Sub SetDataPoints(ByVal numberOfDataPoints As Integer) Implements ISpectrumAnalyzer.SetDataPoints
+        WriteOPC(":SENSe:SWEep:POINts " & numberOfDataPoints.ToString(), 60)
+    End Sub
+
+    ' Implements ISpectrumAnalyzer.GetDataPoints
+    Public Overridable Function GetDataPoints() As Integer Implements ISpectrumAnalyzer.GetDataPoints
+        Dim retVal As Integer
+        QueryOPCInteger(":SENSe:SWEep:POINts?", retVal, 10)
+        Return retVal
+    End Function
+
+    ' Implements ISpectrumAnalyzer.SetTriggerState
+    Public Overridable Sub SetTriggerState(ByVal state As State) Implements ISpectrumAnalyzer.SetTriggerState
+        ' ON waits for the trigger; any other state lets the sweep run free.
+        If state = state.ON Then
+            WriteOPC(":TRIGger:SEQuence:STATe ON", 60)
+        Else
+            WriteOPC(":TRIGger:SEQuence:STATe OFF", 60)
+        End If
+    End Sub
+
+    ' Implements ISpectrumAnalyzer.SetExternalTriggerSlope
+    Public Overridable Sub SetExternalTriggerSlope(ByVal slopeType As TriggerSlope, Optional ByVal triggerNum As Integer = 1) Implements ISpectrumAnalyzer.SetExternalTriggerSlope
+        ' The slope name is the mnemonic, e.g. trigger 2 with NEG sends
+        ' ":TRIGger:SEQuence:EXTernal2:SLOPe NEG".
+        WriteOPC(":TRIGger:SEQuence:EXTernal" & triggerNum.ToString() & ":SLOPe " & slopeType.ToString(), 60)
+    End Sub
+
+    ' Implements ISpectrumAnalyzer.TriggerSweepAndWaitForSweepToComplete
+    Public Overridable Sub TriggerSweepAndWaitForSweepToComplete() Implements ISpectrumAnalyzer.TriggerSweepAndWaitForSweepToComplete
+        ' Polls IsSweepComplete every 20 ms, up to 1000 times, so the sweep may take about 20 s
+        ' before the time-out exception.
+        TriggerSweep()
+        Dim loopCounter As Integer = 0
+        While IsSweepComplete() = False
+            System.Threading.Thread.Sleep(20)
+            loopCounter += 1
+            If loopCounter > 1000 Then
+                Throw New InstrumentException("SPA Sweep time out error...")
+            End If
+        End While
+    End Sub
+
+    ' Implements ISpectrumAnalyzer.TriggerSweepAndWaitForSweepToComplete(averageCount)
+    Public Overridable Sub TriggerSweepAndWaitForSweepToComplete(ByVal averageCount As Integer) Implements ISpectrumAnalyzer.TriggerSweepAndWaitForSweepToComplete
+        ' The averaging count is set first, then one sweep is triggered and waited for.
+        SetTraceAveragingCount(averageCount)
+        TriggerSweepAndWaitForSweepToComplete()
+    End Sub
+
+    ' Implements ISpectrumAnalyzer.ResetSweep
+    Public Overridable Sub ResetSweep() Implements ISpectrumAnalyzer.ResetSweep
+        ' ABORt stops the measurement in progress and INITiate starts a fresh one.
+        WriteOPC(":ABORt", 60)
+        WriteOPC(":INITiate:IMMediate", 60)
+    End Sub
+
+    ' Implements ISpectrumAnalyzer.GetDisplayedAverageNoiseLevelSpec
+    Public Overridable Function GetDisplayedAverageNoiseLevelSpec(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz) As Decimal Implements ISpectrumAnalyzer.GetDisplayedAverageNoiseLevelSpec
+        ' The spec is a table per model, so only a driver that holds one can answer.
+        Throw New NotSupportedException("No displayed average noise level spec for model " & ModelNumber)
+    End Function
 End Class
