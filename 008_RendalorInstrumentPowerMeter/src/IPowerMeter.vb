@@ -146,7 +146,7 @@ Public Interface IPowerMeter
     ''' CAL_NOT_NEEDED  - Cal is not needed
     ''' CAL_NEEDED      - Cal is needed
     ''' </returns>
-    Function GetSensorCalState(ByVal port As PowerMeter_Base.SensorPort) As Integer
+    Function GetSensorCalState(ByVal port As PowerMeter_Base.SensorPort) As PowerMeter_Base.SensorCalibrationState
 
     ''' <summary>
     ''' Checks whether the sensor has an zero and internal cal (in case of PSNx) done or not.

@@ -154,6 +154,8 @@ Public Class PowerMeter_Base
         ''' </summary>
         Channel1 = 1 'For single sensor
         Channel2
+        Number1 = Channel1
+        ChannelA = Channel1
     End Enum
 
     ''' <summary>
@@ -306,6 +308,13 @@ Public Class PowerMeter_Base
     End Function
 
     ''' <summary>
+    ''' Calibration state of a sensor as ERRLST reports it; 1 and 2 are the failure codes.
+    ''' </summary>
+    Public Enum SensorCalibrationState
+        CALIBRATED = 0
+    End Enum
+
+    ''' <summary>
     ''' Get calibration status for each sensor.
     ''' </summary>
     ''' <param name="port">Sensor Used by the instrument.
@@ -317,7 +326,7 @@ Public Class PowerMeter_Base
     ''' 0: Zero or Cal READY (no errors) 
     ''' 1: sensor not connected 
     ''' 2: CAL could not be completed due to low input power.</remarks>
-    Public Function GetSensorCalState(port As SensorPort) As Integer Implements IPowerMeter.GetSensorCalState
+    Public Function GetSensorCalState(port As SensorPort) As SensorCalibrationState Implements IPowerMeter.GetSensorCalState
         Dim response As String = ""
         Query("ERRLST", response)
         If port = SensorPort.A Then
@@ -433,6 +442,11 @@ Public Class PowerMeter_Base
         SensorB_Minus_A
         SensorA_Div_B
         SensorB_Div_A
+        ' Single-sensor configurations: the channel measures sensor A (or B) alone.
+        [Single] = SensorA
+        Single2 = SensorB
+        SingleChannelA = SensorA
+        CWmode = SensorA
     End Enum
 
     ''' <summary>

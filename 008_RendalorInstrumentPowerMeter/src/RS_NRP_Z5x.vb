@@ -86,8 +86,9 @@ Public Class RS_NRP_Z5x
 	End Sub
 
 	Public Sub CloseSession() Implements IInstrumentIO.CloseSession
-		' Releases the driver session; any later sensor call needs a new OpenSession.
-		sensor.Dispose()
+		' Releases the driver session; any later sensor call needs a new OpenSession. A
+		' simulated session has no driver session.
+		If Not _simulationMode Then sensor.Dispose()
 	End Sub
 
 	Public Property DefaultBufferSize() As Integer Implements IInstrumentIO.DefaultBufferSize
@@ -130,6 +131,10 @@ Public Class RS_NRP_Z5x
 	''' return instrument identity 
 	''' </summary>
 	Public Sub IdentityQuery(ByRef response As String) Implements IInstrumentIO.IdentityQuery
+		If _simulationMode Then
+			response = SIMULATION_DEFAULT_IDN_RESPONSE
+			Return
+		End If
 		Dim versID0 As New System.Text.StringBuilder(16)
 		Dim manSB As New System.Text.StringBuilder()
 		status = sensor.chan_info(channelNumber, "Manufacturer", 500, manSB)
@@ -237,8 +242,8 @@ Public Class RS_NRP_Z5x
 		Try
 			_simulationMode = simulate
 
-			' Send IDQuery to the device
-			sensor = New rsnrpz(_resourceName, queryDeviceIDN, False)
+			' Send IDQuery to the device; a simulated session opens no driver session
+			If Not _simulationMode Then sensor = New rsnrpz(_resourceName, queryDeviceIDN, False)
 			' set a flag if connection is successful
 			sessionOpened = True
 			' set the default value

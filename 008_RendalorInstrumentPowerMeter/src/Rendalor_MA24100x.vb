@@ -117,8 +117,9 @@ Public Class Rendalor_MA24100x
                 Throw New InstrumentException("Failed to open session" & errMsg, "START", startEx)
             End Try
 
-            ' The reply only has to contain OK somewhere; anything else fails the open.
-            If (strData.Contains("OK")) Then
+            ' The reply only has to contain OK somewhere; anything else fails the open. A
+            ' simulated sensor has no START reply and passes.
+            If SimulationMode OrElse strData.Contains("OK") Then
                 ' IdentityQuery sends START again before IDN? and overwrites strData with the
                 ' IDN reply.
                 Me.IdentityQuery(strData)

@@ -139,6 +139,8 @@ Public Class Rendalor_PSN50
 
         Try
             MyBase.Query("IDN?" & vbLf, response)
+            ' A simulated reply carries no identity fields to parse.
+            If SimulationMode Then Return
             Try
 
 
