@@ -340,7 +340,8 @@ Public Class InstrumentObject
     Public Property TerminationCharacterEnabled() As Boolean Implements IInstrument.TerminationCharacterEnabled
         Get
             ' This and the following session-backed properties read the live session, so they
-            ' need a session created by OpenSession.
+            ' need a session created by OpenSession (in simulation, SendEndEnabled and Timeout
+            ' do without one).
             Return _ambSession.TerminationCharacterEnabled
         End Get
         Set(ByVal value As Boolean)
@@ -371,9 +372,11 @@ Public Class InstrumentObject
     ''' <remarks></remarks>
     Public Property SendEndEnabled() As Boolean Implements IInstrument.SendEndEnabled
         Get
+            If _simulationMode Then Return False
             Return _ambSession.SendEndEnabled
         End Get
         Set(ByVal value As Boolean)
+            If _simulationMode Then Exit Property
             _ambSession.SendEndEnabled = value
         End Set
     End Property
@@ -417,9 +420,11 @@ Public Class InstrumentObject
     ''' <remarks></remarks>
     Public Property Timeout() As Integer Implements IInstrument.Timeout
         Get
+            If _simulationMode Then Return DEFAULT_SESSION_TIMEOUT
             Return _ambSession.Timeout
         End Get
         Set(ByVal value As Integer)
+            If _simulationMode Then Exit Property
             _ambSession.Timeout = value
         End Set
     End Property
@@ -593,9 +598,11 @@ Public Class InstrumentObject
                     _opcSupported = False
                 End If
             End If
+            ' A simulated session is open without a session object.
+            sessionOpened = True
             ' The probe's 1 s timeout is replaced by the caller's value before the identity
             ' query runs.
-            _ambSession.Timeout = timeOutValue
+            Timeout = timeOutValue
             ' Clearing again drops anything the *OPC? probe left in the I/O buffers before
             ' *IDN? is sent.
             ambSessionClear()
@@ -623,6 +630,7 @@ Public Class InstrumentObject
 
     End Sub
     Private Sub ambSessionClear()
+        If _simulationMode Then Exit Sub
         Dim ClearState As Boolean = False
         Select Case InterfaceType
             Case InstrumentObject.HWInterfaceType.Tcpip

@@ -663,7 +663,7 @@ Friend Class RendalorMessageBasedSession
             Implements IMBSession.SetAttributeInt32
 
             Try
-                SetAttributeInt32Method.Invoke(_mbSession, New Object() {attribute, attributeValue})
+                SetAttributeInt32Method.Invoke(_mbSession, New Object() {[Enum].ToObject(AttributeTypeType, attribute), attributeValue})
             Catch ex As Exception
                 Throw New InstrumentException("Unexpected exception detected when setting session attribute " & _
                                                 attribute.ToString & " to " & attributeValue.ToString & ".", ex)
@@ -675,7 +675,7 @@ Friend Class RendalorMessageBasedSession
              Implements IMBSession.GetAttributeInt32
 
             Try
-                Return CInt(GetAttributeInt32Method.Invoke(_mbSession, New Object() {attribute}))
+                Return CInt(GetAttributeInt32Method.Invoke(_mbSession, New Object() {[Enum].ToObject(AttributeTypeType, attribute)}))
             Catch ex As Exception
                 Throw New InstrumentException("Unexpected exception detected when getting session attribute " & _
                                                 attribute.ToString & ".", ex)
