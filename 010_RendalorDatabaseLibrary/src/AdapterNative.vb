@@ -995,7 +995,7 @@ Partial Public Class Adapter
                                 ' empty string in the formula.
                                 tmpVarVal = row(tmpVarName).ToString
 
-                                formula = Replace(formula, "[" + tmpVarName + "]", tmpVarVal)
+                                formula = Replace(formula, regexMatch.Value, tmpVarVal)
 
                             Next
 
