@@ -77,15 +77,15 @@ Public Class Rendalor_MS46000x
     ''' Visual Basic's &amp; turns an enum into its underlying number, so the IFBandwidth member's
     ''' numeric value is sent, not its name.
     ''' </summary>
-    Public Sub SetIFBW(ByVal channel As Integer, ByVal iFBW As IFBandwidth)
+    Public Overloads Sub SetIFBW(ByVal channel As Integer, ByVal iFBW As IFBandwidth)
         WriteOPC(":SENSe" & channel & ":BWIDth " & iFBW, 60)
     End Sub
 
-    Public Sub SetIFBW(ByVal channel As Integer, ByVal iFBWInHz As Long)
+    Public Overloads Sub SetIFBW(ByVal channel As Integer, ByVal iFBWInHz As Long)
         WriteOPC(":SENSe" & channel & ":BWIDth " & iFBWInHz.ToString(), 60)
     End Sub
 
-    Public Function GetIFBW(ByVal channel As Integer) As Long
+    Public Overloads Function GetIFBW(ByVal channel As Integer) As Long
         Dim result As String = String.Empty
         QueryOPC(":SENSe" & channel & ":BWIDth?", result, 20)
 
@@ -121,11 +121,11 @@ Public Class Rendalor_MS46000x
         End If
     End Function
 
-    Public Sub SetStartFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
+    Public Overloads Sub SetStartFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
         WriteOPC(":SENSe" & channel & ":FREQuency:STARt" & " " & frequency.ToString & " " & unit.ToString, 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
-    Public Sub SetStopFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
+    Public Overloads Sub SetStopFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
         WriteOPC(":SENSe" & channel & ":FREQuency:STOP" & " " & frequency.ToString & " " & unit.ToString, 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
@@ -173,7 +173,7 @@ Public Class Rendalor_MS46000x
     Public Sub SetPowerLevelFSEGM(ByVal portNumber As Integer, ByVal powerLevel As Single)
         WriteOPC(":SENS:FSEGM:POW:PORT" & portNumber.ToString & " " & powerLevel.ToString, 60)
     End Sub
-    Public Sub SetAverageCount(ByVal channel As Integer, ByVal avgCount As Integer)
+    Public Overloads Sub SetAverageCount(ByVal channel As Integer, ByVal avgCount As Integer)
         WriteOPC(":SENSe" & channel & ":AVERage:COUNt " & avgCount.ToString, 60)
     End Sub
     Public Function GetAverageCount(ByVal channel As Integer) As Integer
@@ -182,7 +182,7 @@ Public Class Rendalor_MS46000x
         Return Convert.ToInt32(result)
     End Function
 
-    Public Sub SetAverageState(ByVal channel As Integer, ByVal state As State)
+    Public Overloads Sub SetAverageState(ByVal channel As Integer, ByVal state As State)
         WriteOPC(":SENSe" & channel & ":AVERage " & state.ToString.Remove(0, 1), 60)
     End Sub
 
@@ -203,7 +203,7 @@ Public Class Rendalor_MS46000x
         End Select
     End Function
 
-    Public Sub SetAverageType(ByVal channel As Integer, ByVal avgType As AverageType)
+    Public Overloads Sub SetAverageType(ByVal channel As Integer, ByVal avgType As AverageType)
         WriteOPC(":SENSe" & channel & ":AVERage:TYPe " & avgType.ToString, 60)
     End Sub
 
@@ -257,15 +257,15 @@ Public Class Rendalor_MS46000x
 
         Return ConvertStringToDecimal(result)
     End Function
-    Public Sub SetSweepPoint(ByVal channel As Integer, ByVal numOfDataPoint As Long)
+    Public Overloads Sub SetSweepPoint(ByVal channel As Integer, ByVal numOfDataPoint As Long)
         WriteOPC(":SENSe" & channel & ":SWEep:POINt " & numOfDataPoint.ToString, 60)
     End Sub
-    Public Function GetSweepPoint(ByVal channel As Integer) As Long
+    Public Overloads Function GetSweepPoint(ByVal channel As Integer) As Long
         Dim result As String = String.Empty
         QueryOPC(":SENSe" & channel & ":SWEep:POINt?", result, 20)
         Return ConvertStringToLong(result)
     End Function
-    Public Sub SetHoldFunction(ByVal channel As Integer, ByVal holdMode As HoldMode)
+    Public Overloads Sub SetHoldFunction(ByVal channel As Integer, ByVal holdMode As HoldMode)
         Dim cmd As String = ":SENSe" & channel & ":HOLD:FUNCtion "
         Select Case holdMode
             Case HoldMode.Hold
@@ -670,11 +670,11 @@ Public Class Rendalor_MS46000x
         Return Convert.ToSingle(result)
     End Function
 
-    Public Sub SetIFBW(ByVal channel As Integer, ByVal segmentNo As Integer, ByVal iFBWInHz As Long)
+    Public Overloads Sub SetIFBW(ByVal channel As Integer, ByVal segmentNo As Integer, ByVal iFBWInHz As Long)
         WriteOPC(":SENSe" & channel & ":FSEGMent" & segmentNo & ":BWIDth " & iFBWInHz.ToString(), 60)
     End Sub
 
-    Public Function GetIFBW(ByVal channel As Integer, ByVal segmentNo As Integer) As Long
+    Public Overloads Function GetIFBW(ByVal channel As Integer, ByVal segmentNo As Integer) As Long
         Dim result As String = String.Empty
         QueryOPC(":SENSe" & channel & ":FSEGMent" & segmentNo & ":BWIDth?", result, 20)
         Return ConvertStringToLong(result)
@@ -843,7 +843,7 @@ Public Class Rendalor_MS46000x
         Return DirectCast([Enum].Parse(GetType(DisplayLayout), result), DisplayLayout)
     End Function
 
-    Public Sub SetTracePerDivScale(ByVal channel As Integer, ByVal traceNumber As Integer, ByVal yValue As Single)
+    Public Overloads Sub SetTracePerDivScale(ByVal channel As Integer, ByVal traceNumber As Integer, ByVal yValue As Single)
         WriteOPC(":DISP:WIND" & channel & ":TRAC" & traceNumber & ":Y:PDIV " & yValue.ToString, 60)
         System.Threading.Thread.Sleep(100)
     End Sub
@@ -936,7 +936,7 @@ Public Class Rendalor_MS46000x
         Return result.Replace(vbCr, "").Replace(vbLf, "").Replace("S/N:", "").Trim()
     End Function
 
-    Public Sub SetTraceCount(ByVal channel As Integer, ByVal traceCount As Integer)
+    Public Overloads Sub SetTraceCount(ByVal channel As Integer, ByVal traceCount As Integer)
         WriteOPC(":CALCulate" & channel & ":PARameter:COUNt " & traceCount.ToString, 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
@@ -947,7 +947,7 @@ Public Class Rendalor_MS46000x
         Return result
     End Function
 
-    Public Sub SetActiveTrace(ByVal channel As Integer, ByVal traceNumber As Integer)
+    Public Overloads Sub SetActiveTrace(ByVal channel As Integer, ByVal traceNumber As Integer)
         WriteOPC(":CALCulate" & channel & ":PARameter" & traceNumber & ":SELect", 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
@@ -958,7 +958,7 @@ Public Class Rendalor_MS46000x
         Return result
     End Function
 
-    Public Sub SetTraceFormat(ByVal channel As Integer, ByVal traceNumber As Integer, ByVal measFormat As DisplayType)
+    Public Overloads Sub SetTraceFormat(ByVal channel As Integer, ByVal traceNumber As Integer, ByVal measFormat As DisplayType)
         WriteOPC(":CALCulate" & channel & ":PARameter" & traceNumber & ":FORMat " & DisplayTypeToSCPI(measFormat), 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
@@ -997,7 +997,7 @@ Public Class Rendalor_MS46000x
         System.Threading.Thread.Sleep(100)
     End Sub
 
-    Public Sub SetSmoothingAperture(ByVal channel As Integer, ByVal smoothingPercent As Single)
+    Public Overloads Sub SetSmoothingAperture(ByVal channel As Integer, ByVal smoothingPercent As Single)
         WriteOPC(":CALCulate" & channel & ":SMOothing:APERture " & smoothingPercent.ToString, 60)
     End Sub
 
@@ -1007,7 +1007,7 @@ Public Class Rendalor_MS46000x
         Return Convert.ToSingle(result)
     End Function
 
-    Public Sub SetSmoothingState(ByVal channel As Integer, ByVal state As State)
+    Public Overloads Sub SetSmoothingState(ByVal channel As Integer, ByVal state As State)
         WriteOPC(":CALCulate" & channel & ":SMOothing " & state.ToString.Remove(0, 1), 60)
     End Sub
 
@@ -1026,7 +1026,7 @@ Public Class Rendalor_MS46000x
         End Select
     End Function
 
-    Public Sub SetMarkerState(ByVal channel As Integer, ByVal markerNumber As Integer, ByVal state As State)
+    Public Overloads Sub SetMarkerState(ByVal channel As Integer, ByVal markerNumber As Integer, ByVal state As State)
         WriteOPC(":CALCulate" & channel & ":MARKer" & markerNumber.ToString & " " & state.ToString.Remove(0, 1), 60)
     End Sub
 
@@ -1040,7 +1040,7 @@ Public Class Rendalor_MS46000x
         Return ConvertStringToDecimal(result)
     End Function
 
-    Public Function GetMarkerY(ByVal channel As Integer, ByVal markerNumber As Integer) As Decimal
+    Public Overloads Function GetMarkerY(ByVal channel As Integer, ByVal markerNumber As Integer) As Decimal
         Dim result As String = String.Empty
         QueryOPC(":CALCulate" & channel & ":MARKer" & markerNumber.ToString & ":Y?", result, 20)
         Return ConvertStringToDecimal(result)
@@ -1402,7 +1402,7 @@ Public Class Rendalor_MS46000x
         WriteOPC(":CALCulate" & channel & ":LIMit:SEGMent:DEFine " & yStartLimit & ", " & yStopLimit, 60)
     End Sub
 
-    Public Sub SetSmoothingAperture(ByVal channel As Integer, ByVal traceNo As Integer, ByVal smoothingPercent As Single)
+    Public Overloads Sub SetSmoothingAperture(ByVal channel As Integer, ByVal traceNo As Integer, ByVal smoothingPercent As Single)
         WriteOPC(":CALCulate" & channel & ":TRACe" & traceNo & ":SMOothing:APERture " & smoothingPercent.ToString, 60)
     End Sub
 
@@ -1412,7 +1412,7 @@ Public Class Rendalor_MS46000x
         Return Convert.ToSingle(result)
     End Function
 
-    Public Sub SetSmoothingState(ByVal channel As Integer, ByVal traceNo As Integer, ByVal state As State)
+    Public Overloads Sub SetSmoothingState(ByVal channel As Integer, ByVal traceNo As Integer, ByVal state As State)
         WriteOPC(":CALCulate" & channel & ":TRACe" & traceNo & ":SMOothing:STATe " & state.ToString.Remove(0, 1), 60)
     End Sub
 

@@ -227,7 +227,7 @@ Public Class Rendalor_MS4640x
     ''' </value>
     ''' <exception cref="NotSupportedException">This method always throws an NotSupportedException.</exception>
     ''' <remarks></remarks>
-    Public ReadOnly Property ESBReceived() As Boolean Implements IInstrument.ESBReceived
+    Public ReadOnly Property ESBReceived() As Boolean
         Get
             Throw New NotSupportedException()
         End Get
@@ -352,7 +352,7 @@ Public Class Rendalor_MS4640x
     ''' </value>
     ''' <exception cref="NotSupportedException">This method always throws an NotSupportedException.</exception>
     ''' <remarks></remarks>
-    Public ReadOnly Property MAVReceived() As Boolean Implements IInstrument.MAVReceived
+    Public ReadOnly Property MAVReceived() As Boolean
         Get
             Throw New NotSupportedException()
         End Get
@@ -445,7 +445,7 @@ Public Class Rendalor_MS4640x
     ''' </value>
     ''' <remarks></remarks>
     ''' <exception cref="NotSupportedException">This method always throws an NotSupportedException.</exception>
-    Public ReadOnly Property SimulationMode() As Boolean
+    Public ReadOnly Property SimulationMode() As Boolean Implements IInstrument.SimulationMode
         Get
             Throw New NotSupportedException()
         End Get
@@ -515,7 +515,7 @@ Public Class Rendalor_MS4640x
     ''' </value>
     ''' <exception cref="NotSupportedException">This method always throws an NotSupportedException.</exception>
     ''' <remarks></remarks>
-    Public ReadOnly Property SRQReceived() As Boolean Implements IInstrument.SRQReceived
+    Public ReadOnly Property SRQReceived() As Boolean
         Get
             Throw New NotSupportedException()
         End Get
@@ -955,7 +955,7 @@ Public Class Rendalor_MS4640x
     ''' <param name="responseString">String value for reading back the responses from the instrument.</param>
     ''' <param name="numOfBytesActual">Integer value for reading back the actual number of byte has 
     ''' been read from the instrument.</param>
-    Public Sub SendQueryCommand(ByVal command As String, ByVal numOfBytesExpected As Integer, ByRef responseString As String, ByRef numOfBytesActual As Integer) Implements IInstrument.SendQueryCommand
+    Public Sub SendQueryCommand(ByVal command As String, ByVal numOfBytesExpected As Integer, ByRef responseString As String, ByRef numOfBytesActual As Integer)
         Call Me.SendWriteCommand(command)
         Call Me.SendReadCommand(numOfBytesExpected, responseString, numOfBytesActual)
     End Sub
@@ -967,7 +967,7 @@ Public Class Rendalor_MS4640x
     ''' <param name="responseString">Specifies response message from the instrument after sending a query command.</param>
     ''' <remarks></remarks>
     ''' <exception cref="InstrumentException">Thrown when communication errors occured.</exception>
-    Public Sub SendQueryOPCCommand(ByVal command As String, ByRef responseString As String)
+    Public Sub SendQueryOPCCommand(ByVal command As String, ByRef responseString As String) Implements IInstrument.SendQueryOPCCommand
         ' On GPIB this writes the command, polls the status byte, and reads only once bit 0
         ' (OPC_BIT, value 1) of the status byte is set. Every other interface type skips the
         ' polling and does a plain write then read, so no completion wait happens there.
@@ -999,7 +999,7 @@ Public Class Rendalor_MS4640x
     ''' <param name="responseString">Specifies response message from the instrument after sending a query command.</param>
     ''' <remarks></remarks>
     ''' <exception cref="InstrumentException">Thrown when communication errors occured.</exception>
-    Public Sub SendQueryMAVCommand(ByVal command As String, ByRef responseString As String)
+    Public Sub SendQueryMAVCommand(ByVal command As String, ByRef responseString As String) Implements IInstrument.SendQueryMAVCommand
         Dim statusByte As Integer
 
         If Me._interfaceType <> InstrumentObject.HWInterfaceType.GPIB Then
@@ -1047,7 +1047,7 @@ Public Class Rendalor_MS4640x
     ''' <param name="numOfBytesActual">Read back the actual number of bytes being read.</param>
     ''' <remarks></remarks>
     ''' <exception cref="InstrumentException">Thrown when timeout occured or instrument is locked.</exception>
-    Public Sub SendReadCommand(ByVal numOfBytesExpected As Integer, ByRef responseString As String, ByRef numOfBytesActual As Integer) Implements IInstrument.SendReadCommand
+    Public Sub SendReadCommand(ByVal numOfBytesExpected As Integer, ByRef responseString As String, ByRef numOfBytesActual As Integer)
         responseString = Nothing
         ' A negative numOfBytesExpected makes the StringBuilder constructor throw
         ' ArgumentOutOfRangeException before anything is read. Zero is accepted.
@@ -1072,7 +1072,7 @@ Public Class Rendalor_MS4640x
     ''' <param name="command">String value to be send to the instrument.</param>
     ''' <remarks></remarks>
     ''' <exception cref="InstrumentException">Thrown when timeout occured or instrument is locked.</exception>
-    Public Sub SendWriteOPCCommand(ByVal command As String)
+    Public Sub SendWriteOPCCommand(ByVal command As String) Implements IInstrument.SendWriteOPCCommand
         ' Completion wait for commands that return no reply. On GPIB the sequence is: clear
         ' status, set the service request enable to 48, set the standard event status enable to 1,
         ' then send the command with ';*OPC' appended. The status clear comes before the command
@@ -1668,7 +1668,7 @@ Public Class Rendalor_MS4640x
     ''' </summary>
     ''' <param name="frequency">a <see cref="System.Decimal"/> that indicates calibration frequency.</param>
     ''' <param name="unit">Specifies frequency unit, default to Hertz.</param>
-    Public Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz) Implements IVectorNetworkAnalyzer.SetCenterFreq
+    Public Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetCenterFreq
         Dim chNr As Integer
 
         ' Get the current active channel.
@@ -1696,7 +1696,7 @@ Public Class Rendalor_MS4640x
     ''' </summary>
     ''' <param name="frequency">a <see cref="System.Decimal"/> that indicates calibration frequency.</param>
     ''' <param name="unit">Specifies frequency unit, default to Hertz.</param>
-    Public Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz) Implements IVectorNetworkAnalyzer.SetFreqSpan
+    Public Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetFreqSpan
         Dim chNr As Integer
 
         ' Get the current active channel.
@@ -1915,7 +1915,7 @@ Public Class Rendalor_MS4640x
     ''' </summary>
     ''' <param name="frequency">a <see cref="System.Decimal"/> that indicates calibration frequency.</param>
     ''' <param name="unit">Specifies frequency unit, default to Hertz.</param>
-    Public Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz) Implements IVectorNetworkAnalyzer.SetStartFreq
+    Public Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetStartFreq
         Dim chNr As Integer
 
         ' Get the current active channel.
@@ -1929,7 +1929,7 @@ Public Class Rendalor_MS4640x
     ''' </summary>
     ''' <param name="frequency">a <see cref="System.Decimal"/> that indicates frequency value.</param>
     ''' <param name="unit">The frequency unit, default to Hertz.</param>
-    Public Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz) Implements IVectorNetworkAnalyzer.SetStopFreq
+    Public Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetStopFreq
         Dim chNr As Integer
 
         ' Get the current active channel.
@@ -1997,7 +1997,7 @@ Public Class Rendalor_MS4640x
     ''' <summary>
     ''' Sets the sweep type of the active channel to Frequency Domain(Linear or Log).
     ''' </summary>
-    Public Sub SetFrequencyDomainForActiveChannel() Implements IVectorNetworkAnalyzer.SetFrequencyDomainForActiveChannel
+    Public Sub SetFrequencyDomainForActiveChannel()
         Me.SendWriteCommand("FQD")
     End Sub
 
@@ -2118,7 +2118,7 @@ Public Class Rendalor_MS4640x
     ''' </summary>
     ''' <param name="state"></param>
     ''' <remarks></remarks>
-    Public Sub SetIFAutoGain(ByVal state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetIFAutoGain
+    Public Sub SetIFAutoGain(ByVal state As InstrumentObject.State)
         If state = InstrumentObject.State.On Then
             SendWriteCommand("ATGAIN ON")
         Else
@@ -2129,7 +2129,7 @@ Public Class Rendalor_MS4640x
     ''' Gets the state of the IF Auto Gain Function.
     ''' </summary>
     ''' <remarks></remarks>
-    Public Function GetIFAutoGain() As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetIFAutoGain
+    Public Function GetIFAutoGain() As InstrumentObject.State
         Dim response As String = String.Empty
         SendQueryCommand("ATGAIN?", response)
         ' Case-sensitive substring test: any reply containing 'ON' counts as on. 'on', an empty
@@ -2145,7 +2145,7 @@ Public Class Rendalor_MS4640x
     ''' Returns the catalog of a directory on the vna's local hard drive.
     ''' </summary>
     ''' <remarks></remarks>
-    Public Function GetDirectoryCatalog(ByVal path As String) As String Implements IVectorNetworkAnalyzer.GetDirectoryCatalog
+    Public Function GetDirectoryCatalog(ByVal path As String) As String
         Dim response As String = String.Empty
         SendQueryCommand(":MMEMory:CATalog? '" & path & "'", response)
 
@@ -2336,7 +2336,7 @@ Public Class Rendalor_MS4640x
 
     End Sub
 
-    Public Sub GetFrequencyAndTraceForDualDisplayTypeOnActiveChannel(ByRef frequencyListResult() As Double, ByRef upperTraceResult() As Double, ByRef lowerTraceResult() As Double) Implements IVectorNetworkAnalyzer.GetFrequencyAndTraceForDualDisplayTypeOnActiveChannel
+    Public Sub GetFrequencyAndTraceForDualDisplayTypeOnActiveChannel(ByRef frequencyListResult() As Double, ByRef upperTraceResult() As Double, ByRef lowerTraceResult() As Double)
 
         ' The point count is read from the active channel before any data is requested, and both
         ' replies are checked against it.
@@ -2438,7 +2438,7 @@ Public Class Rendalor_MS4640x
     ''' <exception cref="InstrumentException"></exception>
     ''' <remarks>This method was copied over from the Rendalor_MS4440A based instrument
     ''' TheS2PFIleFormat was adjusted for the correct instrument</remarks>
-    Public Sub ExportS2PFile(ByVal s2pFileName As String, ByVal fileFormat As S2PFileFormat) Implements IVectorNetworkAnalyzer.ExportS2PFile
+    Public Sub ExportS2PFile(ByVal s2pFileName As String, ByVal fileFormat As S2PFileFormat)
         Dim SCPItoreadTheTraceData As String = String.Empty
 
         'Set the export format to S2P
@@ -2490,7 +2490,7 @@ Public Class Rendalor_MS4640x
         iFile.Close()
     End Sub
 
-    Public Sub SetChannelsLayout(ByVal dispLayout As VectorNetworkAnalyzer_Base.DisplayLayout) Implements IVectorNetworkAnalyzer.SetChannelsLayout
+    Public Sub SetChannelsLayout(ByVal dispLayout As VectorNetworkAnalyzer_Base.DisplayLayout)
         Call MyBase.SetChannelsLayout(dispLayout)
     End Sub
 
@@ -2552,7 +2552,7 @@ Public Class Rendalor_MS4640x
         Call MyBase.LoadFlatCoeff(FlatPowerCalFile)
     End Sub
 
-    Public Function PerformFlatPower(ByVal port As Integer, ByVal waitBeforeCheckingStatusSec As Integer) As Integer Implements IVectorNetworkAnalyzer.PerformFlatPower
+    Public Function PerformFlatPower(ByVal port As Integer, ByVal waitBeforeCheckingStatusSec As Integer) As Integer
         ' Starts the flat power collection on the active channel for port, then sleeps
         ' waitBeforeCheckingStatusSec seconds on the calling thread. After that it reads a reply
         ' without sending a query first. Zero reads at once. Any negative number of seconds gives
@@ -2792,12 +2792,12 @@ Public Class Rendalor_MS4640x
 
     End Function
 
-    Public Overridable Sub SetMultiSourceReceiverDivisor(ByVal channel As Integer, ByVal div As Integer) Implements IVectorNetworkAnalyzer.SetMultiSourceReceiverDivisor
+    Public Overridable Sub SetMultiSourceReceiverDivisor(ByVal channel As Integer, ByVal div As Integer)
         Me.SendWriteCommand(":SENS" & channel & ":OFFS:RECE:FREQ:DIV " & div)
         System.Threading.Thread.Sleep(500)
     End Sub
 
-    Public Overridable Function GetMultiSourceReceiverDivisor(ByVal channel As Integer) As Integer Implements IVectorNetworkAnalyzer.GetMultiSourceReceiverDivisor
+    Public Overridable Function GetMultiSourceReceiverDivisor(ByVal channel As Integer) As Integer
         Dim response As String = String.Empty
         Me.SendQueryCommand(":SENS" & channel & ":OFFS:RECE:FREQ:DIV?", response)
         ' Convert.ToInt32 throws FormatException on an empty or non-numeric reply and
@@ -3128,7 +3128,7 @@ Public Class Rendalor_MS4640x
 
     End Sub
 
-    Public Sub AddLimitSegmentUpper(ByVal channel As Integer, ByVal startFreqHz As Decimal, ByVal stopFreqHz As Decimal, ByVal yStartLimit As Double, ByVal yStopLimit As Double) Implements IVectorNetworkAnalyzer.AddLimitSegmentUpper
+    Public Sub AddLimitSegmentUpper(ByVal channel As Integer, ByVal startFreqHz As Decimal, ByVal stopFreqHz As Decimal, ByVal yStartLimit As Double, ByVal yStopLimit As Double)
         ' DEFine carries no segment number, so it is sent straight after the ADD it belongs to.
         ' The Decimal and Double values are formatted with the current culture when concatenated.
         Me.SendWriteCommand(":CALCulate" & channel & ":LIMit:SEGMent:ADD UPPER, " _
@@ -3138,7 +3138,7 @@ Public Class Rendalor_MS4640x
                                  & yStartLimit & ", " & yStopLimit)
     End Sub
 
-    Public Sub AddLimitSegmentLower(ByVal channel As Integer, ByVal startFreqHz As Decimal, ByVal stopFreqHz As Decimal, ByVal yStartLimit As Double, ByVal yStopLimit As Double) Implements IVectorNetworkAnalyzer.AddLimitSegmentLower
+    Public Sub AddLimitSegmentLower(ByVal channel As Integer, ByVal startFreqHz As Decimal, ByVal stopFreqHz As Decimal, ByVal yStartLimit As Double, ByVal yStopLimit As Double)
         Me.SendWriteCommand(":CALCulate" & channel & ":LIMit:SEGMent:ADD LOWER, " _
                              & startFreqHz & ", " & stopFreqHz)
 
@@ -3147,7 +3147,7 @@ Public Class Rendalor_MS4640x
                                  & yStartLimit & ", " & yStopLimit)
     End Sub
 
-    Public Sub SetLimitDisplayState(ByVal channel As Integer, ByVal state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetLimitDisplayState
+    Public Sub SetLimitDisplayState(ByVal channel As Integer, ByVal state As InstrumentObject.State)
         'Enable the display trace limit line
         Me.SendWriteCommand(":CALCulate" & channel & ":LIMit:DISPlay " & state.ToString.Remove(0, 1))
     End Sub
@@ -3156,11 +3156,11 @@ Public Class Rendalor_MS4640x
     ''' Same State-name-minus-first-character wording as SetPowerCouplingMode and
     ''' SetLimitDisplayState.
     ''' </summary>
-    Public Sub SetLimitTestState(ByVal channel As Integer, ByVal state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetLimitTestState
+    Public Sub SetLimitTestState(ByVal channel As Integer, ByVal state As InstrumentObject.State)
         Me.SendWriteCommand(":CALCulate" & channel & ":LIMit " & state.ToString.Remove(0, 1))
     End Sub
 
-    Public Sub StoreTraceToMemory(ByVal channel As Integer) Implements IVectorNetworkAnalyzer.StoreTraceToMemory
+    Public Sub StoreTraceToMemory(ByVal channel As Integer)
         Me.SendWriteCommand(":CALCulate" & channel & ":MATH:MEMorize")
     End Sub
 
@@ -3225,7 +3225,7 @@ Public Class Rendalor_MS4640x
         Return result
     End Function
 
-    Public Sub SetCwFreq(ByVal channel As Integer, ByVal cwFrequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hertz) Implements IVectorNetworkAnalyzer.SetCwFreq
+    Public Sub SetCwFreq(ByVal channel As Integer, ByVal cwFrequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetCwFreq
         Dim commandString As String = ":SENSe" & channel & ":FREQuency:CW"
         ' The FrequencyUnit member name follows the number. Example: channel 1, 1000000 and the
         ' default unit give ':SENSe1:FREQuency:CW 1000000 Hertz'.
@@ -3312,7 +3312,7 @@ Public Class Rendalor_MS4640x
 
     End Sub
 
-    Public Sub SetCorrectionPortCalibrationType(ByVal channel As Integer, ByVal portCombination As String, ByVal calType As PortCalibrationType) Implements IVectorNetworkAnalyzer.SetCorrectionPortCalibrationType
+    Public Sub SetCorrectionPortCalibrationType(ByVal channel As Integer, ByVal portCombination As String, ByVal calType As PortCalibrationType)
         ' portCombination and the enum name are inserted verbatim. Example: channel 1, '12' and
         ' FULL2 give ':SENSe1:CORRection:COLLect:PORT12:FULL2'.
         Me.SendWriteCommand(":SENSe" & channel & ":CORRection:COLLect:PORT" & portCombination & ":" & calType.ToString)
@@ -3411,7 +3411,7 @@ Public Class Rendalor_MS4640x
     ''' ]]>
     ''' </code>
     ''' </example>
-    Public Sub CalculateAndSaveCalibrationCoefficients(ByVal channel As Integer)
+    Public Sub CalculateAndSaveCalibrationCoefficients(ByVal channel As Integer) Implements IVectorNetworkAnalyzer.CalculateAndSaveCalibrationCoefficients
         Call MyBase.InitiateCorrectionCoefficientCalculation(channel)
     End Sub
 

@@ -195,6 +195,15 @@ Public Class VectorNetworkAnalyzer_Base
     End Enum
 
     ''' <summary>
+    ''' The native driver's data transfer codes (Rendalor_MS4640x SetDataBlockFormat / GetDataBlockFormat).
+    ''' </summary>
+    Public Enum DataFormat As Integer
+        ASCii = 0
+        Floating_64bit = 1
+        Floating_32bit = 2
+    End Enum
+
+    ''' <summary>
     ''' The member names are never sent. SetHoldFunction maps each one to its command word, and
     ''' GetHoldFunction also accepts the numeric replies 0, 1 and 2.
     ''' </summary>
@@ -480,46 +489,46 @@ Public Class VectorNetworkAnalyzer_Base
     ''' This does nothing in the base class, so callers get no mode check unless a derived class
     ''' supplies one.
     ''' </summary>
-    Public Overridable Sub VerifyAndSelectMode(appNumber As ApplicationNumber, Optional waitTimeInSec As Integer = 60)
+    Public Overridable Sub VerifyAndSelectMode(appNumber As ApplicationNumber, Optional waitTimeInSec As Integer = 60) Implements IVectorNetworkAnalyzer.VerifyAndSelectMode
         ' Override in derived classes
     End Sub
 
-    Public Overridable Sub SetActiveTrace(traceNumber As Integer)
+    Public Overridable Sub SetActiveTrace(traceNumber As Integer) Implements IVectorNetworkAnalyzer.SetActiveTrace
         Me.WriteOPC(":CALC:PAR" & traceNumber.ToString() & ":SEL", 60)
     End Sub
 
-    Public Overridable Function GetActiveTrace() As Integer
+    Public Overridable Function GetActiveTrace() As Integer Implements IVectorNetworkAnalyzer.GetActiveTrace
         Dim resp As String = String.Empty
         Me.QueryOPC(":CALC:PAR:SEL?", resp, 20)
         Return Convert.ToInt32(resp)
     End Function
 
-    Public Overridable Sub SetTraceFormat(traceNumber As Integer, displayType As DisplayType)
+    Public Overridable Sub SetTraceFormat(traceNumber As Integer, displayType As DisplayType) Implements IVectorNetworkAnalyzer.SetTraceFormat
         Dim cmd As String = ":CALC" & (traceNumber).ToString() & ":FORM " & DisplayTypeToSCPI(displayType)
         Me.WriteOPC(cmd, 60)
     End Sub
 
-    Public Overridable Function GetTraceFormat(traceNumber As Integer) As DisplayType
+    Public Overridable Function GetTraceFormat(traceNumber As Integer) As DisplayType Implements IVectorNetworkAnalyzer.GetTraceFormat
         Dim resp As String = String.Empty
         Me.QueryOPC(":CALC" & (traceNumber).ToString() & ":FORM?", resp, 20)
         Return DirectCast([Enum].Parse(GetType(DisplayType), resp), DisplayType)
     End Function
 
-    Public Overridable Sub SetDisplayFormat(displayType As DisplayType)
+    Public Overridable Sub SetDisplayFormat(displayType As DisplayType) Implements IVectorNetworkAnalyzer.SetDisplayFormat
         Dim cmd As String = ":CALC:FORM " & DisplayTypeToSCPI(displayType)
         Me.WriteOPC(cmd, 60)
     End Sub
 
     Public Overridable Sub SetMeasurementParameter(traceNumber As Integer, _
-                                                   measParam As MeasurementParameter)
+                                                   measParam As MeasurementParameter) Implements IVectorNetworkAnalyzer.SetMeasurementParameter
         Me.WriteOPC(":CALC:PAR" & traceNumber.ToString() & ":DEF " & measParam.ToString(), 60)
     End Sub
 
-    Public Overridable Sub SetMeasurementParameter(measParam As MeasurementParameter)
+    Public Overridable Sub SetMeasurementParameter(measParam As MeasurementParameter) Implements IVectorNetworkAnalyzer.SetMeasurementParameter
         Me.WriteOPC(":CALC:PAR:DEF " & measParam.ToString(), 60)
     End Sub
 
-    Public Overridable Sub SetMeasurementParameter(measParamReceiverInput As MeasurementParameter, measParamDrivePort As MeasurementParameter)
+    Public Overridable Sub SetMeasurementParameter(measParamReceiverInput As MeasurementParameter, measParamDrivePort As MeasurementParameter) Implements IVectorNetworkAnalyzer.SetMeasurementParameter
         Me.WriteOPC(":CALC:PAR:DEF " & measParamReceiverInput.ToString() & "," & measParamDrivePort.ToString(), 60)
     End Sub
 
@@ -527,7 +536,7 @@ Public Class VectorNetworkAnalyzer_Base
                                        measParam As MeasurementParameter, _
                                        numerator As MeasurementParameter, _
                                        denominator As MeasurementParameter, _
-                                       additionalParam As MeasurementParameter)
+                                       additionalParam As MeasurementParameter) Implements IVectorNetworkAnalyzer.SetMeasurementParameter
         ' The numerator and denominator lose their first character, so they are meant to be
         ' underscore-prefixed members such as _A1, which is sent as A1. measParam and
         ' additionalParam are sent with their full names. The write has no OPC wait, only the
@@ -540,34 +549,34 @@ Public Class VectorNetworkAnalyzer_Base
         Thread.Sleep(SHORT_EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Sub SetMarkerState(markerNumber As Integer, state As InstrumentObject.State)
+    Public Overridable Sub SetMarkerState(markerNumber As Integer, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetMarkerState
         ' The first character of the State member name is dropped, and the rest is what the
         ' instrument receives. The same rule applies wherever State.ToString().Remove(0, 1)
         ' appears.
         Me.WriteOPC(":CALC:MARK" & markerNumber.ToString() & " " & state.ToString().Remove(0, 1), 60)
     End Sub
 
-    Public Overridable Sub SetMarkerSearch(channel As Integer, searchType As MarkerSearchType)
+    Public Overridable Sub SetMarkerSearch(channel As Integer, searchType As MarkerSearchType) Implements IVectorNetworkAnalyzer.SetMarkerSearch
         Me.WriteOPC(":CALC" + CStr(Me.GetActiveChannel) + ":MARK:SEA MAX " & searchType.ToString(), 60)
     End Sub
 
-    Public Overridable Sub SetMarkerX(markerNumber As Integer, xValue As Decimal)
+    Public Overridable Sub SetMarkerX(markerNumber As Integer, xValue As Decimal) Implements IVectorNetworkAnalyzer.SetMarkerX
         Me.WriteOPC(":CALC:MARK" & markerNumber.ToString() & ":X " & xValue.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetMarkerX(markerNumber As Integer) As Decimal
+    Public Overridable Function GetMarkerX(markerNumber As Integer) As Decimal Implements IVectorNetworkAnalyzer.GetMarkerX
         Dim resp As String = String.Empty
         Me.QueryOPC(":CALC:MARK" & markerNumber.ToString() & ":X?", resp, 20)
         Return ConvertStringToDecimal(resp)
     End Function
 
-    Public Overridable Function GetMarkerY(markerNumber As Integer) As Decimal
+    Public Overridable Function GetMarkerY(markerNumber As Integer) As Decimal Implements IVectorNetworkAnalyzer.GetMarkerY
         Dim resp As String = String.Empty
         Me.QueryOPC(":CALC:MARK" & markerNumber.ToString() & ":Y?", resp, 20)
         Return ConvertStringToDecimal(resp)
     End Function
 
-    Public Overridable Sub SetTraceCount(traceCount As Integer)
+    Public Overridable Sub SetTraceCount(traceCount As Integer) Implements IVectorNetworkAnalyzer.SetTraceCount
         Me.WriteOPC(":CALC:PAR:COUN " & traceCount.ToString(), 60)
     End Sub
 
@@ -577,21 +586,21 @@ Public Class VectorNetworkAnalyzer_Base
         Return CInt(resp)
     End Function
 
-    Public Overridable Sub SetSmoothingAperture(smoothingPercent As Single)
+    Public Overridable Sub SetSmoothingAperture(smoothingPercent As Single) Implements IVectorNetworkAnalyzer.SetSmoothingAperture
         Me.WriteOPC(":CALC:SMO:APER " & smoothingPercent.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetSmoothingAperture() As Single
+    Public Overridable Function GetSmoothingAperture() As Single Implements IVectorNetworkAnalyzer.GetSmoothingAperture
         Dim resp As String = String.Empty
         Me.QueryOPC(":CALC:SMO:APER?", resp, 20)
         Return Convert.ToSingle(resp)
     End Function
 
-    Public Overridable Sub SetSmoothingState(state As InstrumentObject.State)
+    Public Overridable Sub SetSmoothingState(state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetSmoothingState
         Me.WriteOPC(":CALC:SMO " & state.ToString().Remove(0, 1), 60)
     End Sub
 
-    Public Overridable Function GetSmoothingState() As InstrumentObject.State
+    Public Overridable Function GetSmoothingState() As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetSmoothingState
         Dim resp As String = String.Empty
         Me.QueryOPC(":CALC:SMO?", resp, 20)
         Select Case resp.Trim().ToUpper()
@@ -604,53 +613,53 @@ Public Class VectorNetworkAnalyzer_Base
         End Select
     End Function
 
-    Public Overridable Sub SetTracePerDivScale(yValue As Single)
+    Public Overridable Sub SetTracePerDivScale(yValue As Single) Implements IVectorNetworkAnalyzer.SetTracePerDivScale
         Me.WriteOPC(":DISP:WIND:TRAC:Y:PDIV " & yValue.ToString(), 60)
     End Sub
 
-    Public Overridable Sub SetTracePerDivScale(traceNumber As Integer, yValue As Single)
+    Public Overridable Sub SetTracePerDivScale(traceNumber As Integer, yValue As Single) Implements IVectorNetworkAnalyzer.SetTracePerDivScale
         Me.WriteOPC(":DISP:WIND:TRAC" & CStr(traceNumber) & ":Y:PDIV " & yValue.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetTracePerDivScale(traceNumber As Integer) As Single
+    Public Overridable Function GetTracePerDivScale(traceNumber As Integer) As Single Implements IVectorNetworkAnalyzer.GetTracePerDivScale
         Dim resp As String = String.Empty
         Me.QueryOPC(":DISP:WIND:TRAC" & CStr(traceNumber) & ":Y:PDIV?", resp, 20)
         Return Convert.ToSingle(resp)
     End Function
 
-    Public Overridable Sub SetTraceReferenceLevel(yValue As Integer)
+    Public Overridable Sub SetTraceReferenceLevel(yValue As Integer) Implements IVectorNetworkAnalyzer.SetTraceReferenceLevel
         Me.WriteOPC(":DISP:WIND:TRAC:Y:RLEV " & yValue.ToString(), 60)
     End Sub
 
-    Public Overridable Sub SetTraceReferenceLevel(traceNumber As Integer, yValue As Single)
+    Public Overridable Sub SetTraceReferenceLevel(traceNumber As Integer, yValue As Single) Implements IVectorNetworkAnalyzer.SetTraceReferenceLevel
         Me.WriteOPC(":DISP:WIND:TRAC" & CStr(traceNumber) & ":Y:RLEV " & yValue.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetTraceReferenceLevel(traceNumber As Integer) As Single
+    Public Overridable Function GetTraceReferenceLevel(traceNumber As Integer) As Single Implements IVectorNetworkAnalyzer.GetTraceReferenceLevel
         Dim resp As String = String.Empty
         Me.QueryOPC(":DISP:WIND:TRAC" & CStr(traceNumber) & ":Y:RLEV?", resp, 20)
         Return Convert.ToSingle(resp)
     End Function
 
-    Public Overridable Sub SetTraceReferencePosition(yValue As Integer)
+    Public Overridable Sub SetTraceReferencePosition(yValue As Integer) Implements IVectorNetworkAnalyzer.SetTraceReferencePosition
         Me.WriteOPC(":DISP:WIND:TRAC:Y:RPOS " & yValue.ToString(), 60)
     End Sub
 
-    Public Overridable Sub SetTraceReferencePosition(traceNumber As Integer, yValue As Integer)
+    Public Overridable Sub SetTraceReferencePosition(traceNumber As Integer, yValue As Integer) Implements IVectorNetworkAnalyzer.SetTraceReferencePosition
         Me.WriteOPC(":DISP:WIND:TRAC" & CStr(traceNumber) & ":Y:RPOS " & yValue.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetTraceReferencePosition(traceNumber As Integer) As Integer
+    Public Overridable Function GetTraceReferencePosition(traceNumber As Integer) As Integer Implements IVectorNetworkAnalyzer.GetTraceReferencePosition
         Dim resp As String = String.Empty
         Me.QueryOPC(":DISP:WIND:TRAC" & CStr(traceNumber) & ":Y:RPOS?", resp, 20)
         Return Convert.ToInt32(resp)
     End Function
 
-    Public Overridable Sub SetTraceLayout(dispLayout As DisplayLayout)
+    Public Overridable Sub SetTraceLayout(dispLayout As DisplayLayout) Implements IVectorNetworkAnalyzer.SetTraceLayout
         Me.WriteOPC(":DISP:SPL " & dispLayout.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetTraceLayout() As DisplayLayout
+    Public Overridable Function GetTraceLayout() As DisplayLayout Implements IVectorNetworkAnalyzer.GetTraceLayout
         Dim resp As String = String.Empty
         Me.QueryOPC(":DISP:SPL?", resp, 20)
         Return DirectCast([Enum].Parse(GetType(DisplayLayout), resp), DisplayLayout)
@@ -660,7 +669,7 @@ Public Class VectorNetworkAnalyzer_Base
     ''' Returns the raw response text. logMagValue is replaced only if every point parses; on
     ''' any failure the caller's array is left untouched and an InstrumentException is thrown.
     ''' </summary>
-    Public Overridable Function GetTraceDataLogMag(numOfPoints As Integer, ByRef logMagValue() As Decimal) As String
+    Public Overridable Function GetTraceDataLogMag(numOfPoints As Integer, ByRef logMagValue() As Decimal) As String Implements IVectorNetworkAnalyzer.GetTraceDataLogMag
 
         Dim result As String
         Dim trcData() As String
@@ -710,21 +719,21 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Function
 
-    Public Overridable Sub SetActiveChannel(channelNumber As Integer)
+    Public Overridable Sub SetActiveChannel(channelNumber As Integer) Implements IVectorNetworkAnalyzer.SetActiveChannel
         Me.WriteOPC(":DISPlay:WINDow" & CStr(channelNumber) & ":ACTivate", 60)
     End Sub
 
-    Public Overridable Function GetActiveChannel() As Integer
+    Public Overridable Function GetActiveChannel() As Integer Implements IVectorNetworkAnalyzer.GetActiveChannel
         Dim resp As String = String.Empty
         Me.QueryOPC(":DISPlay:WINDow:ACTivate?", resp, 20)
         Return Convert.ToInt32(resp)
     End Function
 
-    Public Overridable Sub AutoScale()
+    Public Overridable Sub AutoScale() Implements IVectorNetworkAnalyzer.AutoScale
         Me.WriteOPC(":DISP:Y:AUTO", 60)
     End Sub
 
-    Public Overridable Sub RecallCalibrationFile(calFileName As String)
+    Public Overridable Sub RecallCalibrationFile(calFileName As String) Implements IVectorNetworkAnalyzer.RecallCalibrationFile
         ' The prefix test is an exact, case-sensitive match on "C:\". Anything else is placed
         ' under the C:\ root, so "cal\a.chx" is sent as 'C:\cal\a.chx'. The name goes inside
         ' single quotes.
@@ -735,7 +744,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Sub
 
-    Public Overridable Sub SaveCalibrationFile(calFileName As String)
+    Public Overridable Sub SaveCalibrationFile(calFileName As String) Implements IVectorNetworkAnalyzer.SaveCalibrationFile
         If Microsoft.VisualBasic.Left(calFileName, 3) = "C:\" Then
             Me.WriteOPC(":MMEMory:STORe " & "'" & calFileName & "'", 60)
         Else
@@ -743,13 +752,13 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Sub
 
-    Public Sub DeleteFile(fullPathAndFileName As String)
+    Public Sub DeleteFile(fullPathAndFileName As String) Implements IVectorNetworkAnalyzer.DeleteFile
         ' The path is sent unchanged inside double quotes, with no C:\ prefixing and no OPC
         ' wait, unlike the load and store methods above.
         Me.Write("MMEM:DEL """ & fullPathAndFileName & """")
     End Sub
 
-    Public Overridable Sub RecallDataFileToActiveTraceMemory(dataFileName As String)
+    Public Overridable Sub RecallDataFileToActiveTraceMemory(dataFileName As String) Implements IVectorNetworkAnalyzer.RecallDataFileToActiveTraceMemory
         If Microsoft.VisualBasic.Left(dataFileName, 3) = "C:\" Then
             Me.WriteOPC(":MMEM:LOAD:MDATA '" & dataFileName & "'", 60)
         Else
@@ -758,58 +767,58 @@ Public Class VectorNetworkAnalyzer_Base
     End Sub
 
 
-    Public Overridable Sub SetStartFreq(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz)
+    Public Overridable Sub SetStartFreq(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetStartFreq
         Me.WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString() & " " & unit.ToString(), 60)
 
     End Sub
 
-    Public Overridable Function GetStartFreq() As Decimal
+    Public Overridable Function GetStartFreq() As Decimal Implements IVectorNetworkAnalyzer.GetStartFreq
         Dim resp As String = String.Empty
         Me.QueryOPC(CMD_START_FREQ & "?", resp, 20)
         Return ConvertStringToDecimal(resp)
     End Function
 
     Public Overridable Sub SetStopFreq(frequency As Decimal, _
-                                       Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz)
+                                       Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetStopFreq
         Me.WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString() & " " & unit.ToString(), 60)
 
 
     End Sub
 
-    Public Overridable Function GetStopFreq() As Decimal
+    Public Overridable Function GetStopFreq() As Decimal Implements IVectorNetworkAnalyzer.GetStopFreq
         Dim resp As String = String.Empty
         Me.QueryOPC(":SENSe:FREQuency:STOP?", resp, 20)
         Return ConvertStringToDecimal(resp)
     End Function
 
-    Public Overridable Sub SetFreqSpan(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz)
+    Public Overridable Sub SetFreqSpan(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetFreqSpan
         Me.WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString() & " " & unit.ToString(), 60)
 
     End Sub
 
-    Public Overridable Function GetFreqSpan() As Decimal
+    Public Overridable Function GetFreqSpan() As Decimal Implements IVectorNetworkAnalyzer.GetFreqSpan
         Dim resp As String = String.Empty
         Me.QueryOPC(":SENSe:FREQuency:SPAN?", resp, 20)
         Return ConvertStringToDecimal(resp)
     End Function
 
 
-    Public Overridable Sub SetCenterFreq(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz)
+    Public Overridable Sub SetCenterFreq(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetCenterFreq
         Me.WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString() & " " & unit.ToString(), 60)
 
     End Sub
 
-    Public Overridable Function GetCenterFreq() As Decimal
+    Public Overridable Function GetCenterFreq() As Decimal Implements IVectorNetworkAnalyzer.GetCenterFreq
         Dim resp As String = String.Empty
         Me.QueryOPC(":SENSe:FREQuency:CENTer?", resp, 20)
         Return ConvertStringToDecimal(resp)
     End Function
 
-    Public Overridable Sub SetIFBW(iFBWInHz As Long)
+    Public Overridable Sub SetIFBW(iFBWInHz As Long) Implements IVectorNetworkAnalyzer.SetIFBW
         Me.WriteOPC(":SENSe:BWID " & iFBWInHz.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetIFBW() As Long
+    Public Overridable Function GetIFBW() As Long Implements IVectorNetworkAnalyzer.GetIFBW
         Dim respBuffer As String = String.Empty
 
         Me.QueryOPC(":SENSe:BWID?", respBuffer, 20)
@@ -820,24 +829,24 @@ Public Class VectorNetworkAnalyzer_Base
     ''' <summary>
     ''' The integer value of the enum is sent, not its name.
     ''' </summary>
-    Public Overridable Sub SetIFBW(iFBW As IFBandwidth)
+    Public Overridable Sub SetIFBW(iFBW As IFBandwidth) Implements IVectorNetworkAnalyzer.SetIFBW
 
         Me.WriteOPC(":SENSe:BWID " & CStr(CInt(iFBW)), 60)
 
     End Sub
 
 
-    Public Overridable Sub SetAverageCount(avgCount As Integer)
+    Public Overridable Sub SetAverageCount(avgCount As Integer) Implements IVectorNetworkAnalyzer.SetAverageCount
         Me.WriteOPC(":SENSe:AVER:COUN " & avgCount.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetAverageCount() As Integer
+    Public Overridable Function GetAverageCount() As Integer Implements IVectorNetworkAnalyzer.GetAverageCount
         Dim resp As String = String.Empty
         Me.QueryOPC(":SENSe:AVER:COUN?", resp, 20)
         Return Convert.ToInt32(resp)
     End Function
 
-    Public Overridable Function GetAverageFillCount() As Integer
+    Public Overridable Function GetAverageFillCount() As Integer Implements IVectorNetworkAnalyzer.GetAverageFillCount
         Dim resp As String = String.Empty
         Try
             ' This always reads channel 1, whatever the active channel is.
@@ -850,7 +859,7 @@ Public Class VectorNetworkAnalyzer_Base
         Return Convert.ToInt32(resp)
     End Function
 
-    Public Overridable Sub ClearAverageFillCount()
+    Public Overridable Sub ClearAverageFillCount() Implements IVectorNetworkAnalyzer.ClearAverageFillCount
         Try
             ' This always clears channel 1, whatever the active channel is.
             Me.WriteOPC(":SENS1:AVER:CLE", 60)
@@ -861,11 +870,11 @@ Public Class VectorNetworkAnalyzer_Base
         End Try
     End Sub
 
-    Public Overridable Sub SetAverageState(state As InstrumentObject.State)
+    Public Overridable Sub SetAverageState(state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetAverageState
         Me.WriteOPC(":SENSe:AVER " & state.ToString().Remove(0, 1), 60)
     End Sub
 
-    Public Overridable Function GetAverageState() As InstrumentObject.State
+    Public Overridable Function GetAverageState() As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetAverageState
         Dim resp As String = String.Empty
 
         Me.QueryOPC(":SENS:AVER?", resp, 20)
@@ -881,21 +890,21 @@ Public Class VectorNetworkAnalyzer_Base
     End Function
 
 
-    Public Overridable Sub SetSweepPoint(numOfDataPoint As Long)
+    Public Overridable Sub SetSweepPoint(numOfDataPoint As Long) Implements IVectorNetworkAnalyzer.SetSweepPoint
         Me.WriteOPC(":SENSe:SWEep:POIN " & numOfDataPoint.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetSweepPoint() As Long
+    Public Overridable Function GetSweepPoint() As Long Implements IVectorNetworkAnalyzer.GetSweepPoint
         Dim resp As String = String.Empty
         Me.QueryOPC(":SENSe:SWEep:POIN?", resp, 20)
         Return ConvertStringToLong(resp)
     End Function
 
-    Public Overridable Sub SetRFCorrectionState(state As InstrumentObject.State)
+    Public Overridable Sub SetRFCorrectionState(state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetRFCorrectionState
         Me.WriteOPC(":SENSe:CORR:STAT " & state.ToString().Remove(0, 1), 60)
     End Sub
 
-    Public Overridable Sub SetHoldFunction(holdMode As HoldMode)
+    Public Overridable Sub SetHoldFunction(holdMode As HoldMode) Implements IVectorNetworkAnalyzer.SetHoldFunction
         Dim cmd As String = ":SENSe:HOLD:FUNC "
 
         Select Case holdMode
@@ -912,7 +921,7 @@ Public Class VectorNetworkAnalyzer_Base
         Me.WriteOPC(cmd, 60)
     End Sub
 
-    Public Overridable Function GetHoldFunction() As HoldMode
+    Public Overridable Function GetHoldFunction() As HoldMode Implements IVectorNetworkAnalyzer.GetHoldFunction
         Dim resp As String = String.Empty
 
         Me.QueryOPC(":SENSe:HOLD:FUNC?", resp, 20)
@@ -931,11 +940,11 @@ Public Class VectorNetworkAnalyzer_Base
     End Function
 
 
-    Public Overridable Sub SetAverageType(avgType As AverageType)
+    Public Overridable Sub SetAverageType(avgType As AverageType) Implements IVectorNetworkAnalyzer.SetAverageType
         Me.WriteOPC(":SENS:AVER:TYP " & avgType.ToString(), 60)
     End Sub
 
-    Public Overridable Function GetCalibrationCorrectionState() As InstrumentObject.State
+    Public Overridable Function GetCalibrationCorrectionState() As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetCalibrationCorrectionState
         Dim resp As String = "0"
 
         Me.QueryOPC(":CORRection:STATe?", resp, 20)
@@ -948,11 +957,11 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Function
 
-    Public Overridable Sub SetCalibrationCorrectionState(state As InstrumentObject.State)
+    Public Overridable Sub SetCalibrationCorrectionState(state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetCalibrationCorrectionState
         Me.WriteOPC(":CORRection:STATe " & state.ToString().Remove(0, 1), 60)
     End Sub
 
-    Public Overridable Sub SetPowerLevel(powerLevel As Double)
+    Public Overridable Sub SetPowerLevel(powerLevel As Double) Implements IVectorNetworkAnalyzer.SetPowerLevel
         Me.WriteOPC(":SOURce:POWer " & powerLevel.ToString(), 60)
     End Sub
 
@@ -960,7 +969,7 @@ Public Class VectorNetworkAnalyzer_Base
     ''' Here source is the port number, and the source is always 1. The write carries no OPC
     ''' wait.
     ''' </summary>
-    Public Overridable Sub SetPowerLevel(source As Integer, powerLevel As Double)
+    Public Overridable Sub SetPowerLevel(source As Integer, powerLevel As Double) Implements IVectorNetworkAnalyzer.SetPowerLevel
 
         ':SOURce1:POWer:Port1 2.5
         Me.Write(":SOUR1:POW:Port" & source.ToString() & " " & powerLevel.ToString())
@@ -968,13 +977,13 @@ Public Class VectorNetworkAnalyzer_Base
     End Sub
 
 
-    Public Overridable Function GetPowerLevel() As Double
+    Public Overridable Function GetPowerLevel() As Double Implements IVectorNetworkAnalyzer.GetPowerLevel
         Dim resp As String = String.Empty
         Me.QueryOPC(":SOURce:POWer?", resp, 20)
         Return Convert.ToDouble(resp)
     End Function
 
-    Public Overridable Function GetPowerLevel(vnaPort As Integer) As Double
+    Public Overridable Function GetPowerLevel(vnaPort As Integer) As Double Implements IVectorNetworkAnalyzer.GetPowerLevel
         Dim resp As String = String.Empty
 
         ' This is a plain query with no OPC wait, unlike the no-argument GetPowerLevel.
@@ -982,13 +991,13 @@ Public Class VectorNetworkAnalyzer_Base
         Return Convert.ToDouble(resp)
     End Function
 
-    Public Overridable Sub SetPowerCouplingMode(state As InstrumentObject.State)
+    Public Overridable Sub SetPowerCouplingMode(state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetPowerCouplingMode
 
         Me.Write(":SOUR1:POW:PORT:COUP " & state.ToString().Remove(0, 1))
 
     End Sub
 
-    Public Overridable Function GetPowerCouplingMode() As InstrumentObject.State
+    Public Overridable Function GetPowerCouplingMode() As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetPowerCouplingMode
         Dim resp As String = String.Empty
         Dim result As Integer = 0
 
@@ -1005,7 +1014,7 @@ Public Class VectorNetworkAnalyzer_Base
     End Function
 
 
-    Public Overridable Sub TriggerSweep()
+    Public Overridable Sub TriggerSweep() Implements IVectorNetworkAnalyzer.TriggerSweep
         Me.WriteOPC(":TRIGger", 60)
     End Sub
 
@@ -1013,18 +1022,18 @@ Public Class VectorNetworkAnalyzer_Base
     ''' The base version triggers and returns without waiting. The waiting behaviour exists only
     ''' where a derived class overrides it.
     ''' </summary>
-    Public Overridable Sub TriggerSweepAndWait()
+    Public Overridable Sub TriggerSweepAndWait() Implements IVectorNetworkAnalyzer.TriggerSweepAndWait
         ' Override in the derived class
         Me.TriggerSweep()
     End Sub
 
-    Public Overridable Sub SetReceiverParamState(userDefinedReceiver As TraceUserDefined, state As InstrumentObject.State)
+    Public Overridable Sub SetReceiverParamState(userDefinedReceiver As TraceUserDefined, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetReceiverParamState
 
         Me.SendWriteCommand("RCVCALON " & CInt(userDefinedReceiver) & ", " & state.ToString().Remove(0, 1))
 
     End Sub
 
-    Public Overridable Function GetReceiverParamState(userDefinedReceiver As TraceUserDefined) As InstrumentObject.State
+    Public Overridable Function GetReceiverParamState(userDefinedReceiver As TraceUserDefined) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetReceiverParamState
         Dim resp As String = String.Empty
         Dim result As Integer = 0
 
@@ -1039,14 +1048,14 @@ Public Class VectorNetworkAnalyzer_Base
         Return State.Off
     End Function
 
-    Public Overridable Sub PerformReceiverCal(userDefinedReceiver As TraceUserDefined, drivePort As Integer)
+    Public Overridable Sub PerformReceiverCal(userDefinedReceiver As TraceUserDefined, drivePort As Integer) Implements IVectorNetworkAnalyzer.PerformReceiverCal
 
         ' Example: B1 with drive port 2 sends "RCVCAL 2, PORT2".
         Me.SendWriteCommand("RCVCAL " & CInt(userDefinedReceiver) & ", " & "PORT" + drivePort.ToString())
 
     End Sub
 
-    Public Overridable Sub SetFlatPowerState(port As Integer, state As InstrumentObject.State)
+    Public Overridable Sub SetFlatPowerState(port As Integer, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetFlatPowerState
 
         If state = InstrumentObject.State.On Then
             SendWriteCommand(":SOUR1:POW:PORT" & CInt(port) & ":CORR ON")
@@ -1056,7 +1065,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Overridable Function GetFlatPowerState(port As Integer) As InstrumentObject.State
+    Public Overridable Function GetFlatPowerState(port As Integer) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetFlatPowerState
         Dim result As String = ""
 
         SendQueryCommand(":SOUR1:POW:PORT" & CInt(port) & ":CORR?", result)
@@ -1066,13 +1075,13 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Function
 
-    Public Overridable Sub SetFlatPowerTarget(port As Integer, calPowerTargetValue As Double)
+    Public Overridable Sub SetFlatPowerTarget(port As Integer, calPowerTargetValue As Double) Implements IVectorNetworkAnalyzer.SetFlatPowerTarget
 
         SendWriteCommand(":SOUR1:POW:PORT" & CInt(port) & ":CORR:TARG " & calPowerTargetValue)
 
     End Sub
 
-    Public Overridable Function GetFlatPowerTarget(port As Integer) As Double
+    Public Overridable Function GetFlatPowerTarget(port As Integer) As Double Implements IVectorNetworkAnalyzer.GetFlatPowerTarget
         Dim result As String = ""
         Dim flatPowerTarget As Double = 0.0
 
@@ -1084,12 +1093,12 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Function
 
-    Public Overridable Sub LoadFlatCoeff(FlatPowerCalFile As String)
+    Public Overridable Sub LoadFlatCoeff(FlatPowerCalFile As String) Implements IVectorNetworkAnalyzer.LoadFlatCoeff
         'SCPI: :MMEM:LOAD:FLAT 'FilePath'
         SendWriteCommand(":MMEM:LOAD:FLAT '" + FlatPowerCalFile + "'")
     End Sub
 
-    Public Overridable Sub StoreFlatPowerCal(flatPowerCalFile As String, portNumber As Integer)
+    Public Overridable Sub StoreFlatPowerCal(flatPowerCalFile As String, portNumber As Integer) Implements IVectorNetworkAnalyzer.StoreFlatPowerCal
         If Microsoft.VisualBasic.Left(flatPowerCalFile, 3) = "C:\" Then
             Write(":MMEM:STOR:FLAT" + portNumber.ToString + " '" + flatPowerCalFile + "'")
         Else
@@ -1098,12 +1107,12 @@ Public Class VectorNetworkAnalyzer_Base
     End Sub
 
 
-    Public Overridable Sub LoadMFCGLinCoeff(ByVal powerCoeffCalFile As String)
+    Public Overridable Sub LoadMFCGLinCoeff(ByVal powerCoeffCalFile As String) Implements IVectorNetworkAnalyzer.LoadMFCGLinCoeff
         SendWriteCommand(":MMEM:LOAD:LIN '" + powerCoeffCalFile + "'")
     End Sub
 
 
-    Public Overridable Function GetMFCGPowerCorrState(ByVal portNumber As Integer) As State
+    Public Overridable Function GetMFCGPowerCorrState(ByVal portNumber As Integer) As State Implements IVectorNetworkAnalyzer.GetMFCGPowerCorrState
         Dim result As String = ""
 
         SendQueryCommand(":SOUR1:POW:PORT" + portNumber.ToString() + ":LIN:CORR:STAT?", result)
@@ -1113,12 +1122,12 @@ Public Class VectorNetworkAnalyzer_Base
     End Function
 
 
-    Public Overridable Sub ClearAllMultiSource(channel As Integer)
+    Public Overridable Sub ClearAllMultiSource(channel As Integer) Implements IVectorNetworkAnalyzer.ClearAllMultiSource
         SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:CLE")
 
     End Sub
 
-    Public Overridable Sub SetMultiSourceState(channel As Integer, state As InstrumentObject.State)
+    Public Overridable Sub SetMultiSourceState(channel As Integer, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetMultiSourceState
 
         If state = InstrumentObject.State.On Then
             SendWriteCommand(":SENS" & CInt(channel) & ":OFFS ON")
@@ -1128,7 +1137,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Overridable Function GetMultiSourceState(channel As Integer) As InstrumentObject.State
+    Public Overridable Function GetMultiSourceState(channel As Integer) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetMultiSourceState
         Dim result As String = String.Empty
 
         SendQueryCommand(":SENS" & CInt(channel) & ":OFFS?", result)
@@ -1141,13 +1150,13 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Function
 
-    Public Overridable Sub SetMultiSourceLastDefinedReceiverMultiplier(channel As Integer, rcvrMultiplier As Integer)
+    Public Overridable Sub SetMultiSourceLastDefinedReceiverMultiplier(channel As Integer, rcvrMultiplier As Integer) Implements IVectorNetworkAnalyzer.SetMultiSourceLastDefinedReceiverMultiplier
 
         SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:RECE:MULT " & CInt(rcvrMultiplier))
 
     End Sub
 
-    Public Overridable Function GetMultiSourceLastDefinedReceiverMultiplier(channel As Integer) As Integer
+    Public Overridable Function GetMultiSourceLastDefinedReceiverMultiplier(channel As Integer) As Integer Implements IVectorNetworkAnalyzer.GetMultiSourceLastDefinedReceiverMultiplier
         Dim result As String = String.Empty
         Dim rcvrNum As Integer = 0
 
@@ -1157,13 +1166,13 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Function
 
-    Public Overridable Sub SetMultiSourceLastDefinedReceiverSourceMultiplier(channel As Integer, rcvrSrcRcvrMultiplier As Integer)
+    Public Overridable Sub SetMultiSourceLastDefinedReceiverSourceMultiplier(channel As Integer, rcvrSrcRcvrMultiplier As Integer) Implements IVectorNetworkAnalyzer.SetMultiSourceLastDefinedReceiverSourceMultiplier
 
         SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:RCVS:MULT " & CInt(rcvrSrcRcvrMultiplier))
 
     End Sub
 
-    Public Overridable Function GetMultiSourceLastDefinedReceiverSourceMultiplier(channel As Integer) As Integer
+    Public Overridable Function GetMultiSourceLastDefinedReceiverSourceMultiplier(channel As Integer) As Integer Implements IVectorNetworkAnalyzer.GetMultiSourceLastDefinedReceiverSourceMultiplier
         Dim result As String = String.Empty
         Dim rcvrNum As Integer = 0
 
@@ -1173,7 +1182,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Function
 
-    Public Overridable Sub SetMultiSourceLastDefinedStartFrequency(channel As Integer, frequency As Decimal)
+    Public Overridable Sub SetMultiSourceLastDefinedStartFrequency(channel As Integer, frequency As Decimal) Implements IVectorNetworkAnalyzer.SetMultiSourceLastDefinedStartFrequency
 
         SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:STAR " & CDec(frequency) & " Hz")
         ' The write carries no OPC wait here, so a fixed 1.5 s pause lets the instrument take
@@ -1182,7 +1191,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Overridable Function GetMultiSourceLastDefinedStartFrequency(channel As Integer) As Decimal
+    Public Overridable Function GetMultiSourceLastDefinedStartFrequency(channel As Integer) As Decimal Implements IVectorNetworkAnalyzer.GetMultiSourceLastDefinedStartFrequency
 
         Dim result As String = String.Empty
         Dim startFreq As Decimal = 0.0
@@ -1197,13 +1206,13 @@ Public Class VectorNetworkAnalyzer_Base
     End Function
 
 
-    Public Sub SetMultiSourceLastDefinedStopFrequency(channel As Integer, frequency As Decimal)
+    Public Sub SetMultiSourceLastDefinedStopFrequency(channel As Integer, frequency As Decimal) Implements IVectorNetworkAnalyzer.SetMultiSourceLastDefinedStopFrequency
         SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:STOP " & CDec(frequency) & " Hz")
         Thread.Sleep(LONG_EMPIRICAL_DELAY)
 
     End Sub
 
-    Public Overridable Function GetMultiSourceLastDefinedStopFrequency(channel As Integer) As Decimal
+    Public Overridable Function GetMultiSourceLastDefinedStopFrequency(channel As Integer) As Decimal Implements IVectorNetworkAnalyzer.GetMultiSourceLastDefinedStopFrequency
         Dim result As String = String.Empty
         Dim stopFreq As Decimal = 0.0
 
@@ -1214,12 +1223,12 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Function
 
-    Public Overridable Sub SetMultiSourceDone(channel As Integer)
+    Public Overridable Sub SetMultiSourceDone(channel As Integer) Implements IVectorNetworkAnalyzer.SetMultiSourceDone
         SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:DON")
         Thread.Sleep(LONG_EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Sub SetInternalMultiSourceState(channel As Integer, source As Integer, state As MSourceInternalSourceState)
+    Public Overridable Sub SetInternalMultiSourceState(channel As Integer, source As Integer, state As MSourceInternalSourceState) Implements IVectorNetworkAnalyzer.SetInternalMultiSourceState
         Dim command As String = String.Empty
         ' Any state other than ACT or INAC, including AUTO itself, sends AUTO.
         If state = MSourceInternalSourceState.ACT Then
@@ -1234,7 +1243,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Overridable Function GetInternalMultiSourceState(channel As Integer, source As Integer) As MSourceInternalSourceState
+    Public Overridable Function GetInternalMultiSourceState(channel As Integer, source As Integer) As MSourceInternalSourceState Implements IVectorNetworkAnalyzer.GetInternalMultiSourceState
         Dim result As String = String.Empty
 
         SendQueryCommand(":SENS" & channel.ToString() & ":OFFS:INT" & source.ToString() & ":STAT?", result)
@@ -1249,7 +1258,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Function
 
-    Public Overridable Sub SetMultiSourceReceiverCWState(channel As Integer, state As InstrumentObject.State)
+    Public Overridable Sub SetMultiSourceReceiverCWState(channel As Integer, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetMultiSourceReceiverCWState
         If state = InstrumentObject.State.On Then
             SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:RECE:CW ON")
         Else
@@ -1260,7 +1269,7 @@ Public Class VectorNetworkAnalyzer_Base
         Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Function GetMultiSourceReceiverCWState(channel As Integer) As InstrumentObject.State
+    Public Overridable Function GetMultiSourceReceiverCWState(channel As Integer) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetMultiSourceReceiverCWState
         Dim result As String = String.Empty
 
         SendQueryCommand(":SENS" & CInt(channel) & ":OFFS:RECE:CW?", result)
@@ -1273,7 +1282,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Function
 
-    Public Overridable Sub SetMultiSourceReceiverSourceCWState(channel As Integer, state As InstrumentObject.State)
+    Public Overridable Sub SetMultiSourceReceiverSourceCWState(channel As Integer, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetMultiSourceReceiverSourceCWState
         If state = InstrumentObject.State.On Then
             SendWriteCommand(":SENS" & CInt(channel) & ":OFFS:RCVS:CW ON")
         Else
@@ -1282,7 +1291,7 @@ Public Class VectorNetworkAnalyzer_Base
         Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Function GetMultiSourceReceiverSourceCWState(channel As Integer) As InstrumentObject.State
+    Public Overridable Function GetMultiSourceReceiverSourceCWState(channel As Integer) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetMultiSourceReceiverSourceCWState
         Dim result As String = String.Empty
 
         SendQueryCommand(":SENS" & CInt(channel) & ":OFFS:RCVS:CW?", result)
@@ -1293,7 +1302,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Function
 
-    Public Overridable Sub SetExternalSourceState(channel As Integer, source As Integer, state As InstrumentObject.State)
+    Public Overridable Sub SetExternalSourceState(channel As Integer, source As Integer, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetExternalSourceState
 
         Dim commandStr As String = String.Empty
 
@@ -1309,7 +1318,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Overridable Function GetExternalSourceState(channel As Integer, source As Integer) As InstrumentObject.State
+    Public Overridable Function GetExternalSourceState(channel As Integer, source As Integer) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetExternalSourceState
         Dim resp As String = "0"
 
         QueryOPC(":SENS" & channel.ToString() & ":SOUR" & source.ToString() & ":EXT:STAT?", resp, 20)
@@ -1322,7 +1331,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Function
 
-    Public Overridable Sub SetExternalSourcePower(source As Integer, powerLevel As Double)
+    Public Overridable Sub SetExternalSourcePower(source As Integer, powerLevel As Double) Implements IVectorNetworkAnalyzer.SetExternalSourcePower
 
         Dim commandStr As String = String.Empty
 
@@ -1333,7 +1342,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Overridable Function GetExternalSourcePower(source As Integer) As Double
+    Public Overridable Function GetExternalSourcePower(source As Integer) As Double Implements IVectorNetworkAnalyzer.GetExternalSourcePower
         Dim resp As String = "0"
         Dim result As Double = 0
 
@@ -1344,18 +1353,18 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Function
 
-    Public Overridable Sub ClearErrorQueue()
+    Public Overridable Sub ClearErrorQueue() Implements IVectorNetworkAnalyzer.ClearErrorQueue
         Dim resp As String = String.Empty
         SendWriteCommand(":SYST:ERR:CLE")
     End Sub
 
-    Public Overridable Function GetErrorQueue() As String
+    Public Overridable Function GetErrorQueue() As String Implements IVectorNetworkAnalyzer.GetErrorQueue
         Dim resp As String = String.Empty
         Query(":SYST:ERR:QUE?", resp)
         Return resp
     End Function
 
-    Public Overridable Sub SetAutoIfCalState(state As InstrumentObject.State)
+    Public Overridable Sub SetAutoIfCalState(state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetAutoIfCalState
 
         If state = State.On Then
             SendWriteCommand(":SYST:IFC:AUT ON")
@@ -1366,7 +1375,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Overridable Function GetSystemError() As String
+    Public Overridable Function GetSystemError() As String Implements IVectorNetworkAnalyzer.GetSystemError
         Dim result As String = String.Empty
 
         Query(":SYSTem:ERRor:NEXt?", result)
@@ -1378,11 +1387,11 @@ Public Class VectorNetworkAnalyzer_Base
     ''' The enum member name itself is the command, so FDH1 is sent as "FDH1". Renaming a member
     ''' changes the command sent.
     ''' </summary>
-    Public Sub SetDataBlockHeaderType(headerType As DataBlockHeaderType)
+    Public Sub SetDataBlockHeaderType(headerType As DataBlockHeaderType) Implements IVectorNetworkAnalyzer.SetDataBlockHeaderType
         SendWriteCommand(headerType.ToString())
     End Sub
 
-    Public Function GetDataBlockHeaderType() As DataBlockHeaderType
+    Public Function GetDataBlockHeaderType() As DataBlockHeaderType Implements IVectorNetworkAnalyzer.GetDataBlockHeaderType
         Dim resp As String = String.Empty
         SendQueryCommand("FDHX?", resp)
         ' The reply must equal a member name or number exactly. Any other text throws
@@ -1390,7 +1399,7 @@ Public Class VectorNetworkAnalyzer_Base
         Return [Enum].Parse(GetType(DataBlockHeaderType), resp)
     End Function
 
-    Public Sub SetDataBlockFormat(blockFormat As DataBlockFormat)
+    Public Sub SetDataBlockFormat(blockFormat As DataBlockFormat) Implements IVectorNetworkAnalyzer.SetDataBlockFormat
         If blockFormat = DataBlockFormat.ASC Then
             SendWriteCommand(":FORMat:DATA ASC")
         ElseIf blockFormat = DataBlockFormat.BIN_64Bit Then
@@ -1400,7 +1409,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Sub
 
-    Public Function GetDataBlockFormat() As DataBlockFormat
+    Public Function GetDataBlockFormat() As DataBlockFormat Implements IVectorNetworkAnalyzer.GetDataBlockFormat
         Dim resp As String = String.Empty
         SendQueryCommand(":FORMat:DATA", resp)
         ' These comparisons are exact and case-sensitive on the untrimmed reply. Any other
@@ -1416,7 +1425,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Function
 
-    Public Sub SetDataBlockAsciiEnhancementState(state As InstrumentObject.State)
+    Public Sub SetDataBlockAsciiEnhancementState(state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetDataBlockAsciiEnhancementState
         If state = State.On Then
             SendWriteCommand("FMT1")
         Else
@@ -1424,7 +1433,7 @@ Public Class VectorNetworkAnalyzer_Base
         End If
     End Sub
 
-    Public Function GetDataBlockAsciiEnhancementState() As InstrumentObject.State
+    Public Function GetDataBlockAsciiEnhancementState() As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetDataBlockAsciiEnhancementState
         Dim resp As String = String.Empty
         SendQueryCommand("FMTX?", resp)
         Select Case resp.Trim().ToUpper()
@@ -1439,7 +1448,7 @@ Public Class VectorNetworkAnalyzer_Base
 
 #End Region
 
-    Public Sub GetFrequencyPointsValuesOnActiveTrace(channel As Integer, ByRef frequencyListResult As Double())
+    Public Sub GetFrequencyPointsValuesOnActiveTrace(channel As Integer, ByRef frequencyListResult As Double()) Implements IVectorNetworkAnalyzer.GetFrequencyPointsValuesOnActiveTrace
         ' The sweep point count is read before the query and is used as the exact number of
         ' comma-separated fields expected.
         Dim totalFreqPoints As Integer = Convert.ToInt32(GetSweepPoint())
@@ -1487,7 +1496,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     End Sub
 
-    Public Sub GetTraceDataOnActiveTrace(channel As Integer, ByRef traceResult As Double())
+    Public Sub GetTraceDataOnActiveTrace(channel As Integer, ByRef traceResult As Double()) Implements IVectorNetworkAnalyzer.GetTraceDataOnActiveTrace
         Dim totalDataPoints As Integer = Convert.ToInt32(GetSweepPoint())
         SetDataBlockFormat(DataBlockFormat.ASC)
         SetDataBlockAsciiEnhancementState(State.Off)
@@ -1525,7 +1534,7 @@ Public Class VectorNetworkAnalyzer_Base
         End Try
     End Sub
 
-    Public Overridable Sub SetSweepType(channel As Integer, sweepType As SweepType)
+    Public Overridable Sub SetSweepType(channel As Integer, sweepType As SweepType) Implements IVectorNetworkAnalyzer.SetSweepType
         Dim modeStr As String = String.Empty
 
         Select Case sweepType
@@ -1546,7 +1555,7 @@ Public Class VectorNetworkAnalyzer_Base
         Thread.Sleep(SHORT_EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Function GetSweepType(channel As Integer) As SweepType
+    Public Overridable Function GetSweepType(channel As Integer) As SweepType Implements IVectorNetworkAnalyzer.GetSweepType
 
         Dim result As String = String.Empty
         Dim retVal As SweepType = SweepType.LINear
@@ -1572,12 +1581,12 @@ Public Class VectorNetworkAnalyzer_Base
         Return retVal
     End Function
 
-    Public Overridable Sub SetCwSweepModeState(channel As Integer, state As InstrumentObject.State)
+    Public Overridable Sub SetCwSweepModeState(channel As Integer, state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetCwSweepModeState
         SendWriteOPCCommand(":SENSe" & channel.ToString() + ":SWEep:CW " + state.ToString().Remove(0, 1))
         Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Function GetCwSweepModeState(channel As Integer) As InstrumentObject.State
+    Public Overridable Function GetCwSweepModeState(channel As Integer) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetCwSweepModeState
 
         Dim result As String = String.Empty
         SendQueryCommand(":SENSe" & channel.ToString() + ":SWEep:CW?", result)
@@ -1592,14 +1601,14 @@ Public Class VectorNetworkAnalyzer_Base
         End Select
     End Function
 
-    Public Overridable Sub SetCwFreq(channel As Integer, frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz)
+    Public Overridable Sub SetCwFreq(channel As Integer, frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetCwFreq
         Dim partialCmd As String = ":SENSe" & channel.ToString() & ":FREQuency:CW"
 
         SendWriteOPCCommand(partialCmd & " " & frequency.ToString() & " " & unit.ToString())
         Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Function GetCwFreq(channel As Integer) As Decimal
+    Public Overridable Function GetCwFreq(channel As Integer) As Decimal Implements IVectorNetworkAnalyzer.GetCwFreq
         Dim result As String = String.Empty
         SendQueryCommand(":SENSe" & channel.ToString() + ":FREQuency:CW?", result)
 
@@ -1610,12 +1619,12 @@ Public Class VectorNetworkAnalyzer_Base
 
 
 #Region "Discrete Frequency List Mode"
-    Public Overridable Sub SetCwSweepPoint(channel As Integer, cwPoints As Long)
+    Public Overridable Sub SetCwSweepPoint(channel As Integer, cwPoints As Long) Implements IVectorNetworkAnalyzer.SetCwSweepPoint
         SendWriteOPCCommand(":SENSe" + channel.ToString() + ":SWEep:CW:POINt " + cwPoints.ToString())
         Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
-    Public Overridable Function GetCwSweepPoint(channel As Integer) As Long
+    Public Overridable Function GetCwSweepPoint(channel As Integer) As Long Implements IVectorNetworkAnalyzer.GetCwSweepPoint
         Dim result As String = String.Empty
         SendQueryCommand(":SENSe" & channel.ToString() + ":SWEep:CW:POINt?", result)
 
@@ -1631,7 +1640,7 @@ Public Class VectorNetworkAnalyzer_Base
     ''' range throws part way through, after "FRC" and the earlier "DFQ" commands have already
     ''' gone out. An empty list still sends "FRC" and "DFD".
     ''' </summary>
-    Public Overridable Sub SetDiscreteFrequencyListMHz(freqListInMHz As List(Of Decimal), expetedSweepPointsCount As Integer)
+    Public Overridable Sub SetDiscreteFrequencyListMHz(freqListInMHz As List(Of Decimal), expetedSweepPointsCount As Integer) Implements IVectorNetworkAnalyzer.SetDiscreteFrequencyListMHz
 
         Dim masterLowerFreq As Decimal = 0
         Dim masterHigherFreq As Decimal = 0
@@ -1698,7 +1707,7 @@ Public Class VectorNetworkAnalyzer_Base
 
 #End Region
 
-    Public Sub SetCorrectionCalibrationType(channel As Integer, calType As CalibrationType)
+    Public Sub SetCorrectionCalibrationType(channel As Integer, calType As CalibrationType) Implements IVectorNetworkAnalyzer.SetCorrectionCalibrationType
         SendWriteOPCCommand(":SENSe" & channel.ToString() + ":CORRection:COLLect:" + calType.ToString())
         Thread.Sleep(SHORT_EMPIRICAL_DELAY)
     End Sub
@@ -1707,11 +1716,11 @@ Public Class VectorNetworkAnalyzer_Base
     ''' The base class throws NotSupportedException; derived classes that support it override
     ''' this. SetCorrectionCalibrationType sends the command directly.
     ''' </summary>
-    Public Overridable Sub SetCalibrationType(channel As Integer, calType As CalibrationType)
+    Public Overridable Sub SetCalibrationType(channel As Integer, calType As CalibrationType) Implements IVectorNetworkAnalyzer.SetCalibrationType
         Throw New NotSupportedException
     End Sub
 
-    Public Overridable Sub SetCorrectionCalibrationMethod(channel As Integer, method As CalibrationMethod)
+    Public Overridable Sub SetCorrectionCalibrationMethod(channel As Integer, method As CalibrationMethod) Implements IVectorNetworkAnalyzer.SetCorrectionCalibrationMethod
         SendWriteOPCCommand(":SENSe" & channel.ToString() + ":CORRection:COLLect:METHod " + method.ToString())
         Thread.Sleep(SHORT_EMPIRICAL_DELAY)
     End Sub
@@ -1720,38 +1729,38 @@ Public Class VectorNetworkAnalyzer_Base
     ''' The base class throws NotSupportedException; SetCorrectionCalibrationMethod is the form
     ''' that sends the command.
     ''' </summary>
-    Public Overridable Sub SetCalibrationMethod(channel As Integer, method As CalibrationMethod)
+    Public Overridable Sub SetCalibrationMethod(channel As Integer, method As CalibrationMethod) Implements IVectorNetworkAnalyzer.SetCalibrationMethod
         Throw New NotSupportedException
     End Sub
 
-    Public Overridable Sub SetCorrectionCalibrationLineType(channel As Integer, line As CalibrationLineType)
+    Public Overridable Sub SetCorrectionCalibrationLineType(channel As Integer, line As CalibrationLineType) Implements IVectorNetworkAnalyzer.SetCorrectionCalibrationLineType
         SendWriteOPCCommand(":SENSe" & channel.ToString() + ":CORRection:COLLect:LINE " + line.ToString())
     End Sub
 
-    Public Overridable Sub SetCorrectionCalibrationLoadType(channel As Integer, load As CalibrationLoadType)
+    Public Overridable Sub SetCorrectionCalibrationLoadType(channel As Integer, load As CalibrationLoadType) Implements IVectorNetworkAnalyzer.SetCorrectionCalibrationLoadType
         Me.WriteOPC(":SENSe" & channel.ToString() + ":CORRection:COLLect:LOAD " + load.ToString(), 60)
     End Sub
 
-    Public Overridable Sub SetCorrectionPortConnectorType(channel As Integer, port As Integer, connectorType As CalibrationConnectorType)
+    Public Overridable Sub SetCorrectionPortConnectorType(channel As Integer, port As Integer, connectorType As CalibrationConnectorType) Implements IVectorNetworkAnalyzer.SetCorrectionPortConnectorType
         SendWriteOPCCommand(":SENSe" & channel.ToString() & ":CORRection:COLLect:PORT" & port.ToString() & ":CONNector " & connectorType.ToString())
     End Sub
 
-    Public Overridable Sub PerformMeasureOPENCalibrationStandard(channel As Integer, port As Integer)
+    Public Overridable Sub PerformMeasureOPENCalibrationStandard(channel As Integer, port As Integer) Implements IVectorNetworkAnalyzer.PerformMeasureOPENCalibrationStandard
         Me.WriteOPC(":SENSe" & channel.ToString() & ":CORRection:COLLect:PORT" & port.ToString() & ":OPEN", 60)
     End Sub
-    Public Overridable Sub PerformMeasureSHORTCalibrationStandard(channel As Integer, port As Integer)
+    Public Overridable Sub PerformMeasureSHORTCalibrationStandard(channel As Integer, port As Integer) Implements IVectorNetworkAnalyzer.PerformMeasureSHORTCalibrationStandard
         Me.WriteOPC(":SENSe" & channel.ToString() & ":CORRection:COLLect:PORT" & port.ToString() & ":SHORT", 60)
     End Sub
 
-    Public Overridable Sub PerformMeasureSHORTCalibrationStandard(channel As Integer, port As Integer, shortNumber As Integer)
+    Public Overridable Sub PerformMeasureSHORTCalibrationStandard(channel As Integer, port As Integer, shortNumber As Integer) Implements IVectorNetworkAnalyzer.PerformMeasureSHORTCalibrationStandard
         Me.WriteOPC(":SENSe" & channel.ToString() & ":CORRection:COLLect:PORT" & port.ToString() & ":SHORT" & shortNumber.ToString(), 60)
     End Sub
 
-    Public Overridable Sub PerformMeasureLOADCalibrationStandard(channel As Integer, port As Integer)
+    Public Overridable Sub PerformMeasureLOADCalibrationStandard(channel As Integer, port As Integer) Implements IVectorNetworkAnalyzer.PerformMeasureLOADCalibrationStandard
         Me.WriteOPC(":SENSe" & channel.ToString() + ":CORRection:COLLect:PORT" & port.ToString & ":LOAD", 60)
     End Sub
 
-    Public Overridable Sub CalculateAndSaveCalibrationCoefficients(channel As Integer)
+    Public Overridable Sub CalculateAndSaveCalibrationCoefficients(channel As Integer) Implements IVectorNetworkAnalyzer.CalculateAndSaveCalibrationCoefficients
         SendWriteOPCCommand(":SENSe" & channel.ToString() + ":CORRection:COLLect:SAVE")
     End Sub
 
