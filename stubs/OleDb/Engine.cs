@@ -4,6 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
+using System.Linq;
 using System.Text;
 
 namespace OleDbStandIn
@@ -128,6 +129,7 @@ namespace OleDbStandIn
                         total += Native.sqlite3_changes(db);
                     }
                     Shape(rs, raw, keyInfo);
+                    QualifyDuplicates(rs);
                     last = rs;
                 }
                 finally
@@ -230,6 +232,18 @@ namespace OleDbStandIn
                     raw[r][c] = AccessTypes.Convert(raw[r][c], col.DataType);
             }
             rs.Rows = raw;
+        }
+
+        /// <summary>Jet names a column that appears twice in a result (e.g. SELECT * over a join) as Table.Column.</summary>
+        static void QualifyDuplicates(ResultSet rs)
+        {
+            var groups = rs.Columns.GroupBy(c => c.Name, StringComparer.OrdinalIgnoreCase).Where(g => g.Count() > 1);
+            foreach (var g in groups.ToList())
+            {
+                var cols = g.ToList();
+                if (cols.Select(c => c.Table).Distinct(StringComparer.OrdinalIgnoreCase).Count() < cols.Count || cols.Any(c => c.Table == null)) continue;
+                foreach (var c in cols) c.Name = c.Table + "." + c.Name;
+            }
         }
 
         /// <summary>Column names, declared types and key flags of a table (PRAGMA table_info).</summary>
