@@ -57,6 +57,9 @@ Public Class InstrumentObjectTests
                         Dim response As String = Nothing
                         inst.SendQueryCommand("FREQ?", response)
                         Assert.Equal("12345", response)
+                        ' On GPIB this waits for the service request of the reply.
+                        inst.SendQueryMAVCommand("FREQ?", response)
+                        Assert.Equal("12345", response)
                     Finally
                         inst.CloseSession()
                     End Try
