@@ -1,0 +1,34 @@
+Imports Rendalor.Instrument
+Imports Rendalor.Instrument.VectorNetworkAnalyzer
+
+Public Class VectorNetworkAnalyzerTests
+    ' A benchtop model through the factory, opened in simulation; the base form without a channel
+    ' (SetSweepPoint) binds on an MS46000x, and a simulated query answers.
+    <Fact>
+    Public Sub FactoryCreatesMS46000xByModelAndItRunsSimulated()
+        Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
+        Dim vna = Assert.IsType(Of Rendalor_MS46000x)(factory.CreateIInstrument("MS46122B", InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::5001"))
+        vna.OpenSession(, True)
+        vna.SetSweepPoint(201)
+        Assert.Equal("0.00", vna.GetSoftwareVersion())
+        vna.CloseSession()
+    End Sub
+
+    ' Patterns are tried in order: a part number that matches the MS46000x group is not taken by
+    ' the later "2000-*" (MS46131A) group; an unknown model gives Nothing.
+    <Fact>
+    Public Sub FactoryMatchesModelsInOrder()
+        Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
+        Assert.IsType(Of Rendalor_MS46000x)(factory.CreateIInstrument("2000-82134", InstrumentObject.HWInterfaceType.Usb, "1"))
+        Assert.IsType(Of Rendalor_MS46131A)(factory.CreateIInstrument("2000-1", InstrumentObject.HWInterfaceType.Usb, "1"))
+        Assert.Null(factory.CreateIInstrument("XYZ", InstrumentObject.HWInterfaceType.Usb, "1"))
+    End Sub
+
+    ' The MS4640x driver is the native VNA driver (020): creating it opens a native session,
+    ' which cannot load here.
+    <Fact>
+    Public Sub FactoryMS4640xOpensTheNativeDriver()
+        Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
+        Assert.Throws(Of DllNotFoundException)(Function() factory.CreateIInstrument("MS4642B", InstrumentObject.HWInterfaceType.Tcpip, "127.0.0.1"))
+    End Sub
+End Class
