@@ -1,8 +1,9 @@
 // Stand-in for NI-VISA (NationalInstruments.VisaNS): no VISA library and no instrument bus exist here.
 // A message-based session to a resource named in the stand-in's setting (see ResourceManager.cs) talks
-// plain text over TCP to the host:port given for it. The stand-in's bus carries no END line: a message
-// ends at the termination character (unless SuppresEndEn is 1 and the termination character is off),
-// at the requested count, or the read times out. The status byte reports MessageAvailable while reply
+// plain text over TCP to the host:port given for it. The stand-in's bus carries no END line, so the
+// termination character byte marks a message's end: a read ends there with Success (with SuppresEndEn 1
+// only if TerminationCharacterEnabled, then with SuccessTerminationCharacterRead), at the requested count
+// with SuccessMaxCountRead, or times out. The status byte reports MessageAvailable while reply
 // bytes wait, and with the ServiceRequest event enabled that raises the event, as *SRE 16 would on GPIB.
 using System;
 using System.Collections.Generic;
@@ -79,7 +80,8 @@ namespace NationalInstruments.VisaNS
 
         public byte[] ReadByteArray(int countToRead)
         {
-            bool endsAtTermChar = TerminationCharacterEnabled || GetAttributeInt32(AttributeType.SuppresEndEn) == 0;
+            bool endHonoured = GetAttributeInt32(AttributeType.SuppresEndEn) == 0;
+            bool endsAtTermChar = TerminationCharacterEnabled || endHonoured;
             var watch = Stopwatch.StartNew();
             while (true)
             {
@@ -87,7 +89,7 @@ namespace NationalInstruments.VisaNS
                 {
                     int end = endsAtTermChar ? _pending.IndexOf(TerminationCharacter) : -1;
                     if (end >= 0 && end < countToRead)
-                        return Take(end + 1, TerminationCharacterEnabled ? VisaStatusCode.SuccessTerminationCharacterRead : VisaStatusCode.Success);
+                        return Take(end + 1, endHonoured ? VisaStatusCode.Success : VisaStatusCode.SuccessTerminationCharacterRead);
                     if (_pending.Count >= countToRead)
                         return Take(countToRead, VisaStatusCode.SuccessMaxCountRead);
                 }
