@@ -3228,7 +3228,7 @@ Public Class Rendalor_MS4640x
     Public Sub SetCwFreq(ByVal channel As Integer, ByVal cwFrequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetCwFreq
         Dim commandString As String = ":SENSe" & channel & ":FREQuency:CW"
         ' The FrequencyUnit member name follows the number. Example: channel 1, 1000000 and the
-        ' default unit give ':SENSe1:FREQuency:CW 1000000 Hertz'.
+        ' default unit give ':SENSe1:FREQuency:CW 1000000 Hz'.
         Me.SendWriteCommand(commandString & " " & cwFrequency.ToString & " " & unit.ToString)
 
         System.Threading.Thread.Sleep(500)
