@@ -116,7 +116,7 @@ Public Class GenericTestClass
                 Try
                     File.Delete(filePath)
                 Catch ex As Exception
-                    Me.ReportLog("Failed to remove temporary file " & filePath, Diagnostics.TraceEventType.Information)
+                    Me.ReportLog("Failed to remove temporary file " & filePath, System.Diagnostics.TraceEventType.Information)
                 End Try
 
             End If
@@ -337,7 +337,7 @@ Public Class GenericTestClass
         Catch ex As Exception
             Dim msg As String = "Pipe name: " + pipeName + vbNewLine + "Message: " + ex.Message
             Me.ReportError(msg)
-            Me.ReportLog(msg + vbNewLine + "Stack Trace: " + ex.StackTrace, Diagnostics.TraceEventType.Critical)
+            Me.ReportLog(msg + vbNewLine + "Stack Trace: " + ex.StackTrace, System.Diagnostics.TraceEventType.Critical)
         End Try
     End Sub
     ''' <summary>
@@ -1503,7 +1503,7 @@ Public Class GenericTestClass
                 Catch ex As Exception
                     Dim msg As String = "Unable to delete measurement file: " & measurementFile
                     Me.ReportError(msg)
-                    Me.ReportLog(msg & vbNewLine & "Message: " & ex.Message, Diagnostics.TraceEventType.Critical)
+                    Me.ReportLog(msg & vbNewLine & "Message: " & ex.Message, System.Diagnostics.TraceEventType.Critical)
                 End Try
             End If
 
@@ -2280,7 +2280,7 @@ Public Class GenericTestClass
     ''' </summary>
     Private Sub WaitIfPauseRequested()
         Try
-            Dim mutex As Threading.Mutex = Threading.Mutex.OpenExisting(Threading.Thread.CurrentThread.Name, Security.AccessControl.MutexRights.Synchronize)
+            Dim mutex As Threading.Mutex = Threading.Mutex.OpenExisting(Threading.Thread.CurrentThread.Name, System.Security.AccessControl.MutexRights.Synchronize)
             mutex.WaitOne()
         Catch ex As Threading.WaitHandleCannotBeOpenedException
             'no wait because mutex does not exist
