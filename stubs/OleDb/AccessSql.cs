@@ -332,8 +332,66 @@ namespace OleDbStandIn
                 int into = FindTopLevel(toks, f, "into", "from");
                 if (into >= 0) return SelectInto(engine, toks, into, parameters);
             }
+            NormalizeDates(engine, toks);
             var tr = Translate(toks);
             return Execute(engine, tr, parameters, keyInfo);
+        }
+
+        static readonly System.Text.RegularExpressions.Regex IsoT = new System.Text.RegularExpressions.Regex(@"^'\d{4}-\d{2}-\d{2}T\d{2}:\d{2}:\d{2}(\.\d+)?'$");
+
+        /// <summary>Dates are kept as 'yyyy-MM-dd HH:mm:ss' text: a string literal compared with, assigned or inserted into a
+        /// date column is written in that form (Jet converts such strings to dates), as is any ISO 'yyyy-MM-ddTHH:mm:ss'.</summary>
+        static void NormalizeDates(Engine engine, List<Tok> t)
+        {
+            HashSet<string> dates = null;
+            Func<Tok, bool> isDateCol = k =>
+            {
+                if (!IsIdent(k)) return false;
+                if (dates == null) dates = engine.DateColumns;
+                string name = k.Name;
+                int dot = name.LastIndexOf('.');
+                if (k.Kind == TK.Word && dot >= 0) name = name.Substring(dot + 1);
+                return dates.Contains(name);
+            };
+            Action<int> canon = i =>
+            {
+                DateTime d;
+                string v = Unquote(t[i].Text);
+                if (v.Length > 0 && AccessTypes.TryParseDate(v, out d)) t[i] = new Tok(TK.Str, "'" + AccessTypes.FormatDate(d) + "'");
+            };
+            string[] ops = { "=", "<>", "<", ">", "<=", ">=", "!=" };
+            for (int i = 0; i < t.Count; i++)
+            {
+                if (t[i].Kind != TK.Str) continue;
+                if (IsoT.IsMatch(t[i].Text)) { canon(i); continue; }
+                int p = PrevSig(t, i), n = NextSig(t, i);
+                if (p >= 1 && t[p].Kind == TK.Op && ops.Contains(t[p].Text) && isDateCol(t[PrevSig(t, p)])) { canon(i); continue; }
+                if (n < t.Count && t[n].Kind == TK.Op && ops.Contains(t[n].Text))
+                {
+                    int m = NextSig(t, n);
+                    if (m < t.Count && isDateCol(t[m])) { canon(i); continue; }
+                }
+            }
+            // INSERT INTO t (c1, c2, ...) VALUES (v1, v2, ...)
+            int f = NextSig(t, -1);
+            if (f < t.Count && t[f].Is("insert"))
+            {
+                int open = t.FindIndex(f, k => k.IsOp("("));
+                int values = t.FindIndex(f, k => k.Is("values"));
+                if (open < 0 || values < 0 || open > values) return;
+                var cols = new List<Tok>();
+                for (int i = open + 1; i < values && !t[i].IsOp(")"); i++) if (IsIdent(t[i])) cols.Add(t[i]);
+                int vopen = NextSig(t, values);
+                if (vopen >= t.Count || !t[vopen].IsOp("(")) return;
+                int depth = 0, idx = 0;
+                for (int i = vopen + 1; i < t.Count; i++)
+                {
+                    if (t[i].IsOp("(")) depth++;
+                    else if (t[i].IsOp(")")) { if (depth == 0) break; depth--; }
+                    else if (depth == 0 && t[i].IsOp(",")) idx++;
+                    else if (depth == 0 && t[i].Kind == TK.Str && idx < cols.Count && isDateCol(cols[idx])) canon(i);
+                }
+            }
         }
 
         /// <summary>Index of a top-level keyword before the stop keyword, or -1.</summary>
@@ -416,6 +474,7 @@ namespace OleDbStandIn
                 }
                 if (tr.Odbc != null) Odbc.Fetch(engine, tr.Odbc);
                 var shape = engine.Execute(tr.Sql, args, false);
+                engine.SchemaChanged();
                 if (engine.Tables().Any(x => string.Equals(x[0], target, StringComparison.OrdinalIgnoreCase)))
                     throw new OleDbStandIn.SqliteException("Table '" + target + "' already exists.");
                 var defs = new List<string>();

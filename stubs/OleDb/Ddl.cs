@@ -204,6 +204,7 @@ namespace OleDbStandIn
 
         public static ResultSet CreateTable(Engine engine, List<Tok> t, int tableKw)
         {
+            engine.SchemaChanged();
             int n = NextSig(t, tableKw);
             var m = new Model { Name = t[n].Name };
             int open = NextSig(t, n);
@@ -243,6 +244,7 @@ namespace OleDbStandIn
 
         public static ResultSet Drop(Engine engine, List<Tok> t, int f)
         {
+            engine.SchemaChanged();
             int a = NextSig(t, f);
             if (a < t.Count && t[a].Is("index"))
             {
@@ -260,6 +262,7 @@ namespace OleDbStandIn
 
         public static ResultSet AlterTable(Engine engine, List<Tok> t, int f)
         {
+            engine.SchemaChanged();
             int a = NextSig(t, f);
             if (a >= t.Count || !t[a].Is("table")) throw new SqliteException("Syntax error in ALTER TABLE statement.");
             int n = NextSig(t, a);

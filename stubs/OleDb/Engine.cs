@@ -56,10 +56,34 @@ namespace OleDbStandIn
 
         internal IntPtr Handle { get { return db; } }
 
+        HashSet<string> dateColumns;
+
+        /// <summary>Names of the date/time columns of every table (for canonical date text in SQL literals).</summary>
+        internal HashSet<string> DateColumns
+        {
+            get
+            {
+                if (dateColumns == null)
+                {
+                    var set = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                    foreach (var t in Tables())
+                    {
+                        if (t[1] == "link") continue;
+                        foreach (var c in TableInfo(t[0]))
+                            if (AccessTypes.FromDecl(c.DeclType).Type == typeof(DateTime)) set.Add(c.Name);
+                    }
+                    dateColumns = set;
+                }
+                return dateColumns;
+            }
+        }
+
+        internal void SchemaChanged() { dateColumns = null; }
+
         internal void CreateFunction(string name, int nArg, Native.FuncCallback f)
         {
             keep.Add(f);
-            Native.sqlite3_create_function_v2(db, Native.Utf8z(name), nArg, Native.SQLITE_UTF8 | 0x800 /* deterministic */, IntPtr.Zero, f, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero);
+            Native.sqlite3_create_function_v2(db, Native.Utf8z(name), nArg, Native.SQLITE_UTF8, IntPtr.Zero, f, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero);
         }
 
         string Err() { return Native.Str(Native.sqlite3_errmsg(db)); }
@@ -237,12 +261,20 @@ namespace OleDbStandIn
         /// <summary>Jet names a column that appears twice in a result (e.g. SELECT * over a join) as Table.Column.</summary>
         static void QualifyDuplicates(ResultSet rs)
         {
-            var groups = rs.Columns.GroupBy(c => c.Name, StringComparer.OrdinalIgnoreCase).Where(g => g.Count() > 1);
+            // SQLite itself names a repeated column "Name:1"; Jet names each of them Table.Name.
+            Func<ResultColumn, string> baseName = c =>
+            {
+                int colon = c.Name.LastIndexOf(':');
+                if (colon > 0 && c.Origin != null && int.TryParse(c.Name.Substring(colon + 1), out int k) &&
+                    string.Equals(c.Name.Substring(0, colon), c.Origin, StringComparison.OrdinalIgnoreCase)) return c.Origin;
+                return c.Name;
+            };
+            var groups = rs.Columns.GroupBy(baseName, StringComparer.OrdinalIgnoreCase).Where(g => g.Count() > 1);
             foreach (var g in groups.ToList())
             {
                 var cols = g.ToList();
                 if (cols.Select(c => c.Table).Distinct(StringComparer.OrdinalIgnoreCase).Count() < cols.Count || cols.Any(c => c.Table == null)) continue;
-                foreach (var c in cols) c.Name = c.Table + "." + c.Name;
+                foreach (var c in cols) c.Name = c.Table + "." + baseName(c);
             }
         }
 
@@ -276,7 +308,7 @@ namespace OleDbStandIn
         public List<string[]> Tables(string schema = "main")
         {
             var list = new List<string[]>();
-            var rs = Execute("SELECT name, type FROM " + Q(schema) + ".sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite\\_%' ESCAPE '\\' AND name NOT LIKE '\\_jet\\_%' ESCAPE '\\' ORDER BY name", null, false);
+            var rs = Execute("SELECT name, type FROM " + Q(schema) + ".sqlite_master WHERE type IN ('table','view') AND substr(name, 1, 7) <> 'sqlite_' AND substr(name, 1, 5) <> '_jet_' ORDER BY name", null, false);
             foreach (var row in rs.Rows) list.Add(new[] { (string)row[0], (string)row[1] });
             if (schema == "main")
             {

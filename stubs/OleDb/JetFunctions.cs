@@ -38,9 +38,11 @@ namespace OleDbStandIn
             Native.sqlite3_result_text(ctx, bytes, bytes.Length, Native.TRANSIENT);
         }
 
-        static void Def(Engine e, string name, Func<object[], object> f)
+        static void Def(Engine e, string name, Func<object[], object> f) { Def(e, name, -1, f); }
+
+        static void Def(Engine e, string name, int nArg, Func<object[], object> f)
         {
-            e.CreateFunction(name, -1, (ctx, argc, argv) =>
+            e.CreateFunction(name, nArg, (ctx, argc, argv) =>
             {
                 try
                 {
@@ -101,8 +103,62 @@ namespace OleDbStandIn
 
         static string Interval(object o) { return (S(o) ?? "").ToLowerInvariant(); }
 
+        static readonly Dictionary<string, System.Text.RegularExpressions.Regex> likeCache = new Dictionary<string, System.Text.RegularExpressions.Regex>();
+
+        /// <summary>Jet LIKE: * or % any run, ? or _ one character, # one digit, [abc] [a-z] [!abc] classes; no case.</summary>
+        internal static bool Like(string value, string pattern, string escape = null)
+        {
+            if (!string.IsNullOrEmpty(escape))
+            {
+                // ESCAPE: the escaped character stands for itself (as a one-character class).
+                var sbe = new StringBuilder();
+                for (int i = 0; i < pattern.Length; i++)
+                {
+                    if (pattern[i] == escape[0] && i + 1 < pattern.Length) { sbe.Append('[').Append(pattern[i + 1]).Append(']'); i++; }
+                    else sbe.Append(pattern[i]);
+                }
+                pattern = sbe.ToString();
+            }
+            System.Text.RegularExpressions.Regex re;
+            lock (likeCache)
+            {
+                if (!likeCache.TryGetValue(pattern, out re))
+                {
+                    var sb = new StringBuilder("^");
+                    for (int i = 0; i < pattern.Length; i++)
+                    {
+                        char c = pattern[i];
+                        if (c == '*' || c == '%') sb.Append(".*");
+                        else if (c == '?' || c == '_') sb.Append('.');
+                        else if (c == '#') sb.Append("[0-9]");
+                        else if (c == '[')
+                        {
+                            int close = pattern.IndexOf(']', i + 1);
+                            if (close < 0) { sb.Append("\\["); continue; }
+                            string cls = pattern.Substring(i + 1, close - i - 1);
+                            if (cls.Length == 0) { sb.Append("\\[\\]"); i = close; continue; }
+                            bool neg = cls[0] == '!';
+                            if (neg) cls = cls.Substring(1);
+                            var cb = new StringBuilder(neg ? "[^" : "[");
+                            foreach (char ch in cls) cb.Append(ch == '-' ? "-" : System.Text.RegularExpressions.Regex.Escape(ch.ToString()).Replace("]", "\\]"));
+                            sb.Append(cb).Append(']');
+                            i = close;
+                        }
+                        else sb.Append(System.Text.RegularExpressions.Regex.Escape(c.ToString()));
+                    }
+                    sb.Append('$');
+                    re = new System.Text.RegularExpressions.Regex(sb.ToString(), System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline | System.Text.RegularExpressions.RegexOptions.CultureInvariant);
+                    if (likeCache.Count < 500) likeCache[pattern] = re;
+                }
+            }
+            return re.IsMatch(value);
+        }
+
         public static void Register(Engine e)
         {
+            // X LIKE Y calls like(Y, X); Jet's wildcards (and ANSI ones) apply.
+            Def(e, "like", 2, a => Null(a[0]) || Null(a[1]) ? null : (object)Like(S(a[1]), S(a[0])));
+            Def(e, "like", 3, a => Null(a[0]) || Null(a[1]) ? null : (object)Like(S(a[1]), S(a[0]), S(a[2])));
             Def(e, "now", a => DateTime.Now);
             Def(e, "jet_date", a => DateTime.Today);
             Def(e, "jet_time", a => AccessTypes.FormatDate(new DateTime(1899, 12, 30) + DateTime.Now.TimeOfDay));
