@@ -19,6 +19,10 @@ Partial Public Class Rendalor_MG36200x
       MyBase.New(resourceName)
    End Sub
 
+   Public Overrides Sub IdentityQuery(ByRef response As String)
+      If Me.SimulationMode Then response = Me.SIMULATION_DEFAULT_IDN_RESPONSE Else MyBase.IdentityQuery(response)
+   End Sub
+
    ''' <summary>
    ''' Every field below is filled by OpenSession. The matching getters throw an
    ''' InstrumentException while this flag is False.

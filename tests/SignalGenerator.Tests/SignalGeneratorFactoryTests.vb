@@ -1,0 +1,54 @@
+Imports Rendalor.Instrument
+Imports Rendalor.Instrument.SignalGenerator
+
+Public Class SignalGeneratorFactoryTests
+    <Fact>
+    Public Sub FactoryCreatesGeneratorByModelThatWorksInSimulation()
+        Dim factory As IInstrumentFactory = New SignalGeneratorFactory()
+        Dim generator = factory.CreateIInstrument("mg36221a", InstrumentObject.HWInterfaceType.Gpib, "5")
+        Assert.IsType(Of Rendalor_MG36200x)(generator)
+        Assert.Null(factory.CreateIInstrument("XYZ", InstrumentObject.HWInterfaceType.Gpib, "5"))
+
+        generator.OpenSession(simulate:=True)
+        Dim response As String = Nothing
+        generator.IdentityQuery(response)
+        Assert.Equal("Rendalor,MG36221A,12345678,V1.00", response)
+        DirectCast(generator, ISignalGenerator).SetFreq(2.5D, InstrumentObject.FrequencyUnit.GHz)
+        generator.CloseSession()
+    End Sub
+
+    <Fact>
+    Public Sub VectorFactoryCreatesGeneratorByModelThatWorksInSimulation()
+        Dim factory As IInstrumentFactory = New VectorSignalGeneratorFactory()
+        Dim generator = factory.CreateIInstrument("MG3700A", InstrumentObject.HWInterfaceType.Gpib, "5")
+        Assert.IsType(Of Rendalor_MG3700x)(generator)
+
+        generator.OpenSession(simulate:=True)
+        DirectCast(generator, IVectorSignalGenerator).SetRFOutputOn()
+        generator.CloseSession()
+    End Sub
+
+    <Fact>
+    Public Sub HandheldWithFirmwareBefore178GetsItsOwnDriver()
+        Using device As New FakeInstrument("Rendalor,MT8221B,SN1,V1.77")
+            Dim factory As IInstrumentFactory = New SignalGeneratorFactory()
+            Assert.IsType(Of Rendalor_Handheld_MT822xB_Pre1_78)(factory.CreateIInstrument("MT8221B", InstrumentObject.HWInterfaceType.TcpipSocket, device.Address))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DigitalModulationStateGoesOutAsOnOrOff()
+        Using device As New FakeInstrument("Rendalor,MG3700A,SN1,V1.00")
+            Dim generator = VectorSignalGeneratorFactory.Create(VectorSignalGeneratorFactory.ModelNumber.Rendalor_MG3700x, InstrumentObject.HWInterfaceType.TcpipSocket, device.Address)
+            generator.OpenSession(2000)
+            Try
+                generator.SetDigitalModState(InstrumentObject.State._ON)
+                generator.SetDigitalModState(InstrumentObject.State._OFF)
+            Finally
+                generator.CloseSession()
+            End Try
+            Assert.Contains("DMOD ON;*OPC?", device.Received)
+            Assert.Contains("DMOD OFF;*OPC?", device.Received)
+        End Using
+    End Sub
+End Class
