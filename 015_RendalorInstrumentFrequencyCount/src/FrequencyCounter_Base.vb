@@ -197,7 +197,7 @@ Public Class FrequencyCounter_Base
     ''' </remarks>
     Public Overridable Sub SetStatisticalFunctionState(ByVal state As State) Implements IFrequencyCounter.SetStatisticalFunctionState
         'Example: WriteOPC(":CALC3:AVER ON") 
-        WriteOPC(":CALCulate3:AVERage " & state.ToString.TrimStart("_"c), 60)
+        WriteOPC(":CALCulate3:AVERage " & state.ToString.Substring(1), 60)
     End Sub
 
     ''' <summary>
@@ -294,9 +294,9 @@ Public Class FrequencyCounter_Base
     End Sub
 
     Public Overridable Sub SetStatisticFilterState(ByVal state As State) Implements IFrequencyCounter.SetStatisticFilterState
-        ' State names may carry a leading underscore (e.g. _ON); trimming it yields the
+        ' State names carry a leading underscore (e.g. _ON), so Substring(1) yields the
         ' keyword, e.g. "ON".
-        WriteOPC(":CALC3:LFIL:STATE " & state.ToString.TrimStart("_"c), 60)
+        WriteOPC(":CALC3:LFIL:STATE " & state.ToString.Substring(1), 60)
     End Sub
 
 #End Region

@@ -153,7 +153,7 @@ Public Class Pendulum_CNT90x
 
     Public Overrides Sub SetStatisticalFunctionState(ByVal state As State)
         ' "_ON" becomes "ON".
-        WriteOPC(":CALC:AVER:STAT " & state.ToString.TrimStart("_"c), 60)  'remove the underscore
+        WriteOPC(":CALC:AVER:STAT " & state.ToString.Substring(1), 60)  'remove the underscore
     End Sub
 
     Public Overrides Sub SetStatisticalFunctionType(ByVal funcType As StatisticalFunctionType)

@@ -872,9 +872,9 @@ Public Class InstrumentObject
 
     Public Overridable Function GetOptions() As String Implements IInstrument.GetOptions
         Dim options As String = String.Empty
-        Dim originalTimeout As Integer = _ambSession.Timeout
+        Dim originalTimeout As Integer = Timeout
         Try
-            _ambSession.Timeout = 1000
+            Timeout = 1000
             ' The command has no trailing "\n"; Query appends the termination character
             ' itself.
             Query("*OPT?", options)
@@ -886,7 +886,7 @@ Public Class InstrumentObject
         Catch ex As InstrumentException
             Throw
         Finally
-            _ambSession.Timeout = originalTimeout
+            Timeout = originalTimeout
         End Try
 
     End Function
@@ -1063,9 +1063,11 @@ Public Class InstrumentObject
         GHz = 3
     End Enum
     Public Enum State
+        ' OFF and ON are the names most callers use. Declared in this order, ToString keeps
+        ' giving the underscore names that the command builders strip.
+        [OFF] = 0
         _OFF = 0
         _ON = 1
-        [OFF] = _OFF
         [ON] = _ON
     End Enum
     Public Shared Function ConvertToHertz(ByVal value As Decimal, ByVal units As FrequencyUnit) As Decimal

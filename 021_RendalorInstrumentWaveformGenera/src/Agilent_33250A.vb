@@ -26,11 +26,11 @@
     End Sub
 
     Public Overrides Sub SetOutputState(ByVal _state As InstrumentObject.State)
-        Me.WriteOPC("OUTPut " + _state.ToString.TrimStart("_"c), Throughput.Fast)
+        Me.WriteOPC("OUTPut " + _state.ToString.Remove(0, 1), Throughput.Fast)
     End Sub
 
     Public Overrides Sub SetBurstMode(mode As State)
-        Me.WriteOPC("BURS:STAT " + mode.ToString.TrimStart("_"c), Throughput.Fast)
+        Me.WriteOPC("BURS:STAT " + mode.ToString.Remove(0, 1), Throughput.Fast)
     End Sub
 
     Public Overrides Sub SetBurstCount(count As Integer)

@@ -91,7 +91,7 @@
     End Sub
 
     Public Overridable Sub SetBurstMode(mode As State) Implements IWaveformGenerator.SetBurstMode
-        WriteOPC("BM:STAT " + mode.ToString.TrimStart("_"c), Throughput.Fast)
+        WriteOPC("BM:STAT " + mode.ToString.Remove(0, 1), Throughput.Fast)
     End Sub
 
     Public Overridable Sub SetBurstCount(ByVal count As Integer) Implements IWaveformGenerator.SetBurstCount
@@ -142,7 +142,7 @@
     End Sub
 
     Public Sub SetSyncState(ByVal _state As State) Implements IWaveformGenerator.SetSyncState
-        WriteOPC("OUTPut:SYNC " + _state.ToString.TrimStart("_"c), Throughput.Fast)
+        WriteOPC("OUTPut:SYNC " + _state.ToString.Remove(0, 1), Throughput.Fast)
     End Sub
 
     Public Function GetSyncState() As State Implements IWaveformGenerator.GetSyncState
