@@ -519,7 +519,7 @@ namespace OleDbStandIn
             if (t == typeof(DateTime)) return "datetime";
             if (t == typeof(byte[])) return "oleobject";
             if (t == typeof(Guid)) return "guid";
-            return "memo";
+            return "longtext";
         }
     }
 }

@@ -95,6 +95,10 @@ namespace OleDbStandIn
                 int size;
                 string bn = AccessTypes.BaseName(type, out size);
                 if (bn == "counter" || bn == "autoincrement" || bn == "identity") c.Auto = true;
+                // SQLite gives a column its storage affinity from the type name: Access text types whose names
+                // lack TEXT/CHAR are written with names that keep text as text ("1.50" stays "1.50").
+                if (bn == "memo" || bn == "note" || bn == "longchar" || bn == "hyperlink") type = "longtext";
+                else if (bn == "string" || bn == "alphanumeric") type = "text" + type.Substring(bn.Length);
                 c.Decl = type;
             }
             var extra = new List<string>();
@@ -153,7 +157,7 @@ namespace OleDbStandIn
                 i++;
             }
             c.Extra = string.Join(" ", extra);
-            if (c.Decl.Length == 0) c.Decl = "memo";
+            if (c.Decl.Length == 0) c.Decl = "longtext";
             return c;
         }
 
@@ -344,7 +348,7 @@ namespace OleDbStandIn
                 m.Cols.Add(new ColDef
                 {
                     Name = c.Name,
-                    Decl = c.DeclType.Length > 0 ? c.DeclType : "memo",
+                    Decl = c.DeclType.Length > 0 ? c.DeclType : "longtext",
                     NotNull = c.NotNull && c.PkIndex == 0,
                     Default = c.Default,
                     Collation = c.Collation,
