@@ -55,7 +55,8 @@ Public Class StationManager
 #Region "Public Methods"
     Public Shared Function GetInstance() As StationManager
         If instance Is Nothing Then
-            Return New StationManager
+            instance = New StationManager
+            Return instance
         Else
             Return instance
         End If

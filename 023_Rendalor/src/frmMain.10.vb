@@ -139,8 +139,8 @@ Partial Public Class frmMain
                             For Each aggregateTestNode As TreeNode In productNode.Nodes
                                 If aggregateTestNode.Checked Then
                                     testIDs.Add(Long.Parse(aggregateTestNode.Tag))
-                                    ' Set the status of the aggregate test (Purple)
-                                    SetNodeStatus(treeViewTestStatus, aggregateTestNode, TreeNode.StatusType.AggregateTest)
+                                    ' Set the status of the aggregate test
+                                    SetNodeStatus(treeViewTestStatus, aggregateTestNode, TreeNode.StatusType.More)
                                 End If
                             Next
                         Else
@@ -248,9 +248,9 @@ Partial Public Class frmMain
                             ' A simple flow marks the measurement as in progress; an aggregate
                             ' flow marks the product.
                             If testFlowID = TestFlow.Simple Then
-                                SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.InProgress)
+                                SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.Running)
                             Else
-                                SetNodeStatus(treeViewTestStatus, productNode, TreeNode.StatusType.InProgress)
+                                SetNodeStatus(treeViewTestStatus, productNode, TreeNode.StatusType.Running)
                             End If
 
                             ' Dependents are checked only in Normal mode with the adapter
@@ -312,9 +312,9 @@ Partial Public Class frmMain
                                                     ' continue-on-failure is set; otherwise it is marked
                                                     ' Passed.
                                                     If runID <> ReturnValue.PASSED And flagContinueOnFailure Then
-                                                        SetNodeStatus(treeViewTestStatus, subnodes, TreeNode.StatusType.Failed)
+                                                        SetNodeStatus(treeViewTestStatus, subnodes, TreeNode.StatusType.Fail)
                                                     Else
-                                                        SetNodeStatus(treeViewTestStatus, subnodes, TreeNode.StatusType.Passed)
+                                                        SetNodeStatus(treeViewTestStatus, subnodes, TreeNode.StatusType.Pass)
                                                     End If
                                                 Else
                                                     ' Check the return value and set status accordingly
@@ -376,11 +376,11 @@ Partial Public Class frmMain
                             If appMode = ApplicationModeEnum.Troubleshooting Or appMode = ApplicationModeEnum.Simulation Then
                                 ' Non-normal testing does not save data so we keep track for user
                                 If runID = ReturnValue.PASSED Then
-                                    SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.Passed)
+                                    SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.Pass)
                                 ElseIf runID = ReturnValue.FAILED Then
-                                    SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.Failed)
+                                    SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.Fail)
                                 Else
-                                    SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.AggregateTest)
+                                    SetNodeStatus(treeViewTestStatus, measurementNode, TreeNode.StatusType.More)
                                 End If
                                 If testFlowID = TestFlow.Aggregate Then
                                     Exit For

@@ -8,11 +8,6 @@ Partial Public Class frmMain
 
 #Region "Constants"
 
-    ''' <summary>
-    ''' This list is both the query field list and the history table columns. ImportRow fills only
-    ''' columns whose names match, and the grid setup below refers to these names.
-    ''' </summary>
-    Private Const TEST_HISTORY_FIELDS As String = "ModelDescription,SerialNumber,DateRevised,TestDescription,MeasurementDescription,Passed,Result,SpecUnits,ResultLocationDescription,TestSpecUpperLimit,TestSpecLowerLimit,SalesSpecUpperLimit,SalesSpecLowerLimit"
 
 #End Region
 
@@ -144,12 +139,12 @@ Partial Public Class frmMain
 
         'Update the status icon based on the results
         If latestResult.Rows(0).Item("Passed") Then
-            SetNodeStatus(testList, measurement, Forms.TreeNode.StatusType.Passed)
+            SetNodeStatus(testList, measurement, Forms.TreeNode.StatusType.Pass)
             ' A passed measurement is unchecked so it is not selected for the next run; a failed
             ' one keeps its check.
             SetNodeChecked(testList, measurement, False)
         Else
-            SetNodeStatus(testList, measurement, Forms.TreeNode.StatusType.Failed)
+            SetNodeStatus(testList, measurement, Forms.TreeNode.StatusType.Fail)
         End If
         Return True
     End Function
@@ -306,7 +301,7 @@ Partial Public Class frmMain
     ''' args must be an Object() holding message, insertTimestamp, textColor and bold, in this
     ''' order.
     ''' </summary>
-    Friend Sub ActivityDelegate(ByVal args As Object)
+    Friend Sub ActivityDelegate(ByVal ParamArray args() As Object)
         Dim devStatus As DeviceStatus
         Dim tPage As TabPage
 

@@ -225,7 +225,7 @@ Partial Public Class frmMain
         Dim instrumentAddresses(0) As String
 
         ReportActivity("Searching for GPIB devices... ", -1, "Black", False, True)
-        If (FindInstrument(GetInterfaceType("Gpib"), instrumentAddresses)) Then
+        If (InstrumentAdapter.FindInstrument(GetInterfaceType("Gpib"), instrumentAddresses)) Then
             ' OrElse matters here: without the short circuit a Nothing array would be indexed and
             ' throw.
             If (IsNothing(instrumentAddresses) OrElse String.IsNullOrEmpty(instrumentAddresses(0))) Then
@@ -244,7 +244,7 @@ Partial Public Class frmMain
                     ' Takes the primary address from a VISA resource string, e.g.
                     ' "GPIB0::12::INSTR" gives "12". A string without that pattern gives "".
                     address = Regex.Match(instrumentAddr, "::(\d+)::").Groups.Item(1).Value
-                    instrument = GetInstrumentObjectFromEnumString(GetInterfaceType("Gpib"), address)
+                    instrument = InstrumentAdapter.GetInstrumentObjectFromEnumString(GetInterfaceType("Gpib"), address)
 
                     ' In Simulation mode, no identity query is made, so nothing is added to the
                     ' non-IDN list.
@@ -301,7 +301,7 @@ Partial Public Class frmMain
         table.Columns.Add("SN", Type.GetType("System.String"))
         table.Columns.Add("Address", Type.GetType("System.String"))
 
-        If (FindInstrument(GetInterfaceType("Gpib"), instrumentAddresses)) Then
+        If (InstrumentAdapter.FindInstrument(GetInterfaceType("Gpib"), instrumentAddresses)) Then
             If Not IsNothing(instrumentAddresses) AndAlso Not String.IsNullOrEmpty(instrumentAddresses(0)) Then
 
                 Dim address As String
@@ -309,7 +309,7 @@ Partial Public Class frmMain
                 Try
                     For Each instrumentAddr As String In instrumentAddresses
                         address = Regex.Match(instrumentAddr, "::(\d+)::").Groups.Item(1).Value
-                        instrument = GetInstrumentObjectFromEnumString(GetInterfaceType("Gpib"), address)
+                        instrument = InstrumentAdapter.GetInstrumentObjectFromEnumString(GetInterfaceType("Gpib"), address)
 
                         instrument.OpenSession(3000, , False)
 

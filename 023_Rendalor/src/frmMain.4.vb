@@ -7,11 +7,6 @@ Partial Public Class frmMain
 
 #Region " Private Declarations "
 
-    ''' <summary>
-    ''' The Database Adapter
-    ''' </summary>
-    ''' <remarks> </remarks>
-    Private Property dbAdapter As Adapter
 
 #End Region
 

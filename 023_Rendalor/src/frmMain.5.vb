@@ -23,7 +23,6 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Private Members "
-    Private Property dbAdapter As Adapter
 #End Region
 
 #Region " Button Menus "
@@ -327,7 +326,7 @@ btnOpenCal_Restart:
 
                 ' Only the newest record by DateRevised is fetched. It supplies the report date
                 ' and is the fallback data when a failure view finds no failures.
-                If Not myAdapter.GetMeasurementResultBasedOffProductIDWithAllSpecs(dtMesResults, productID, 1, " Top 1 *", 0,
+                If Not myAdapter.GetMeasurementResultBasedOffProductIDWithAllSpecs(dtMesResults, productID, Adapter.StationType.Service, " Top 1 *", 0,
                                                                      False, "DateRevised DESC") Then
                     MsgBox("Failed to get Measurement Results.", MsgBoxStyle.Exclamation, "Database Error")
                     ' Exit Try still runs Finally, so the cursor is reset and "Done" is reported
@@ -351,7 +350,7 @@ btnOpenCal_Restart:
                 End If
 
                 Dim dtMeasurement = New DataTable("Measurements")
-                If Not myAdapter.GetMeasurementResultBasedOffProductIDWithAllSpecs(dtMeasurement, productID, 1, "*", 0,
+                If Not myAdapter.GetMeasurementResultBasedOffProductIDWithAllSpecs(dtMeasurement, productID, Adapter.StationType.Service, "*", 0,
                                                                       includePreviousPassed, "") Then
                     MsgBox("Failed to get Measurement Results.", MsgBoxStyle.Exclamation, "Database Error")
                     Exit Try

@@ -110,7 +110,7 @@ Partial Public Class frmMain
                         If mod_type = Adapter.TestListModifiers.Required And testNode.Enabled Then
                             ' Only the Status is changed here. Enabled and Checked are applied
                             ' after the loop, once every node exists.
-                            testNode.Status = TreeNode.StatusType.Disabled
+                            testNode.Status = TreeNode.StatusType.Required
                         End If
                         If mod_type = Adapter.TestListModifiers.GroupDependent Then
                             ' The same test node can be added once per row. The later loop only
@@ -135,7 +135,7 @@ Partial Public Class frmMain
                             If mod_type = Adapter.TestListModifiers.Required Then
                                 requiredNodes.Add(measurementNode)
                                 disabledNodes.Add(measurementNode)
-                                measurementNode.Status = TreeNode.StatusType.Disabled
+                                measurementNode.Status = TreeNode.StatusType.Required
                                 measurementNode.ToolTipText = "Required Test"
                                 If String.IsNullOrEmpty(testNode.ToolTipText) = True Then testNode.ToolTipText = "Required Test"
                             End If
@@ -226,9 +226,9 @@ Partial Public Class frmMain
 
                                 ' Update the current test status, because the measurement is now done.
                                 If CBool(row("Passed")) = True Then
-                                    mn.Status = TreeNode.StatusType.Passed
+                                    mn.Status = TreeNode.StatusType.Pass
                                 Else
-                                    mn.Status = TreeNode.StatusType.Failed
+                                    mn.Status = TreeNode.StatusType.Fail
                                 End If
                             End If
                         End If
@@ -251,13 +251,13 @@ Partial Public Class frmMain
 
         ' Check connectivity of instruments.
         Dim disconnectedEquipment As IList(Of StationManager.AssetInfo) = Nothing
-        devStatus.AppendActivityLog("Searching for disconnected equipment...", True)
+        devStatus.AppendActivityLog("Searching for disconnected equipment...", True, Color.Black)
         GetDisconnectedEquipment(disconnectedEquipment)
-        devStatus.AppendActivityLog("Done" & vbCrLf)
+        devStatus.AppendActivityLog("Done" & vbCrLf, False, Color.Black)
 
         For Each row As StationManager.AssetInfo In disconnectedEquipment
             Dim msg = vbTab & row.ModelNumber & " disconnected (" & row.InterfaceType.ToString & ": " & row.Address & ")" & vbCrLf
-            devStatus.AppendActivityLog(msg)
+            devStatus.AppendActivityLog(msg, False, Color.Black)
         Next
 
         Dim testsTable As New DataTable

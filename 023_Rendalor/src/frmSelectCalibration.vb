@@ -15,7 +15,7 @@ Public Class frmSelectCalibration
         Dim index As Integer = 0
         For Each db As Rendalor.DatabaseLibrary.Adapter In databases
             Dim calsToAdd As New DataTable()
-            db.GetCalHistory(calsToAdd, String.Empty, String.Empty, "Customer,RendalorReference,CalDate,CalStatus,PreCalProductID,MidCalProductID,PostCalProductID, ModelDescription, Calibrations.SerialNumber", "CalStatus <> " & DatabaseLibrary.ProcedureCalibrationRow.CalibrationStatus.Aborted)
+            db.GetCalHistory(calsToAdd, String.Empty, String.Empty, "Customer,RendalorReference,CalDate,CalStatus,PreCalProductID,MidCalProductID,PostCalProductID, ModelDescription, Calibrations.SerialNumber", "CalStatus <> " & DatabaseLibrary.Adapter.CalibrationStatus.Aborted)
             ' DBIndex records which entry of databases each row came from. GetDBAdapter turns it
             ' back into an adapter, so the order of databases must not change after loading.
             calsToAdd.Columns.Add(DB_INDEX)

@@ -1,5 +1,5 @@
 Option Strict On
-Imports StationManager
+Imports Rendalor.StationManager
 Friend Class frmSelectEquipment
     Public Sub New(ByRef equipmentInfo As List(Of SelectEquipmentInfo), ByRef selectedAssets As List(Of List(Of AssetInfo)))
         ' This call is required by the designer.

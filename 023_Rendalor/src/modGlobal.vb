@@ -97,7 +97,7 @@ Public Module modGlobal
     WriteLog(msgBuilder.ToString(), severity)
   End Sub
 
-  Friend Sub WriteLog(ByVal message As String, ByVal severity As TraceEventType)
+  Friend Sub WriteLog(ByVal message As String, Optional ByVal severity As TraceEventType = TraceEventType.Information)
     My.Application.Log.WriteEntry("[" & System.DateTime.Now.ToString() & "] " & message, severity)
 
     'Instead of relying on the auto flushing mechanism which flushes every 3 seconds as specified 

@@ -1,0 +1,119 @@
+// Stand-in for the Crystal Reports runtime (CrystalDecisions.CrystalReports.Engine,
+// CrystalDecisions.Shared, CrystalDecisions.Windows.Forms), written from the calls 023_Rendalor makes.
+// A ReportDocument loads a report file, takes its data sources, parameter values and formula
+// field texts; subreports are found by name; the viewer shows the data it was given.
+// A report file here is plain text: each line "Subreport=<name>" names a subreport.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+
+namespace CrystalDecisions.Shared
+{
+    public enum ReportObjectKind { FieldObject, TextObject, LineObject, BoxObject, SubreportObject, OlapGridObject, ChartObject, PictureObject, CrossTabObject, BlobFieldObject, MapObject, FieldHeadingObject }
+}
+
+namespace CrystalDecisions.CrystalReports.Engine
+{
+    using CrystalDecisions.Shared;
+
+    public class LoadSaveReportException : Exception { public LoadSaveReportException(string m) : base(m) { } }
+
+    public class FormulaFieldDefinition { public string Name { get; internal set; } public string Text { get; set; } = ""; }
+
+    public class FormulaFieldDefinitions : IEnumerable
+    {
+        private readonly List<FormulaFieldDefinition> items = new List<FormulaFieldDefinition>();
+        public FormulaFieldDefinition this[string name]
+        {
+            get
+            {
+                var f = items.FirstOrDefault(i => string.Equals(i.Name, name, StringComparison.OrdinalIgnoreCase));
+                if (f == null) { f = new FormulaFieldDefinition { Name = name }; items.Add(f); }
+                return f;
+            }
+        }
+        public int Count => items.Count;
+        public IEnumerator GetEnumerator() => items.GetEnumerator();
+    }
+
+    public class DataDefinition { public FormulaFieldDefinitions FormulaFields { get; } = new FormulaFieldDefinitions(); }
+
+    public class ReportObject { public string Name { get; internal set; } public virtual ReportObjectKind Kind { get; internal set; } }
+
+    public class SubreportObject : ReportObject
+    {
+        internal ReportDocument Parent;
+        public override ReportObjectKind Kind => ReportObjectKind.SubreportObject;
+        public string SubreportName { get; internal set; }
+        public ReportDocument OpenSubreport(string subreportName) => Parent.OpenSubreport(subreportName);
+    }
+
+    public class ReportObjects : IEnumerable
+    {
+        internal readonly List<ReportObject> items = new List<ReportObject>();
+        public int Count => items.Count;
+        public ReportObject this[int index] => items[index];
+        public IEnumerator GetEnumerator() => items.GetEnumerator();
+    }
+
+    public class Section { public string Name { get; internal set; } public ReportObjects ReportObjects { get; } = new ReportObjects(); }
+
+    public class Sections : IEnumerable
+    {
+        internal readonly List<Section> items = new List<Section>();
+        public int Count => items.Count;
+        public Section this[int index] => items[index];
+        public IEnumerator GetEnumerator() => items.GetEnumerator();
+    }
+
+    public class ReportDefinition { public Sections Sections { get; } = new Sections(); }
+
+    public class ReportDocument : IDisposable
+    {
+        private readonly Dictionary<string, ReportDocument> subreports = new Dictionary<string, ReportDocument>(StringComparer.OrdinalIgnoreCase);
+        public ReportDefinition ReportDefinition { get; } = new ReportDefinition();
+        public DataDefinition DataDefinition { get; } = new DataDefinition();
+        public string FileName { get; private set; } = "";
+        public string Name { get; private set; } = "";
+        public bool IsLoaded { get; private set; }
+        /// <summary>The data handed to SetDataSource (a DataTable or a DataSet), for the viewer.</summary>
+        public object DataSource { get; private set; }
+        public Dictionary<string, object> ParameterValues { get; } = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+
+        public void Load(string filename)
+        {
+            if (!File.Exists(filename)) throw new LoadSaveReportException("Load report failed.\r\n" + filename);
+            FileName = filename; Name = Path.GetFileName(filename); IsLoaded = true;
+            var section = new Section { Name = "Section1" };
+            foreach (var line in File.ReadAllLines(filename))
+            {
+                var t = line.Trim();
+                if (!t.StartsWith("Subreport=", StringComparison.OrdinalIgnoreCase)) continue;
+                var name = t.Substring("Subreport=".Length).Trim();
+                subreports[name] = new ReportDocument { Name = name, FileName = filename, IsLoaded = true };
+                section.ReportObjects.items.Add(new SubreportObject { Name = name, SubreportName = name, Parent = this });
+            }
+            ReportDefinition.Sections.items.Add(section);
+        }
+
+        public void SetDataSource(DataTable dataTable) { DataSource = dataTable; }
+        public void SetDataSource(DataSet dataSet) { DataSource = dataSet; }
+        public void SetDataSource(object dataSource) { DataSource = dataSource; }
+        public void SetParameterValue(string name, object val) { ParameterValues[name] = val; }
+
+        public ReportDocument OpenSubreport(string subreportName)
+        {
+            if (!subreports.TryGetValue(subreportName, out var r)) throw new ArgumentException("Invalid subreport name.", nameof(subreportName));
+            return r;
+        }
+
+        /// <summary>The subreports by name, for the viewer.</summary>
+        public IEnumerable<ReportDocument> Subreports => subreports.Values;
+
+        public void Close() { }
+        public void Dispose() { Close(); }
+    }
+}
