@@ -152,6 +152,7 @@ namespace OleDbStandIn
             public List<string> Markers = new List<string>();  // one entry per parameter marker: "?" or "@name"
             public List<KeyValuePair<string, string>> Attach = new List<KeyValuePair<string, string>>(); // alias -> file
             public OdbcSource Odbc;                            // `IN '' [ODBC;...]` source, if any
+            public int TableRefs = 1;                          // tables the statement reads (1 + joins + FROM commas)
         }
 
         internal sealed class OdbcSource
@@ -168,6 +169,7 @@ namespace OleDbStandIn
             var limits = new Dictionary<int, string>();
             var inSet = new Dictionary<int, bool>();
             int depth = 0;
+            bool inFrom = false;
             for (int i = 0; i < t.Count; i++)
             {
                 var k = t[i];
@@ -200,6 +202,13 @@ namespace OleDbStandIn
                     continue;
                 }
                 if (k.Kind == TK.Param) { r.Markers.Add(k.Text); o.Add(new Tok(TK.Param, "?")); continue; }
+                if (k.Is("join")) r.TableRefs++;
+                if (k.IsOp(",") && depth == 0 && inFrom) r.TableRefs++;
+                if (depth == 0 && k.Kind == TK.Word)
+                {
+                    if (k.Is("from")) inFrom = true;
+                    else if (k.Is("where") || k.Is("group") || k.Is("order") || k.Is("having") || k.Is("union")) inFrom = false;
+                }
                 if (k.IsOp("&")) { o.Add(new Tok(TK.Op, "||")); continue; }
                 if (k.Kind == TK.Word)
                 {
@@ -442,7 +451,7 @@ namespace OleDbStandIn
                     attached.Add(a.Key);
                 }
                 if (tr.Odbc != null) Odbc.Fetch(engine, tr.Odbc);
-                return engine.Execute(tr.Sql, args, keyInfo);
+                return engine.Execute(tr.Sql, args, keyInfo, tr.TableRefs);
             }
             finally
             {

@@ -89,7 +89,7 @@ namespace OleDbStandIn
         string Err() { return Native.Str(Native.sqlite3_errmsg(db)); }
 
         /// <summary>Runs one statement (or several separated by ';'); the last result set is returned.</summary>
-        public ResultSet Execute(string sql, IList<object> args, bool keyInfo)
+        public ResultSet Execute(string sql, IList<object> args, bool keyInfo, int tableRefs = 1)
         {
             if (db == IntPtr.Zero) throw new InvalidOperationException("The connection is closed.");
             byte[] all = Encoding.UTF8.GetBytes(sql);
@@ -153,6 +153,7 @@ namespace OleDbStandIn
                         total += Native.sqlite3_changes(db);
                     }
                     Shape(rs, raw, keyInfo);
+                    if (keyInfo) KeepWholeKeys(rs, tableRefs);
                     QualifyDuplicates(rs);
                     last = rs;
                 }
@@ -256,6 +257,21 @@ namespace OleDbStandIn
                     raw[r][c] = AccessTypes.Convert(raw[r][c], col.DataType);
             }
             rs.Rows = raw;
+        }
+
+        /// <summary>Key columns are reported only when the result holds the whole primary key of every table the
+        /// query reads (as a provider adds hidden key columns otherwise); a partial key would merge rows on Load.</summary>
+        void KeepWholeKeys(ResultSet rs, int tableRefs)
+        {
+            var keyed = rs.Columns.Where(c => c.IsKey).GroupBy(c => (c.Database ?? "main") + "." + c.Table, StringComparer.OrdinalIgnoreCase).ToList();
+            bool whole = keyed.Count == tableRefs && keyed.Count > 0;
+            foreach (var g in keyed)
+            {
+                var first = g.First();
+                int pkCount = TableInfo(first.Table, first.Database ?? "main").Count(tc => tc.PkIndex > 0);
+                if (g.Select(c => c.Origin).Distinct(StringComparer.OrdinalIgnoreCase).Count() != pkCount) whole = false;
+            }
+            if (!whole) foreach (var c in rs.Columns) c.IsKey = false;
         }
 
         /// <summary>Jet names a column that appears twice in a result (e.g. SELECT * over a join) as Table.Column.</summary>
