@@ -1104,6 +1104,26 @@ Public Class GenericTestClass
         ABORT = -2            'cast return ABORT if user aborts testing
         EXCEPTION = -3        'cast properly handles the exceptions and returns.  Does not bubble. Note: function will terminate testing
         INDETERMINATE = -4    'when result is within measurement uncertainty of spec limits
+        ' Names the test libraries use for the same results
+        TestPass = PASS
+        TestPassed = PASS
+        PassResultError = PASS
+        Success = PASS
+        MeasurementFailError = FAIL
+        TestFailed = FAIL
+        Failure = FAIL
+        NotStarted = FAIL
+        TestAborted = ABORT
+        TestTerminated = ABORT
+        TerminateCode = ABORT
+        GeneralEventError = EXCEPTION
+        CommunicationError = EXCEPTION
+        TestError = EXCEPTION
+        FailedWithException = EXCEPTION
+        RunTimeException = EXCEPTION
+        ErrorCode = EXCEPTION
+        ExceptionCode = EXCEPTION
+        [Error] = EXCEPTION
     End Enum
     ''' <summary>
     ''' Save TraceData/Chart Data/Measurement Data to disk as .txt files

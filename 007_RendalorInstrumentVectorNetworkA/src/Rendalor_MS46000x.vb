@@ -1636,6 +1636,18 @@ Public Class Rendalor_MS46000x
         Return result
     End Function
 
+    ''' <summary>
+    ''' Writes the frequency option that GetModelFreqOption reads back after the hyphen. The option
+    ''' must be unlocked first (UnlockFreqOption).
+    ''' </summary>
+    Public Sub SetFreqOption(ByVal freqOption As String)
+        WriteOPC(":SYST:MOLLY:MODEL " & ControlChars.Quote & freqOption & ControlChars.Quote, 60)
+    End Sub
+
+    Public Sub UnlockFreqOption()
+        WriteOPC(":SYST:MOLLY:UNLock", 60)
+    End Sub
+
     Public Function GetOption() As String
         Dim result As String = String.Empty
         Query("*OPT?", result)

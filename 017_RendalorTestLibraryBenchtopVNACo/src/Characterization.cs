@@ -112,8 +112,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                 powerMeter.SetChannelConfiguration(PowerMeter_Base.ChannelNumber.Channel1, PowerMeter_Base.ChannelConfiguration.CWmode);
                 powerMeter.SetChannelResolution(PowerMeter_Base.ChannelNumber.Channel1, 2);
                 ReportActivity("Set Power Meter averaging...");
-                powerMeter.SetAutoLowLevelAveraging(PowerMeter_Base.SensorPort.PortA, PowerMeter_Base.LowLevelAveragingMode.Auto);
-                powerMeter.SetAveraging(PowerMeter_Base.SensorPort.PortA, PowerMeter_Base.AveragingType.Auto, 10);
+                powerMeter.SetAutoLowLevelAveraging(PowerMeter_Base.SensorPort.A, PowerMeter_Base.LowLevelAveragingMode.LOW);
+                powerMeter.SetAveraging(PowerMeter_Base.SensorPort.A, PowerMeter_Base.AveragingType.AUTO, 10);
 
 
                 ReportActivity("Getting test points...");
@@ -125,11 +125,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                 ReportProgress(10);
 
                 ReportActivity("Verifying Power Sensors at Port A...");
-                if (!VerifyPowerSensor(ref powerMeter, PowerMeter_Base.SensorPort.PortA, sensorModel))
+                if (!VerifyPowerSensor(ref powerMeter, PowerMeter_Base.SensorPort.A, sensorModel))
                     throw new System.OperationCanceledException("Power sensor " + sensorModel.ToString() + " verification failed.");
 
                 ReportActivity("Verifying calibration for Sensor A...");
-                if (!VerifySensorCalibration(ref powerMeter, PowerMeter_Base.SensorPort.PortA))
+                if (!VerifySensorCalibration(ref powerMeter, PowerMeter_Base.SensorPort.A))
                     throw new System.OperationCanceledException("Power sensor " + sensorModel.ToString() + " calibration verification failed.");
                 ReportProgress(30);
 
@@ -253,11 +253,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                                 // (ties to even) before scaling. For example, 1.5 MHz becomes
                                 // 2,000,000 Hz, so sub-MHz test points are not kept.
                                 frequencyInHz = Convert.ToInt64(frequencyInMHz) * 1000000;
-                                powerMeter.SetCalFactorFreq(PowerMeter_Base.SensorPort.PortA, frequencyInHz);
+                                powerMeter.SetCalFactorFreq(PowerMeter_Base.SensorPort.A, frequencyInHz);
                                 ReportActivity("Cal Factor Frequency in Hz : " + frequencyInHz.ToString() + " Frequency in MHz : " + frequencyInMHz.ToString());
 
                                 if (!(ApproximateSynthesizerOutput(ref synthesizer, ref powerMeter, frequencyInHz, goal,
-                                                powerResolution, PowerMeter_Base.SensorPort.PortA, ref approxPower,
+                                                powerResolution, PowerMeter_Base.SensorPort.A, ref approxPower,
                                                 ref powerMeterReading, padLoss, synthWait)))
                                     throw new System.OperationCanceledException("Failed to adjust Synthesizer to get " + goal + " dBm at Sensor A!");
                                 errorMessage = "Frequency in MHz : " + frequencyInMHz.ToString() + "  Adjust Power Level : " + goal.ToString() +
@@ -552,12 +552,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
             powerMeter.SetCalFactorFreq(sensorPort, frequencyInHz);
 
             PowerMeter_Base.ChannelNumber powerMeterChannelNumber;
-            if (sensorPort == PowerMeter_Base.SensorPort.PortA)
+            if (sensorPort == PowerMeter_Base.SensorPort.A)
                 powerMeterChannelNumber = PowerMeter_Base.ChannelNumber.Channel1;
             else
                 powerMeterChannelNumber = PowerMeter_Base.ChannelNumber.Channel2;
 
-            synthesizer.SetFreq(frequencyInHz, InstrumentObject.FrequencyUnit.Hertz);
+            synthesizer.SetFreq(frequencyInHz, InstrumentObject.FrequencyUnit.Hz);
             synthesizer.SetRFOutputOn();
 
             string errorMessage = string.Empty;
@@ -650,7 +650,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                 openFileDialog1.Filter = "CSV Files (.csv)|*.csv";
                 openFileDialog1.Title = "Select a CSV File (select a Ref Power Sensor CF csv file for Asset Number " + assetNum +
                                         "\r\nThe csv file name is named with the asset number of the sensor.)";
-                string initialDir = @"\\fileserver.example\ptest$\ShockLine\HPPowerSensorCalFactor";
+                string initialDir = Properties.Settings.Default.HPPowerSensorCalFactorFolder;
                 openFileDialog1.InitialDirectory = initialDir;
                 openFileDialog1.Multiselect = false;
                 openFileDialog1.FilterIndex = 1;
@@ -1319,17 +1319,17 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
             if (InstrumentObject.ConvertToHertz(frequency, units) > 1000)
             {
                 newFrequency = frequency / 1000;
-                newUnits = InstrumentObject.FrequencyUnit.Kilohertz;
+                newUnits = InstrumentObject.FrequencyUnit.kHz;
             }
             else if (InstrumentObject.ConvertToHertz(frequency, units) > 1000000)
             {
                 newFrequency = frequency / 1000000;
-                newUnits = InstrumentObject.FrequencyUnit.Megahertz;
+                newUnits = InstrumentObject.FrequencyUnit.MHz;
             }
             else if (InstrumentObject.ConvertToHertz(frequency, units) > 1000000000)
             {
                 newFrequency = frequency / 1000000000;
-                newUnits = InstrumentObject.FrequencyUnit.Gigahertz;
+                newUnits = InstrumentObject.FrequencyUnit.GHz;
             }
             else
             {

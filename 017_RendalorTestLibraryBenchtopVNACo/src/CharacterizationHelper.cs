@@ -301,7 +301,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
 
                     // A matching entry whose interface is NONE is skipped, and the search
                     // continues with the next key.
-                    if (equipInterfaceType != InstrumentObject.HWInterfaceType.NONE)
+                    if (equipInterfaceType != InstrumentObject.HWInterfaceType.None)
                     {
                         equipAddress = temp.Value[1].ToString();
                         return true;

@@ -344,9 +344,9 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
             {
                 if (device.IsSessionOpen)
                 {
-                    // NOOP is used here to leave the sweep running continuously, while
-                    // TurnOffVnaAndClose uses HOLD and switches the RF off.
-                    device.SetHoldFunction(channel, VectorNetworkAnalyzer_Base.HoldMode.NOOP);
+                    // Continuous_Sweep leaves the sweep running continuously, while
+                    // TurnOffVnaAndClose uses Hold and switches the RF off.
+                    device.SetHoldFunction(channel, VectorNetworkAnalyzer_Base.HoldMode.Continuous_Sweep);
                     device.CloseSession();
                 }
                 device = null;
@@ -361,7 +361,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
             {
                 if (device.IsSessionOpen)
                 {
-                    device.SetHoldFunction(channel, VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                    device.SetHoldFunction(channel, VectorNetworkAnalyzer_Base.HoldMode.Hold);
                     device.SetHoldModeRfState(InstrumentObject.State.OFF);
                     device.CloseSession();
                 }
@@ -634,7 +634,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
         {
             ReportActivity("Setting DUT: trace count = 1, trace layout = 1-Row 1-Col, format = " + userMsgTraceFormat + ", S - Param = " + sParamResponse);
             device.SetTraceCount(1, 1);
-            device.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.ROW_1_COL_1);
+            device.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R1C1);
             Thread.Sleep(100);
             device.SetActiveTrace(1, 1);
             Thread.Sleep(100);

@@ -2,9 +2,8 @@ using System;
 using Microsoft.VisualBasic;
 using Rendalor.Instrument;
 using Rendalor.Instrument.VectorNetworkAnalyzer;
-using Rendalor.TestLibrary.Common.GenericTestClass;
+using static Rendalor.TestLibrary.Common.GenericTestClass;
 using System.Threading;
-using MatrixLibrary.MicrowaveMatrix;
 using System.Windows.Forms;
 using System.Linq;
 using System.Collections.Generic;
@@ -27,6 +26,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
         /// The pipe name is passed on to the base class and also kept here.
         /// </summary>
         private readonly string m_pipeName;
+
+        // Progress bar percentages of the quick jobs: the first value, each step, and the value before 100.
+        private const int QUICK_TASK_STARTING_PROGRESS = 5;
+        private const int QUICK_STEP_PROGRESS = 3;
+        private const int QUICK_TASK_ENDING_PROGRESS = 95;
 
         /// <summary>
         /// All three arguments go to the base class. This class keeps its own copies as well.

@@ -6,7 +6,7 @@ using System.Threading;
 using System.Windows.Forms;
 
 using Rendalor.DatabaseLibrary;
-using Rendalor.Instrument.InstrumentObject;
+using static Rendalor.Instrument.InstrumentObject;
 using Rendalor.Instrument.SignalGenerator;
 using Rendalor.Instrument.VectorNetworkAnalyzer;
 using Rendalor.TestLibrary.Common;
