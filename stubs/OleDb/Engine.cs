@@ -154,6 +154,8 @@ namespace OleDbStandIn
                     }
                     Shape(rs, raw, keyInfo);
                     if (keyInfo) KeepWholeKeys(rs, tableRefs);
+                    // Over a join (outer joins give NULLs in NOT NULL columns) every column may be null.
+                    if (tableRefs > 1) foreach (var c in rs.Columns) c.AllowDBNull = true;
                     QualifyDuplicates(rs);
                     last = rs;
                 }
@@ -289,8 +291,13 @@ namespace OleDbStandIn
             foreach (var g in groups.ToList())
             {
                 var cols = g.ToList();
-                if (cols.Select(c => c.Table).Distinct(StringComparer.OrdinalIgnoreCase).Count() < cols.Count || cols.Any(c => c.Table == null)) continue;
-                foreach (var c in cols) c.Name = c.Table + "." + baseName(c);
+                foreach (var c in cols)
+                {
+                    // A table read twice (e.g. through two subqueries) cannot be told apart here: those columns
+                    // keep the plain name, which DataTable.Load numbers.
+                    bool unique = c.Table != null && cols.Count(o => string.Equals(o.Table, c.Table, StringComparison.OrdinalIgnoreCase)) == 1;
+                    c.Name = unique ? c.Table + "." + baseName(c) : baseName(c);
+                }
             }
         }
 
