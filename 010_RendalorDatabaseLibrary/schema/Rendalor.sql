@@ -157,7 +157,6 @@ CREATE TABLE [dbo].[Specifications] (
     [SalesSpecLowerLimit] float NULL,
     [SpecUnits] varchar(50) NULL,
     [SpecDescription] varchar(255) NULL,
-    [OptionCode] varchar(255) NULL,
     [ReportOptionCode] varchar(255) NULL,
     CONSTRAINT [PK_Specifications] PRIMARY KEY CLUSTERED ([SpecsID])
 )
@@ -170,6 +169,7 @@ CREATE TABLE [dbo].[ModelSpecsJoin] (
     [Revision] int NULL,
     [FilterID] int NULL,
     [OptionCode] varchar(255) NULL,
+    [ServiceOptionCode] varchar(255) NULL,
     [DateEffective] datetime NULL,
     [ProductionTest] bit NOT NULL DEFAULT (0),
     [ProductionSequence] int NULL,
@@ -223,6 +223,7 @@ GO
 CREATE TABLE [dbo].[TestSetup] (
     [SetupID] int IDENTITY(1,1) NOT NULL,
     [SetupDescription] varchar(255) NULL,
+    [Equipment] varchar(255) NULL,
     [Prompt] varchar(max) NULL,
     [Picture] varbinary(max) NULL,
     CONSTRAINT [PK_TestSetup] PRIMARY KEY CLUSTERED ([SetupID])
