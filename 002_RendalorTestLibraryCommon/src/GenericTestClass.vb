@@ -243,7 +243,7 @@ Public Class GenericTestClass
             testIDs = selectedTestID
             ' selectedTestID must hold at least one ID, and the first one is the current test.
             testID = testIDs(0)
-            Dim pipebinding As New NetNamedPipeBinding(NetNamedPipeSecurityMode.None)
+            Dim pipebinding As New NetTcpBinding(SecurityMode.None)
             ' With infinite timeouts, a call that waits on the operator, such as a message
             ' box, never faults the channel. A stalled executive also blocks this thread
             ' indefinitely.
@@ -253,7 +253,8 @@ Public Class GenericTestClass
             pipebinding.ReceiveTimeout = TimeSpan.MaxValue
 
             exec = New AppInteractionClient(pipebinding, New EndpointAddress(pipeName))
-            exec.InnerChannel.OperationTimeout = TimeSpan.MaxValue
+            ' The longest a socket waits (about 24.8 days); Mono's TCP channel refuses TimeSpan.MaxValue here.
+            exec.InnerChannel.OperationTimeout = TimeSpan.FromMilliseconds(Integer.MaxValue)
 
             ' allSetupAssets is keyed by setup ID. GetSetupIDsForTest must run before
             ' GetCurrentSetupAssets because it is what sets currentSetupID. With no setups,

@@ -80,9 +80,9 @@ Partial Public Class frmMain
             returnValue = -3
         Finally
             If testObjectType IsNot Nothing AndAlso testObject IsNot Nothing Then
-                ' Dispose is called by name with True, so the test class needs a public instance
-                ' Dispose taking one Boolean.
-                testObjectType.InvokeMember("Dispose", Reflection.BindingFlags.InvokeMethod Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance, Nothing, testObject, New Object() {True})
+                ' Dispose is called by name with no arguments: the test class's public Dispose(),
+                ' which runs its protected Dispose(True).
+                testObjectType.InvokeMember("Dispose", Reflection.BindingFlags.InvokeMethod Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance, Nothing, testObject, Nothing)
             End If
         End Try
 

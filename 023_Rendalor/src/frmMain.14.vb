@@ -552,7 +552,7 @@ Partial Public Class frmMain
 			WriteLog("Adding service end point @ address '" & ipc_name & "'", TraceEventType.Information)
 			' Timeouts are set to the maximum so long executive calls and idle sessions are not
 			' dropped by the binding. Message size is limited only by Integer.MaxValue.
-			Dim binding1 As New NetNamedPipeBinding(NetNamedPipeSecurityMode.None)
+			Dim binding1 As New NetTcpBinding(SecurityMode.None)
 			binding1.MaxReceivedMessageSize = Integer.MaxValue
 			binding1.OpenTimeout = TimeSpan.MaxValue
 			binding1.CloseTimeout = TimeSpan.MaxValue
@@ -566,7 +566,7 @@ Partial Public Class frmMain
 				smb = New ServiceMetadataBehavior
 				host.Description.Behaviors.Add(smb)
 			End If
-			host.AddServiceEndpoint(GetType(IMetadataExchange), MetadataExchangeBindings.CreateMexNamedPipeBinding(), "MEX")
+			host.AddServiceEndpoint(GetType(IMetadataExchange), binding1, "MEX")
 
 			' Step 5 :Start this service.
 			WriteLog("Starting service", TraceEventType.Information)

@@ -43,6 +43,8 @@ Namespace Services
         <DataMember()> Public AssetNumber As String
         <DataMember()> Public IsCharacterized As Boolean
         <DataMember()> Public Manufacturer As String
+        <DataMember()> Public SerialNumber As String
+        <DataMember()> Public IsDUT As Boolean
 
     End Class
 
@@ -57,6 +59,11 @@ Namespace Services
         ''' Shared, so only one operator prompt can be open at a time across all test threads.
         ''' </summary>
         Private Shared messageBoxLock As New Object
+        ''' <summary>
+        ''' Device session storage handles by thread name, then storage name. Shared, because each
+        ''' client channel gets its own service instance.
+        ''' </summary>
+        Private Shared deviceSessionStorage As New Dictionary(Of String, Dictionary(Of String, IntPtr))
 
         Public Function GetAssetsForTest(ByVal threadName As String) As Dictionary(Of Long, List(Of AssetDetails)) Implements IAppInteraction.GetAssetsForTest
             Dim results As Dictionary(Of Long, List(Of List(Of Object)))
@@ -85,6 +92,11 @@ Namespace Services
                     a.AssetNumber = resource(3)
                     a.IsCharacterized = Boolean.Parse(resource(4))
                     a.Manufacturer = resource(5)
+                    ' Serial number and DUT flag follow when the resource carries them.
+                    If resource.Count > 7 Then
+                        a.SerialNumber = resource(6)
+                        a.IsDUT = Boolean.Parse(resource(7))
+                    End If
                     assets(setupID.Key).Add(a)
                 Next
 
@@ -353,6 +365,72 @@ Namespace Services
         Private Sub SetCurrentTestID(ByVal currentTestID As Integer) Implements IAppInteraction.SetCurrentTestID
             testExecutive.CurrentTestID = currentTestID
         End Sub
+        Public Sub UpdateChartAndLabels(ByVal threadName As String, ByVal seriesName As String, ByVal xValue() As Double, ByVal yValue() As Double, ByVal upperLimit() As Double, ByVal lowerLimit() As Double, ByVal axisXlabel As String, ByVal axisYlabel As String) Implements IAppInteraction.UpdateChartAndLabels
+            UpdateChart(threadName, seriesName, xValue, yValue, upperLimit, lowerLimit)
+            SetChartAxisLabels(threadName, axisXlabel, axisYlabel)
+        End Sub
+        Public Sub UpdateChartXValueStringAndLabels(ByVal threadName As String, ByVal seriesName As String, ByVal xValue() As String, ByVal yValue() As Double, ByVal upperLimit() As Double, ByVal lowerLimit() As Double, ByVal axisXlabel As String, ByVal axisYlabel As String) Implements IAppInteraction.UpdateChartXValueStringAndLabels
+            UpdateChartXValueString(threadName, seriesName, xValue, yValue, upperLimit, lowerLimit)
+            SetChartAxisLabels(threadName, axisXlabel, axisYlabel)
+        End Sub
+        Private Sub SetChartAxisLabels(ByVal threadName As String, ByVal axisXlabel As String, ByVal axisYlabel As String)
+            Dim area As System.Windows.Forms.DataVisualization.Charting.ChartArea = GetDeviceStatusByThreadName(threadName).chartResult.ChartAreas(0)
+            area.AxisX.Title = axisXlabel
+            area.AxisY.Title = axisYlabel
+        End Sub
+        ''' <summary>
+        ''' Switches the X axis (frequency) of the device's chart between logarithmic and linear.
+        ''' </summary>
+        Public Sub SetChartLogarithmic(ByVal threadName As String, ByVal isLogarithmic As Boolean) Implements IAppInteraction.SetChartLogarithmic
+            GetDeviceStatusByThreadName(threadName).chartResult.ChartAreas(0).AxisX.IsLogarithmic = isLogarithmic
+        End Sub
+        ''' <summary>
+        ''' The DUT object is shared by the worker's copies, so later tests on this device read the
+        ''' new address through GetDUTInfo.
+        ''' </summary>
+        Public Sub SetInterfaceAddress(ByVal threadName As String, ByVal InterfaceAddress As String) Implements IAppInteraction.SetInterfaceAddress
+            workerLookup(threadName).DUT.Address = InterfaceAddress
+            GetDeviceStatusByThreadName(threadName).InterfaceAddress = InterfaceAddress
+        End Sub
+        ''' <summary>
+        ''' Batch parameter '&lt;position&gt;;&lt;param&gt;'. A device thread runs one unit, so it is the
+        ''' first of a batch of one and has no parameter.
+        ''' </summary>
+        Public Function GetStringParameter(ByVal threadName As String) As String Implements IAppInteraction.GetStringParameter
+            Return "0;"
+        End Function
+        Public Function GetBatchSize(ByVal threadName As String) As Integer Implements IAppInteraction.GetBatchSize
+            Return 1
+        End Function
+        ''' <summary>
+        ''' Returns IntPtr.Zero when nothing is stored under the name.
+        ''' </summary>
+        Public Function GetDeviceSessionStorageHandle(ByVal threadName As String, ByVal storageName As String) As IntPtr Implements IAppInteraction.GetDeviceSessionStorageHandle
+            Dim handle As IntPtr = IntPtr.Zero
+            If deviceSessionStorage.ContainsKey(threadName) Then deviceSessionStorage(threadName).TryGetValue(storageName, handle)
+            Return handle
+        End Function
+        ''' <summary>
+        ''' A handle already stored under the name is freed first.
+        ''' </summary>
+        Public Sub SetDeviceSessionStorageHandle(ByVal threadname As String, ByVal storageName As String, ByVal storageHandle As IntPtr) Implements IAppInteraction.SetDeviceSessionStorageHandle
+            FreeDeviceSessionStorageHandle(threadname, storageName)
+            If Not deviceSessionStorage.ContainsKey(threadname) Then deviceSessionStorage.Add(threadname, New Dictionary(Of String, IntPtr))
+            deviceSessionStorage(threadname)(storageName) = storageHandle
+        End Sub
+        ''' <summary>
+        ''' The handle is a GCHandle the test library allocated in this process; freeing it lets the
+        ''' stored object be collected.
+        ''' </summary>
+        Public Sub FreeDeviceSessionStorageHandle(ByVal threadName As String, ByVal storageName As String) Implements IAppInteraction.FreeDeviceSessionStorageHandle
+            If IsDeviceSessionStorageHandleAllocated(threadName, storageName) Then
+                Runtime.InteropServices.GCHandle.FromIntPtr(deviceSessionStorage(threadName)(storageName)).Free()
+                deviceSessionStorage(threadName).Remove(storageName)
+            End If
+        End Sub
+        Public Function IsDeviceSessionStorageHandleAllocated(ByVal threadName As String, ByVal storageName As String) As Boolean Implements IAppInteraction.IsDeviceSessionStorageHandleAllocated
+            Return deviceSessionStorage.ContainsKey(threadName) AndAlso deviceSessionStorage(threadName).ContainsKey(storageName)
+        End Function
     End Class 'ExecutiveInteraction
 
 End Namespace

@@ -47,5 +47,26 @@ Public Interface IAppInteraction
     Function DisplayMsgBox(ByVal threadName As String, ByVal prompt As String, ByVal buttons As Integer, Optional ByVal setupID As Long = 0) As Integer
     <OperationContract()>
     Sub SetCurrentTestID(ByVal currentTestID As Integer)
+    <OperationContract()>
+    Sub UpdateChartAndLabels(ByVal threadName As String, ByVal seriesName As String, ByVal xValue() As Double, ByVal yValue() As Double, ByVal upperLimit() As Double, ByVal lowerLimit() As Double, ByVal axisXlabel As String, ByVal axisYlabel As String)
+    <OperationContract()>
+    Sub UpdateChartXValueStringAndLabels(ByVal threadName As String, ByVal seriesName As String, ByVal xValue() As String, ByVal yValue() As Double, ByVal upperLimit() As Double, ByVal lowerLimit() As Double, ByVal axisXlabel As String, ByVal axisYlabel As String)
+    <OperationContract()>
+    Sub SetChartLogarithmic(ByVal threadName As String, ByVal isLogarithmic As Boolean)
+    <OperationContract()>
+    Sub SetInterfaceAddress(ByVal threadName As String, ByVal InterfaceAddress As String)
+    <OperationContract()>
+    Function GetStringParameter(ByVal threadName As String) As String
+    <OperationContract()>
+    Function GetBatchSize(ByVal threadName As String) As Integer
+    ' Device session storage: a handle names an object kept in this process, per device thread and storage name.
+    <OperationContract()>
+    Function GetDeviceSessionStorageHandle(ByVal threadName As String, ByVal storageName As String) As IntPtr
+    <OperationContract()>
+    Sub SetDeviceSessionStorageHandle(ByVal threadname As String, ByVal storageName As String, ByVal storageHandle As IntPtr)
+    <OperationContract()>
+    Sub FreeDeviceSessionStorageHandle(ByVal threadName As String, ByVal storageName As String)
+    <OperationContract()>
+    Function IsDeviceSessionStorageHandleAllocated(ByVal threadName As String, ByVal storageName As String) As Boolean
 End Interface
 End Namespace
