@@ -138,6 +138,7 @@ namespace OleDbStandIn
                         rs.Columns.Add(c);
                     }
                     var raw = new List<object[]>();
+                    int before = Native.sqlite3_total_changes(db);
                     while (true)
                     {
                         int rc = Native.sqlite3_step(stmt);
@@ -150,7 +151,7 @@ namespace OleDbStandIn
                     if (cols == 0)
                     {
                         anyDml = true;
-                        total += Native.sqlite3_changes(db);
+                        total += Native.sqlite3_total_changes(db) - before;
                     }
                     Shape(rs, raw, keyInfo);
                     if (keyInfo) KeepWholeKeys(rs, tableRefs);

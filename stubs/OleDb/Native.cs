@@ -43,6 +43,7 @@ namespace OleDbStandIn
         [DllImport(Lib)] public static extern IntPtr sqlite3_column_blob(IntPtr stmt, int i);
         [DllImport(Lib)] public static extern int sqlite3_column_bytes(IntPtr stmt, int i);
         [DllImport(Lib)] public static extern int sqlite3_changes(IntPtr db);
+        [DllImport(Lib)] public static extern int sqlite3_total_changes(IntPtr db);
         [DllImport(Lib)] public static extern int sqlite3_table_column_metadata(IntPtr db, byte[] dbName, byte[] table, byte[] column,
             out IntPtr declType, out IntPtr collSeq, out int notNull, out int primaryKey, out int autoInc);
 
