@@ -243,6 +243,16 @@ namespace OleDbStandIn
                         continue;
                     }
                     if (k.Is("distinctrow")) { o.Add(new Tok(TK.Word, "DISTINCT")); continue; }
+                    // DELETE * FROM t / DELETE t.* FROM t
+                    if (k.Is("delete"))
+                    {
+                        o.Add(k);
+                        int from = NextSig(t, i);
+                        int j = from;
+                        while (j < t.Count && !t[j].Is("from") && (t[j].Kind == TK.Ws || t[j].IsOp("*") || t[j].IsOp(".") || IsIdent(t[j]))) j++;
+                        if (j < t.Count && t[j].Is("from") && j > from) { o.Add(new Tok(TK.Ws, " ")); i = j - 1; }
+                        continue;
+                    }
                     if (k.Is("set")) { inSet[depth] = true; o.Add(k); continue; }
                     if (k.Is("where") || k.Is("from")) { inSet[depth] = false; o.Add(k); continue; }
                     if (k.Is("mod")) { o.Add(new Tok(TK.Op, "%")); continue; }

@@ -86,7 +86,7 @@ namespace OleDbStandIn
             return I(typeof(string), T_WChar, 0, true);
         }
 
-        static readonly Regex CanonicalDate = new Regex(@"^\d{4}-\d{2}-\d{2}( \d{2}:\d{2}:\d{2}(\.\d+)?)?$", RegexOptions.Compiled);
+        static readonly Regex CanonicalDate = new Regex(@"^\d{4}-\d{2}-\d{2} \d{2}:\d{2}:\d{2}$", RegexOptions.Compiled);
 
         /// <summary>Type of an expression column (no declared type), from the values it holds.</summary>
         public static Info FromValues(List<object[]> rows, int c)

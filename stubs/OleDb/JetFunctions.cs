@@ -163,7 +163,7 @@ namespace OleDbStandIn
             Def(e, "jet_date", a => DateTime.Today);
             Def(e, "jet_time", a => AccessTypes.FormatDate(new DateTime(1899, 12, 30) + DateTime.Now.TimeOfDay));
             Def(e, "nz", a => Null(a[0]) ? (a.Length > 1 ? a[1] : "") : a[0]);
-            Def(e, "jet_isnull", a => Null(a[0]));
+            Def(e, "jet_isnull", a => a.Length > 1 ? (Null(a[0]) ? a[1] : a[0]) : (object)Null(a[0]));   // IsNull(x); ISNULL(x, y) as T-SQL
             Def(e, "isnumeric", a => IsNum(a[0]));
             Def(e, "isdate", a => { DateTime d; return a[0] is string s && AccessTypes.TryParseDate(s, out d); });
             Def(e, "clng", a => Null(a[0]) ? null : (object)Round(a[0]));
