@@ -1125,6 +1125,24 @@ Public Class GenericTestClass
         ErrorCode = EXCEPTION
         ExceptionCode = EXCEPTION
         [Error] = EXCEPTION
+        PassCode = PASS
+        NoErrorCode = PASS
+        TS_RETURN_STATUS_PASS = PASS
+        ScpiConnectionError = PASS
+        FailedCode = FAIL
+        FailCode = FAIL
+        TS_RETURN_STATUS_FAIL = FAIL
+        Ready = FAIL
+        NameNotSetCode = ABORT
+        TS_RETURN_STATUS_ABORTED = ABORT
+        UserCancelled = ABORT
+        DeviceCommunicationError = ABORT
+        ErrorGeneral = ABORT
+        NoError = ABORT
+        HardFail = EXCEPTION
+        TS_RETURN_STATUS_ERROR = EXCEPTION
+        MeasurementSoftwareError = EXCEPTION
+        ScpiStringError = EXCEPTION
     End Enum
     ''' <summary>
     ''' Save TraceData/Chart Data/Measurement Data to disk as .txt files
