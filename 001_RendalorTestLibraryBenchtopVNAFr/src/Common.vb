@@ -180,8 +180,8 @@ Friend Class Calibration
             Me.ProgressBar += 3
 
             ReportActivity("Setting ShockLine Start and Stop frequencies to optimal values...")
-            vna.SetStartFreq(300, InstrumentObject.FrequencyUnit.kHz)
-            vna.SetStopFreq(6000, InstrumentObject.FrequencyUnit.MHz)
+            vna.SetStartFreq(1, 300, InstrumentObject.FrequencyUnit.kHz)
+            vna.SetStopFreq(1, 6000, InstrumentObject.FrequencyUnit.MHz)
 
             Me.ProgressBar += 10
 
@@ -563,12 +563,12 @@ Friend Class Calibration
 
             Me.ProgressBar += 5
 
-            Me.SetDUTSngTraceLayoutFormatSParamResponse(vna, sParameterValue, VectorNetworkAnalyzer_Base.DisplayType.One_of_One, "Log-Mag")
+            Me.SetDUTSngTraceLayoutFormatSParamResponse(vna, sParameterValue, VectorNetworkAnalyzer_Base.DisplayType.LogMag, "Log-Mag")
 
             ReportActivity("Setting user defined Parameter type to: " & paramTypeValue & " " & paramTestPortValue & " Driving...")
             ' trackingState and paramDenominatorValue are looked up as "_" plus the spec text,
             ' paramTestPortValue as given. An unknown name throws, and the step ends as Error.
-            vna.SetMeasurementParameter(testPortNumber, 1, Rendalor_MS46000x.MeasurementParameter.LogmagChan1, CType([Enum].Parse(GetType(Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), "_" & trackingState), Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), CType([Enum].Parse(GetType(Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), "_" & paramDenominatorValue), Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), CType([Enum].Parse(GetType(Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), paramTestPortValue), Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter))
+            vna.SetMeasurementParameter(testPortNumber, 1, Rendalor_MS46000x.MeasurementParameter.USR, CType([Enum].Parse(GetType(Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), "_" & trackingState), Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), CType([Enum].Parse(GetType(Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), "_" & paramDenominatorValue), Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), CType([Enum].Parse(GetType(Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter), paramTestPortValue), Instrument.VectorNetworkAnalyzer.Rendalor_MS46000x.MeasurementParameter))
 
             ReportActivity("Setting DUT Y Scale to " & yscaleValue.ToString(locale) & " dB...")
             vna.SetTracePerDivScale(testPortNumber, 1, yscaleValue)

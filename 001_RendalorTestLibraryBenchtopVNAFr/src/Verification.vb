@@ -136,7 +136,7 @@ Partial Friend Class Verification
             vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear)
 
             ReportActivity("Setting DUT to Single channel display layout and making it Active...")
-            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
             vna.SetActiveChannel(1)
             ProgressBar += 3
 
@@ -144,7 +144,7 @@ Partial Friend Class Verification
             vna.SetTraceCount(1, 1)
 
             ReportActivity("Setting DUT Trace Display format to one trace display and make it active...")
-            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
 
             vna.SetActiveTrace(1, 1)
 
@@ -196,10 +196,10 @@ Partial Friend Class Verification
             End If
 
             ReportActivity("Setting DUT to External Trigger...")
-            vna.SetTriggerSource(Rendalor_MS46000x.TriggerSource.External)
+            vna.SetTriggerSource(Rendalor_MS46000x.TriggerSource.EXT)
 
             ' Only an INTERNAL read-back is rejected; any other value is taken as external.
-            If vna.GetTriggerSource = Rendalor_MS46000x.TriggerSource.INTERNAL Then
+            If vna.GetTriggerSource = Rendalor_MS46000x.TriggerSource.INT Then
                 Throw New InstrumentException("Failed to switch DUT Trigger Source to External")
             End If
 
@@ -324,7 +324,7 @@ Partial Friend Class Verification
             vna.Preset()
 
             ReportActivity("Setting DUT trace display format 4-Rows & 4-Columns trace-1 active...")
-            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Grid4Row4Col)
+            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R4C4)
             vna.SetActiveTrace(1, 1)
             ProgressBar += 3
 
@@ -357,11 +357,11 @@ Partial Friend Class Verification
                 fgen.SetSyncState(InstrumentObject.State.ON)
 
                 ReportActivity("Setting DUT to external trigger...")
-                vna.SetTriggerSource(Rendalor_MS46000x.TriggerSource.External)
+                vna.SetTriggerSource(Rendalor_MS46000x.TriggerSource.EXT)
 
                 ' This check is strict: anything other than External fails, whereas ExtTriggerTest
                 ' rejects only INTERNAL.
-                If vna.GetTriggerSource <> Rendalor_MS46000x.TriggerSource.External Then
+                If vna.GetTriggerSource <> Rendalor_MS46000x.TriggerSource.EXT Then
                     Throw New InstrumentException("Failed to switch DUT trigger source to external")
                 End If
 
@@ -492,13 +492,13 @@ Partial Friend Class Verification
             ' The trigger is restored before the Cancel check, so a Cancel at the previous prompt
             ' still leaves the DUT on internal trigger before the throw.
             ReportActivity("Restore setting DUT to Internal Trigger...")
-            vna.SetTriggerSource(Rendalor_MS46000x.TriggerSource.INTERNAL)
+            vna.SetTriggerSource(Rendalor_MS46000x.TriggerSource.INT)
 
             If iRetValue = MsgBoxResult.Cancel Then
                 Throw New OperationCanceledException("User voluntarily canceled test... =")
             ElseIf iRetValue = MsgBoxResult.Yes Then        ' if Yes then Continue
 
-                If vna.GetTriggerSource <> Rendalor_MS46000x.TriggerSource.INTERNAL Then
+                If vna.GetTriggerSource <> Rendalor_MS46000x.TriggerSource.INT Then
                     Throw New InstrumentException("Failed to switch DUT Trigger Source to Internal")
                 End If
                 If portsCount > 2 Then
@@ -650,8 +650,8 @@ Partial Friend Class Verification
             ' below 1 GHz.
             If vna.ModelNumber.ToUpper(locale).Contains("MS465") Then
                 ReportActivity("Setting ShockLine Start and Stop frequencies to optimal values...")
-                vna.SetStartFreq(300, VectorNetworkAnalyzer_Base.FrequencyUnit.KHz)
-                vna.SetStopFreq(8000, VectorNetworkAnalyzer_Base.FrequencyUnit.MHz)
+                vna.SetStartFreq(1, 300, VectorNetworkAnalyzer_Base.FrequencyUnit.KHz)
+                vna.SetStopFreq(1, 8000, VectorNetworkAnalyzer_Base.FrequencyUnit.MHz)
             End If
 
             ReportActivity("Setting DUT Receiver configuration mode to STANDARD...")
@@ -667,7 +667,7 @@ Partial Friend Class Verification
             vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear)
 
             ReportActivity("Setting DUT to Single channel display layout and making it Active...")
-            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
             vna.SetActiveChannel(1)
             ProgressBar += 3
 
@@ -675,7 +675,7 @@ Partial Friend Class Verification
             vna.SetTraceCount(1, 1)
 
             ReportActivity("Setting DUT Trace Display format to one trace display and make it active...")
-            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
 
             vna.SetActiveTrace(1, 1)
 
@@ -1007,7 +1007,7 @@ Partial Friend Class Verification
             vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear)
 
             ReportActivity("Setting DUT to Single channel display layout and making it Active...")
-            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
             vna.SetActiveChannel(1)
             ProgressBar += 3
 
@@ -1015,7 +1015,7 @@ Partial Friend Class Verification
             vna.SetTraceCount(1, 1)
 
             ReportActivity("Setting DUT Trace Display format to one trace display and make it active...")
-            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
 
             vna.SetActiveTrace(1, 1)
 
@@ -1294,7 +1294,7 @@ Partial Friend Class Verification
             vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear)
 
             ReportActivity("Setting DUT to Single channel display layout and making it Active...")
-            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
             vna.SetActiveChannel(1)
             ProgressBar += 3
 
@@ -1302,7 +1302,7 @@ Partial Friend Class Verification
             vna.SetTraceCount(1, 1)
 
             ReportActivity("Setting DUT Trace Display format to one trace display and make it active...")
-            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
 
             vna.SetActiveTrace(1, 1)
 
@@ -1628,8 +1628,8 @@ Partial Friend Class Verification
                 Dim startFreq As Decimal = vna.GetStartFreq(1)
                 If startFreq < 1000000000 Then
                     ReportActivity("Setting ShockLine Start and Stop frequencies to optimal values...")
-                    vna.SetStartFreq(300, VectorNetworkAnalyzer_Base.FrequencyUnit.KHz)
-                    vna.SetStopFreq(8000, VectorNetworkAnalyzer_Base.FrequencyUnit.MHz)
+                    vna.SetStartFreq(1, 300, VectorNetworkAnalyzer_Base.FrequencyUnit.KHz)
+                    vna.SetStopFreq(1, 8000, VectorNetworkAnalyzer_Base.FrequencyUnit.MHz)
                 End If
 
             End If
@@ -1639,7 +1639,7 @@ Partial Friend Class Verification
             vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear)
 
             ReportActivity("Setting DUT to Single channel display layout and making it Active...")
-            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
             vna.SetActiveChannel(1)
             ProgressBar += 3
 
@@ -1647,7 +1647,7 @@ Partial Friend Class Verification
             vna.SetTraceCount(1, 1)
 
             ReportActivity("Setting DUT Trace Display format to one trace display and make it active...")
-            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Single)
+            vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R1C1)
 
             vna.SetActiveTrace(1, 1)
 
@@ -1760,7 +1760,7 @@ Partial Friend Class Verification
             SetDUTSngTraceLayoutFormatSParamResponse(vna, specSParam, Rendalor_MS46000x.DisplayType.LogMagnitude, "LogMag")
 
             ReportActivity("Setting DUT IF Bandwidth to " & specIFBW.ToString(locale) & " Hz...")
-            vna.SetIFBW(1, specIFBW)
+            vna.SetIFBW(1, CLng(specIFBW))
             ReportActivity("Setting DUT Y Scale to " & specYScale.ToString(locale) & " dB...")
             vna.SetTracePerDivScale(1, 1, specYScale)
             ReportActivity("Setting DUT Reference Level to " & specRefLevel.ToString(locale) & " dB...")
@@ -2429,7 +2429,7 @@ Partial Friend Class Verification
             ReportActivity("DUT receiver calibration is set ON....")
 
             ReportActivity("Setting DUT Receiver configuration mode to Multiple Source...")
-            vna.SetReceiverConfiguration(channel, Rendalor_MS46000x.ReceiverConfiguration.MULIPLE_SOURCE)
+            vna.SetReceiverConfiguration(channel, Rendalor_MS46000x.ReceiverConfiguration.MultiSource)
             ProgressBar += 10
 
             'clear previous offsets
@@ -2456,11 +2456,11 @@ Partial Friend Class Verification
             vna.StoreTraceToMemory(1)
             ReportActivity("Setting trace Math operation to division...")
             ' Current Trace divided by memory trace
-            vna.SetTraceMemoryMathOperation(channel, Rendalor_MS46000x.MathOperation.Division)
+            vna.SetTraceMemoryMathOperation(channel, Rendalor_MS46000x.MathOperation.DIV)
 
             ReportActivity("Displaying new normalized trace (current trace / memory trace)")
             ' display result of operation
-            vna.SetTraceMemoryDisplayOperation(channel, Rendalor_MS46000x.TraceMemDisplayOp.Data_operation_memory)
+            vna.SetTraceMemoryDisplayOperation(channel, Rendalor_MS46000x.TraceMemDisplayOp.DMM)
             ' Issue Trigger to DUT, Wait for Sweep Complete
             ReportActivity("Trigger Sweep...")
             vna.TriggerSweep()
@@ -2677,7 +2677,7 @@ Partial Friend Class Verification
 
     Public Function HarmonicDistortionUsingSPA_Initialize(ByVal iteration As Integer, ByRef args As List(Of Object)) As Integer
         Dim resultCode As ReturnCode = ReturnCode.ErrorCode
-        Dim spa As Rendalor_HandHeld_SH = Nothing
+        Dim spa As SpectrumAnalyzer.Rendalor_HandHeld_SH = Nothing
         Dim extVNA As Rendalor_MS46000x = Nothing
 
 
@@ -2705,7 +2705,7 @@ Partial Friend Class Verification
             Dim specSPAAvgCnt As Integer = Convert.ToInt32(specStimulusValues(3).Trim())                  'SPA Avg Count
 
             ' open sessions, reset from gpib list.
-            spa = DirectCast(GetSpectrumAnalyzers(assets, 1)(0), Rendalor_HandHeld_SH)
+            spa = DirectCast(GetSpectrumAnalyzers(assets, 1)(0), SpectrumAnalyzer.Rendalor_HandHeld_SH)
             ' The DUT object is created before the operator prompt, but its session is opened only
             ' after the prompt is accepted.
             extVNA = New Rendalor_MS46000x(devInfo.InterfaceType, devInfo.InterfaceAddress)
@@ -2820,7 +2820,7 @@ Partial Friend Class Verification
     Public Function HarmonicDistortionUsingSPA_Iterate(ByVal iteration As Integer, ByRef args As List(Of Object)) As Integer
         Dim resultCode As ReturnCode = ReturnCode.ErrorCode
         Dim vna As Rendalor_MS46000x = DirectCast(args.Item(0), Rendalor_MS46000x)
-        Dim spa As Rendalor_HandHeld_SH = DirectCast(args.Item(1), Rendalor_HandHeld_SH)
+        Dim spa As SpectrumAnalyzer.Rendalor_HandHeld_SH = DirectCast(args.Item(1), SpectrumAnalyzer.Rendalor_HandHeld_SH)
 
         Try
             ProgressBar = 20
@@ -3028,8 +3028,8 @@ Partial Friend Class Verification
             Thread.Sleep(1500)
             ProgressBar = 95
             SaveResultsIntoDatabase(CBool(testStatus), maxDelta, "Max : " & maxDelta.ToString() & " dBc", behFreq, "Max : " & behFreq.ToString() & " MHz", "", dtTempResult)
-            ' Sweep mode is returned to AUTO here after GetPeakValues set it for each reading.
-            spa.SetSweepMode(SpectrumAnalyzer_Base.SweepModeEnum.AUTO)
+            ' Sweep mode is returned to continuous here after GetPeakValues set it to single for each reading.
+            spa.SetSweepMode(SpectrumAnalyzer_Base.SweepModeEnum.Continuous_Sweep)
 
             Return testStatus
         Catch ex As ThreadAbortException
@@ -3079,7 +3079,7 @@ Partial Friend Class Verification
     End Function
 
     ' Take Sweep Measurement
-    Public Function SweepAndWait(ByRef extSPA As Rendalor_HandHeld_SH, ByVal timeoutInSeconds As Integer) As Boolean
+    Public Function SweepAndWait(ByRef extSPA As SpectrumAnalyzer.Rendalor_HandHeld_SH, ByVal timeoutInSeconds As Integer) As Boolean
         ' The sweep is triggered and then polled once a second, so the total wait is about 1 s
         ' plus timeoutInSeconds.
         extSPA.TriggerSweep()
@@ -3112,7 +3112,7 @@ Partial Friend Class Verification
     End Function
 
     ' Get value at specified frequency
-    Public Function GetPeakValues(ByVal extSPA As Rendalor_HandHeld_SH, ByVal frequencyInHz As Decimal) As Double
+    Public Function GetPeakValues(ByVal extSPA As SpectrumAnalyzer.Rendalor_HandHeld_SH, ByVal frequencyInHz As Decimal) As Double
         Dim returnValue As Double = 0
         Dim maxAmp As Decimal = 0
 
@@ -3121,7 +3121,7 @@ Partial Friend Class Verification
         ' level.
         extSPA.SetMarkerToXValue(1, frequencyInHz, "Hz")
         ' To prevent picket fencing
-        extSPA.SetDetectionMethod(SpectrumAnalyzer.Rendalor_HandHeld_SH.DetectionMethodEnum.Peak)
+        extSPA.SetDetectionMethod(SpectrumAnalyzer.Rendalor_HandHeld_SH.DetectionMethodEnum.POSitive)
         'To prevent RF control error
         extSPA.SetSweepMode(CType(0, SpectrumAnalyzer_Base.SweepModeEnum))
         ' Wait for full sweep.

@@ -104,6 +104,7 @@ Public Class VectorNetworkAnalyzer_Base
         ImpedanceImaginary
         ImpedanceMag
         ImpedanceReal
+        LogMagnitude = LogMag
 
     End Enum
 
@@ -211,6 +212,8 @@ Public Class VectorNetworkAnalyzer_Base
         Continuous_Sweep
         Hold
         Single_Sweep
+        Continuous = Continuous_Sweep
+        SingleSweep = Single_Sweep
     End Enum
 
     ''' <summary>

@@ -338,7 +338,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
         }
 
         // Communication with DUT is done as VNA type object, if the test needs to be performed under DUT user mode then close VNA object and re-open in DUT mode in your test
-        protected void ReturnVNAToContinuousSweepCloseDUTSession(ref Rendalor_MS46000x device, int channel)
+        protected void ReturnVNAToContinuousSweepCloseDUTSession(ref Rendalor_MS46000x device, int channel = 1)
         {
             if (device is not null)
             {
@@ -355,7 +355,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
 
         // After performing measurement (or test) we must close the VNA session otherwise it will occupy the instrument resource
         // In general we turn off the power sweep on any active trace that was used within the test and close the session
-        protected void TurnOffVnaAndClose(ref Rendalor_MS46000x device, int channel)
+        protected void TurnOffVnaAndClose(ref Rendalor_MS46000x device, int channel = 1)
         {
             if (device is not null)
             {
