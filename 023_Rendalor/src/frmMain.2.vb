@@ -88,13 +88,12 @@ Partial Public Class frmMain
                 ' year>_12.txt, because AddMonths(-1) also moves the year back.
                 Dim previousLogFile As String = currentLogfile.Remove(currentLogfile.Length - 4) & "_" & String.Format("{0}_{1}.txt", Now.AddMonths(-1).Year, Now.AddMonths(-1).Month)
                 ' Archiving happens only on the first start in a month; later starts keep
-                ' appending to the current log. RenameFile takes a bare file name, hence the
-                ' Substring.
+                ' appending to the current log. RenameFile takes a bare file name.
                 If Not File.Exists(previousLogFile) Then
                     ' Close existing log file to release the file handle
                     My.Application.Log.DefaultFileLogWriter.Close()
                     ' Rename log file to archive
-                    My.Computer.FileSystem.RenameFile(currentLogfile, previousLogFile.Substring(previousLogFile.LastIndexOf("\") + 1))
+                    My.Computer.FileSystem.RenameFile(currentLogfile, Path.GetFileName(previousLogFile))
                 End If
             End If
 
