@@ -139,6 +139,8 @@ CREATE TABLE [dbo].[Tests] (
     [TestFlowID] int NULL,
     [ResultTypeID] int NULL,
     [ExtTestGroupTitle] varchar(255) NULL,
+    [TestType] int NULL,
+    [PredecessorTestID] int NULL,
     [LibraryName] varchar(255) NULL,
     [ClassName] varchar(255) NULL,
     [MethodName] varchar(255) NULL,
@@ -207,6 +209,7 @@ CREATE TABLE [dbo].[TestAttributes] (
     [TestID] int NOT NULL,
     [TestKey] varchar(255) NOT NULL,
     [TestValue] varchar(max) NULL,
+    [Strength] int NULL,
     CONSTRAINT [PK_TestAttributes] PRIMARY KEY CLUSTERED ([TaID])
 )
 GO
@@ -214,8 +217,10 @@ GO
 CREATE TABLE [dbo].[ExtReportDetail] (
     [ExtReportID] int IDENTITY(1,1) NOT NULL,
     [GroupTitle] varchar(255) NULL,
+    [GroupSubTitle] varchar(255) NULL,
     [TestTitle] varchar(255) NULL,
     [MeasurementTitle] varchar(255) NULL,
+    [ReportSequence] varchar(50) NULL,
     CONSTRAINT [PK_ExtReportDetail] PRIMARY KEY CLUSTERED ([ExtReportID])
 )
 GO
@@ -251,8 +256,18 @@ CREATE TABLE [dbo].[TestPoints] (
     [TestPointSequence] int NULL,
     [Reported] bit NULL,
     [IsCurrent] bit NULL,
-    [Parameter1] varchar(255) NULL,
-    [Parameter2] varchar(255) NULL,
+    [Parameter1] float NULL,
+    [Parameter1Unit] varchar(50) NULL,
+    [Parameter2] float NULL,
+    [Parameter2Unit] varchar(50) NULL,
+    [Parameter3] float NULL,
+    [Parameter3Unit] varchar(50) NULL,
+    [Parameter4] float NULL,
+    [Parameter4Unit] varchar(50) NULL,
+    [Parameter5] float NULL,
+    [Parameter5Unit] varchar(50) NULL,
+    [StringParameter] varchar(max) NULL,
+    [StringParameterDescription] varchar(255) NULL,
     CONSTRAINT [PK_TestPoints] PRIMARY KEY CLUSTERED ([TestPointID])
 )
 GO
@@ -334,13 +349,13 @@ CREATE TABLE [dbo].[Measurements] (
     [SpecsID] int NOT NULL,
     [SessionID] int NULL,
     [DateRevised] datetime NOT NULL,
-    [Result] varchar(max) NULL,
+    [Result] float NULL,
     [Passed] bit NULL,
     [MoreTesting] bit NOT NULL DEFAULT (0),
     [AssetUsed] varchar(max) NULL,
     [MeasurementFile] varbinary(max) NULL,
     [TestTime] float NULL,
-    [ResultLocation] int NULL,
+    [ResultLocation] float NULL,
     [ResultLocationDescription] varchar(255) NULL,
     [ResultDescription] varchar(255) NULL,
     [ResultUncertainty] varchar(50) NULL,
@@ -351,7 +366,7 @@ GO
 CREATE TABLE [dbo].[TestPointResults] (
     [MeasurementID] int NOT NULL,
     [TestPointID] int NOT NULL,
-    [Result] varchar(max) NULL,
+    [Result] float NULL,
     [PassFlag] int NULL,
     CONSTRAINT [PK_TestPointResults] PRIMARY KEY CLUSTERED ([MeasurementID], [TestPointID])
 )
@@ -370,11 +385,11 @@ GO
 CREATE TABLE [dbo].[Assets] (
     [AssetID] int IDENTITY(1,1) NOT NULL,
     [AssetNumber] varchar(50) NULL,
-    [Description] varchar(255) NULL,
-    [Manufacturer] varchar(255) NULL,
-    [ModelNumber] varchar(255) NULL,
-    [SerialNumber] varchar(255) NULL,
-    [CalDueDate] datetime NULL,
+    [AssetDescription] varchar(255) NULL,
+    [AssetManufacturer] varchar(255) NULL,
+    [AssetModel] varchar(255) NULL,
+    [AssetSerialNumber] varchar(255) NULL,
+    [AssetCalDueDate] datetime NULL,
     [AssetCalRequired] bit NULL,
     [CertificateType] int NULL,
     CONSTRAINT [PK_Assets] PRIMARY KEY CLUSTERED ([AssetID])

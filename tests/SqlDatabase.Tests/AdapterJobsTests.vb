@@ -136,7 +136,7 @@ Public Class AdapterJobsTests
         row("DateRevised") = New Date(2024, 5, 6, 7, 8, 9)
         row("Passed") = True
         row("MoreTesting") = False
-        row("Result") = "-21.5"
+        row("Result") = -21.5
         row("TestTime") = 1.6
         row("Station") = "Station 1"
         row("LibraryVersion") = "Lib 2.1"
@@ -151,13 +151,56 @@ Public Class AdapterJobsTests
         Assert.True(_adapter.GetMeasurementResultLatest(latest, "SN3001", model.Name, Adapter.StationType.Production,
                                                         "Test,Result,Passed,DateRevised,Station,MeasurementFile"), String.Join(vbLf, _errors))
         Assert.Equal(1, latest.Rows.Count)
-        Assert.Equal("-21.5", latest.Rows(0)("Result"))
+        Assert.Equal(-21.5, latest.Rows(0)("Result"))
         Assert.Equal(True, latest.Rows(0)("Passed"))
         Assert.Equal(New Date(2024, 5, 6, 7, 8, 9), latest.Rows(0)("DateRevised"))
         Assert.Equal("Station 1", latest.Rows(0)("Station"))
         Assert.Equal(file, CType(latest.Rows(0)("MeasurementFile"), Byte()))
         ' The measurement carries the product's firmware version back to the product.
         Assert.Equal("1.2.3", _server.Query("SELECT FWVersion FROM Products WHERE ProductID=" & productID).Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateMeasurement_OverwritesTheLatestResultAndItsFile()
+        Dim model = NewModel()
+        Dim specsID = NewSpec(model.ID, "Insertion Loss", 1)
+        Dim productID = NewProduct(model.ID, "SN3501")
+        Dim measurements As New DataTable
+        Assert.True(_adapter.GetTableColumnSchema(measurements, "Measurements"))
+        Dim row = measurements.NewRow()
+        row("ProductID") = productID
+        row("SpecsID") = specsID
+        row("DateRevised") = New Date(2024, 7, 1, 8, 0, 0)
+        row("Passed") = False
+        row("MoreTesting") = False
+        row("Result") = 3.25
+        row("Station") = "Station 1"
+        measurements.Rows.Add(row)
+        Assert.True(_adapter.AddMeasurements(measurements, New DataTable), String.Join(vbLf, _errors))
+
+        ' As the test library overwrites a record: the latest row, imported, accepted, then changed.
+        Dim latest As New DataTable
+        Assert.True(_adapter.GetMeasurementResultLatest(latest, "SN3501", model.Name, Adapter.StationType.Production, "MeasurementID"))
+        Dim update As New DataTable
+        Assert.True(_adapter.GetTableColumnSchema(update, "Measurements"))
+        update.ImportRow(latest.Rows(0))
+        update.AcceptChanges()
+        update.Rows(0)("ProductID") = productID
+        update.Rows(0)("SpecsID") = specsID
+        update.Rows(0)("FirmwareVersion") = "1.0.1"
+        update.Rows(0)("Result") = 0.5
+        update.Rows(0)("Passed") = True
+        update.Rows(0)("DateRevised") = New Date(2024, 7, 2, 9, 30, 0)
+        update.Rows(0)("MeasurementFile") = New Byte() {7, 8, 9}
+        Assert.True(_adapter.UpdateMeasurement(update), String.Join(vbLf, _errors))
+
+        latest = New DataTable
+        Assert.True(_adapter.GetMeasurementResultLatest(latest, "SN3501", model.Name, Adapter.StationType.Production, "Result,Passed,DateRevised,MeasurementFile"))
+        Assert.Equal(1, latest.Rows.Count)
+        Assert.Equal(0.5, latest.Rows(0)("Result"))
+        Assert.Equal(True, latest.Rows(0)("Passed"))
+        Assert.Equal(New Date(2024, 7, 2, 9, 30, 0), latest.Rows(0)("DateRevised"))
+        Assert.Equal(New Byte() {7, 8, 9}, CType(latest.Rows(0)("MeasurementFile"), Byte()))
     End Sub
 
     <Fact>
