@@ -1143,6 +1143,52 @@ Public Class GenericTestClass
         TS_RETURN_STATUS_ERROR = EXCEPTION
         MeasurementSoftwareError = EXCEPTION
         ScpiStringError = EXCEPTION
+        ' Names the power, RF performance and aux-feature libraries use (meaning as in their catch/return paths)
+        TEST_PASS = PASS
+        OperationSuccess = PASS
+        QuitCode = PASS
+        CONTINUE_WITH_SUCCESS = PASS
+        TERMINATE_WITH_SUCCESS = PASS
+        TEST_COMPLETE = PASS
+        noErrorRet = PASS
+        testExecuted = PASS
+        TestFail = FAIL
+        TEST_FAIL = FAIL
+        ERROR_FAIL = FAIL
+        OperationFailure = FAIL
+        errorRet = FAIL
+        [Default] = ABORT
+        ERROR_CANCELLED = ABORT
+        FAILTerminate = ABORT
+        InternalErrorCode = ABORT
+        NoTestPerformed = ABORT
+        NotPerformed = ABORT
+        OperationCancelledByUser = ABORT
+        OperatorCancelled = ABORT
+        SKIP = ABORT
+        SessionError = ABORT
+        TERMINATE_WITH_ERROR = ABORT
+        TEST_ABORTED = ABORT
+        TestAbortedManually = ABORT
+        TestFailError = ABORT
+        TestTerminatedByUserIntevention = ABORT
+        abortRet = ABORT
+        testNotExecuted = ABORT
+        COMMAND_ERROR = EXCEPTION
+        ConfigurationError = EXCEPTION
+        ERROR_EXCEPTION = EXCEPTION
+        FunctionError = EXCEPTION
+        InitializingErrorShutdown = EXCEPTION
+        InvalidConditionErrorCode = EXCEPTION
+        SystemError = EXCEPTION
+        SystemOrMeasurementErrorOccurred = EXCEPTION
+        TEST_ERROR_RETURN = EXCEPTION
+        TerminatingErrorShutdown = EXCEPTION
+        TestAbortedError = EXCEPTION
+        TestExecutionError = EXCEPTION
+        TestingErrorShutdown = EXCEPTION
+        UnspecifiedError = EXCEPTION
+        errorTerminate = EXCEPTION
     End Enum
     ''' <summary>
     ''' Save TraceData/Chart Data/Measurement Data to disk as .txt files

@@ -2279,6 +2279,7 @@ Public Class Rendalor_MS46000x
         FSEGMent
         ISEGMent
         POWer
+        Segment = FSEGMent
     End Enum
 
     Public Enum TraceMemDisplayOp

@@ -105,6 +105,12 @@ Public Class VectorNetworkAnalyzer_Base
         ImpedanceMag
         ImpedanceReal
         LogMagnitude = LogMag
+        LogarithmicMagInDb = LogMag
+        LOGMAG_5 = LogMag
+        Mag = LogMag
+        ForwardReflective = LogMag
+        PHASE_6 = Phase
+        PhaseInDegree = Phase
 
     End Enum
 
@@ -214,6 +220,10 @@ Public Class VectorNetworkAnalyzer_Base
         Single_Sweep
         Continuous = Continuous_Sweep
         SingleSweep = Single_Sweep
+        CONT = Continuous_Sweep
+        Run = Continuous_Sweep
+        [On] = Hold
+        [Off] = Continuous_Sweep
     End Enum
 
     ''' <summary>

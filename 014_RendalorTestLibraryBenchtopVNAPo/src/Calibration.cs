@@ -66,8 +66,8 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Opening Power Meter session...");
                 pm.OpenSession(60000, false, true, true);
 
-                if (!VerifyPowerSensor(pm, PowerMeter_Base.SensorPort.PortA, freqaux)) throw new Exception("Failed to verify Power sensor on port A");
-                if (!VerifySensorCalibration(pm, PowerMeter_Base.SensorPort.PortA)) throw new Exception("Failed to calibrate Power Sensor on Port A");
+                if (!VerifyPowerSensor(pm, PowerMeter_Base.SensorPort.A, freqaux)) throw new Exception("Failed to verify Power sensor on port A");
+                if (!VerifySensorCalibration(pm, PowerMeter_Base.SensorPort.A)) throw new Exception("Failed to calibrate Power Sensor on Port A");
 
                 ProgressBar += 5;
 
@@ -76,13 +76,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 pm.Reset();
                 pm.SetChannelConfiguration(PowerMeter_Base.ChannelNumber.ChannelA, PowerMeter_Base.ChannelConfiguration.SingleChannelA);
                 pm.SetChannelResolution(PowerMeter_Base.ChannelNumber.ChannelA, 2);
-                pm.SetAutoLowLevelAveraging(PowerMeter_Base.SensorPort.PortA, PowerMeter_Base.LowLevelAveragingMode.LowLevelAveragingOff);
-                pm.SetAveraging(PowerMeter_Base.SensorPort.PortA, PowerMeter_Base.AveragingType.Normal);
+                pm.SetAutoLowLevelAveraging(PowerMeter_Base.SensorPort.A, PowerMeter_Base.LowLevelAveragingMode.OFF);
+                pm.SetAveraging(PowerMeter_Base.SensorPort.A, PowerMeter_Base.AveragingType.AUTO);
 
                 ReportActivity("Set Power Meter Offset Mode to FIXED Offset...");
-                pm.SetSensorOffsetMode(PowerMeter_Base.SensorPort.PortA, PowerMeter_Base.SensorOffsetMode.FixedOffset);
+                pm.SetSensorOffsetMode(PowerMeter_Base.SensorPort.A, PowerMeter_Base.SensorOffsetMode.FIXED);
                 ReportActivity("Set Power Meter Offset value to " + offset + " dB...");
-                pm.SetSensorOffsetValue(PowerMeter_Base.SensorPort.PortA, offset);
+                pm.SetSensorOffsetValue(PowerMeter_Base.SensorPort.A, offset);
 
                 ProgressBar += 3;
 
@@ -203,7 +203,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // The upper limit is passed as 100.0. A false result aborts through
                 // OperationCanceledException, which the general catch reports as an execution
                 // error.
-                if (!CheckDutTemperature(vna, minTemp, 100.0))
+                if (!CheckDutTemperature(vna, minTemp, 100.0, 10))
                     throw new OperationCanceledException("DUT Failed to reach Correct temperature");
 
                 ReportActivity("Performing VCO Calibration...");
@@ -292,7 +292,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.Preset(false);
                 ProgressBar += 3;
 
-                if (!CheckDutTemperature(vna, minTemp, 100.0))
+                if (!CheckDutTemperature(vna, minTemp, 100.0, 10))
                     throw new OperationCanceledException("DUT Failed to reach Correct temperature");
 
                 ReportActivity("Performing IF Gain Calibration...");

@@ -162,7 +162,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // closes it again, so a failure in a later step does not leave it open.
                 powerMeter.OpenSession(60000, false, true, true);
 
-                PowerMeter_Base.SensorPort sensorPort = PowerMeter_Base.SensorPort.PortA;
+                PowerMeter_Base.SensorPort sensorPort = PowerMeter_Base.SensorPort.A;
                 PowerMeter_Base.ChannelNumber channel1 = PowerMeter_Base.ChannelNumber.Number1;
                 PowerMeter_Base.ChannelConfiguration singleChanConfig =
                     PowerMeter_Base.ChannelConfiguration.Single;
@@ -173,7 +173,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                     // use Port B on the power meter... if we are using one
                     strVerifyPwrSnsr = "Failed to verify Power sensor on port B";
                     strCalPwrSnsr = "Failed to calibrate Power Sensor on Port B";
-                    sensorPort = PowerMeter_Base.SensorPort.PortB;
+                    sensorPort = PowerMeter_Base.SensorPort.B;
                     singleChanConfig = PowerMeter_Base.ChannelConfiguration.Single2;
                 }
                 // In two-sensor mode both ports A and B must pass the sensor and calibration
@@ -184,16 +184,16 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                     // use Port A and B on the power meter... if we are using one
                     strVerifyPwrSnsr = "Failed to verify Power sensor on port A";
                     strCalPwrSnsr = "Failed to calibrate Power Sensor on Port A";
-                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.PortA, false))
+                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.A, false))
                         throw new Exception(strVerifyPwrSnsr);
-                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.PortA))
+                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.A))
                         throw new Exception(strCalPwrSnsr);
 
                     strVerifyPwrSnsr = "Failed to verify Power sensor on port B";
                     strCalPwrSnsr = "Failed to calibrate Power Sensor on Port B";
-                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.PortB, false))
+                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.B, false))
                         throw new Exception(strVerifyPwrSnsr);
-                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.PortB))
+                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.B))
                         throw new Exception(strCalPwrSnsr);
                 }
                 else
@@ -216,19 +216,19 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 powerMeter.SetChannelResolution(channel1, 2);
 
                 powerMeter.SetAutoLowLevelAveraging(sensorPort,
-                                                    PowerMeter_Base.LowLevelAveragingMode.Disable);
+                                                    PowerMeter_Base.LowLevelAveragingMode.OFF);
 
                 if (bUsePowerAverage)
                 {
                     // fixed time averaging is enabled
                     ReportActivity($"Set Power Meter average count to: {nNumOfMeasToAverage}...");
-                    powerMeter.SetAveraging(sensorPort, PowerMeter_Base.AveragingType.Repeat,
+                    powerMeter.SetAveraging(sensorPort, PowerMeter_Base.AveragingType.RPT,
                                             nNumOfMeasToAverage);
                 }
                 else
                 {
                     // no averaging
-                    powerMeter.SetAveraging(sensorPort, PowerMeter_Base.AveragingType.Off, -1);
+                    powerMeter.SetAveraging(sensorPort, PowerMeter_Base.AveragingType.OFF, -1);
                 }
 
                 ProgressBar += 3;
@@ -256,13 +256,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Turning off Phase Compensation...");
                 vna.SetPhaseCompensationState(1, InstrumentObject.State.OFF); // turn off phase compensation
                 ReportActivity("Setting DUT Sweep type to Linear ...");
-                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear); // Set sweep type to Linear
+                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear); // Set sweep type to Linear
                 ReportActivity("Disabling IF Gain Cal ...");
                 vna.SetIfCalState(InstrumentObject.State.OFF);
 
                 // configure for single trace per channel
                 ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveChannel(1);
                 ProgressBar += 3;
 
@@ -270,13 +270,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Setting DUT Trace count to 1 ...");
                 vna.SetTraceCount(1, 1);
                 ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveTrace(1, 1);
 
                 // set up the trace format
                 ReportActivity("Setting DUT to Log Magnitude measurement mode...");
                 vna.SetTraceFormat(1,
-                                   Rendalor_MS46000x.DisplayType.LOGMag);
+                                   Rendalor_MS46000x.DisplayType.LogMag);
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
                 vna.SetSmoothingState(1, InstrumentObject.State.OFF);
                 ReportActivity("Setting DUT Trace averaging to OFF...");
@@ -309,7 +309,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 args.Add(powerMeter);
                 args.Add(sensorPort);
                 args.Add(channel1);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -574,11 +574,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // Both limits are exclusive. A worst reading exactly on a limit fails.
                 if ((double)measPower > lowerLimit && (double)measPower < upperLimit)
                 {
-                    measResult = GenericTestClass.ReturnCode.Pass;
+                    measResult = GenericTestClass.ReturnCode.PASS;
                 }
                 else
                 {
-                    measResult = GenericTestClass.ReturnCode.Fail;
+                    measResult = GenericTestClass.ReturnCode.FAIL;
                 }
                 ProgressBar = 95;
                 // The ReturnCode is converted to bool for the pass flag. This relies on the
@@ -640,7 +640,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.SetHoldFunction(1,
                                     VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.SetHoldModeRfState(InstrumentObject.State.OFF);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -780,13 +780,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Resetting DUT to default setup...");
                 vna.Preset(false);
                 ReportActivity("Setting DUT Sweep type to Linear ...");
-                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear); // Set sweep type to Linear
+                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear); // Set sweep type to Linear
                 ReportActivity("Disabling IF Gain Cal ...");
                 vna.SetIfCalState(InstrumentObject.State.OFF);
 
                 // configure for single trace per channel
                 ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveChannel(1);
                 ProgressBar += 3; // measurement in progress 4
 
@@ -794,13 +794,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Setting DUT Trace count to 1 ...");
                 vna.SetTraceCount(1, 1);
                 ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveTrace(1, 1);
 
                 // set up the trace format
                 ReportActivity("Setting DUT to Log Magnitude measurement mode...");
                 vna.SetTraceFormat(1,
-                                   Rendalor_MS46000x.DisplayType.LOGMag);
+                                   Rendalor_MS46000x.DisplayType.LogMag);
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
                 vna.SetSmoothingState(1, InstrumentObject.State.OFF);
                 ReportActivity("Setting DUT Trace averaging to OFF...");
@@ -818,7 +818,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // at each test point frequency.
                 args.Add(charac);
                 ProgressBar += 3;
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -1112,11 +1112,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // limits as 0 dB.
                 if (specDelta > lowerLimit && specDelta < upperLimit)
                 {
-                    measResult = GenericTestClass.ReturnCode.Pass;
+                    measResult = GenericTestClass.ReturnCode.PASS;
                 }
                 else
                 {
-                    measResult = GenericTestClass.ReturnCode.Fail;
+                    measResult = GenericTestClass.ReturnCode.FAIL;
                 }
                 ProgressBar = 95;
                 SaveResultsIntoDatabase(Convert.ToBoolean(measResult), specDelta, specDelta + " dB", Convert.ToDouble(freqChecked),
@@ -1174,7 +1174,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.SetHoldFunction(1,
                                     VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.SetHoldModeRfState(InstrumentObject.State.OFF);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -1222,7 +1222,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
             if (compareValue_hp > refUpperLimit)
             {
 
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
                 hpPwrMtr.IdentityQuery(ref sSerialNumber);
 
                 // turn off the ref. signal
@@ -1230,10 +1230,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
             }
             else
             {
-                retVal = GenericTestClass.ReturnCode.Fail;
+                retVal = GenericTestClass.ReturnCode.FAIL;
             }
 
-            if (retVal == GenericTestClass.ReturnCode.Pass) return false;
+            if (retVal == GenericTestClass.ReturnCode.PASS) return false;
             return true;
         }
 
@@ -1355,11 +1355,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Resetting DUT to default setup...");
                 vna.Preset(false);
                 ReportActivity("Setting DUT Sweep type to Linear ...");
-                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear); // Set sweep type to Linear
+                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear); // Set sweep type to Linear
 
                 // configure for single trace per channel
                 ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveChannel(1);
                 ProgressBar += 3; // measurement in progress 4
 
@@ -1367,13 +1367,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Setting DUT Trace count to 1 ...");
                 vna.SetTraceCount(1, 1);
                 ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveTrace(1, 1);
 
                 // set up the trace format
                 ReportActivity("Setting DUT to Log Magnitude measurement mode...");
                 vna.SetTraceFormat(1,
-                                   Rendalor_MS46000x.DisplayType.LOGMag);
+                                   Rendalor_MS46000x.DisplayType.LogMag);
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
                 vna.SetSmoothingState(1, InstrumentObject.State.OFF);
                 ReportActivity("Setting DUT Trace averaging to OFF...");
@@ -1383,7 +1383,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                                "...");
                 vna.SetMeasurementParameter(1,
                                             1,
-                                            Rendalor_MS46000x.MeasurementParameter.User,
+                                            Rendalor_MS46000x.MeasurementParameter.USR,
                                             (Rendalor_MS46000x.MeasurementParameter)
                                             Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), sParam),
                                             (Rendalor_MS46000x.MeasurementParameter)
@@ -1409,7 +1409,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ProgressBar += 3; // measurement in progress 5
 
                 args.Add(vna);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -1617,11 +1617,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                         vna.StoreTraceToMemory(1);
                         ReportActivity("Setting trace Math operation to division...");
                         vna.SetTraceMemoryMathOperation(1,
-                                                        Rendalor_MS46000x.MathOperation.DataDividedMemory);
+                                                        Rendalor_MS46000x.MathOperation.DIV);
                         ReportActivity("Displaying new normalized trace (current trace / memory trace)");
                         vna.SetTraceMemoryDisplayOperation(1,
-                                                           Rendalor_MS46000x.TraceMemDisplayOp.
-                                                               DataDivMemory);
+                                                           Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                         ReportActivity("Trigger Sweep...");
                         vna.TriggerSweep();
 
@@ -1696,11 +1695,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // limits are exclusive.
                 if (measResultValue > lowerLimit && measResultValue < upperLimit)
                 {
-                    measResult = GenericTestClass.ReturnCode.Pass;
+                    measResult = GenericTestClass.ReturnCode.PASS;
                 }
                 else
                 {
-                    measResult = GenericTestClass.ReturnCode.Fail;
+                    measResult = GenericTestClass.ReturnCode.FAIL;
                 }
                 ProgressBar = 95;
                 SaveResultsIntoDatabase(Convert.ToBoolean(measResult), measResultValue, measResultValue + " dB",
@@ -1742,7 +1741,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.SetHoldFunction(1,
                                     VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.SetHoldModeRfState(InstrumentObject.State.OFF);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -1884,7 +1883,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 
                 // configure for single trace per channel
                 ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveChannel(1);
                 ProgressBar += 3; // measurement in progress 4
 
@@ -1892,13 +1891,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Setting DUT Trace count to 1 ...");
                 vna.SetTraceCount(1, 1);
                 ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveTrace(1, 1);
 
                 // set up the trace format
                 ReportActivity("Setting DUT to Log Magnitude measurement mode...");
                 vna.SetTraceFormat(1,
-                                   Rendalor_MS46000x.DisplayType.LOGMag);
+                                   Rendalor_MS46000x.DisplayType.LogMag);
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
                 vna.SetSmoothingState(1, InstrumentObject.State.OFF);
                 ReportActivity("Setting DUT Trace averaging to OFF...");
@@ -1908,7 +1907,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                                "...");
                 vna.SetMeasurementParameter(1,
                                             1,
-                                            Rendalor_MS46000x.MeasurementParameter.User,
+                                            Rendalor_MS46000x.MeasurementParameter.USR,
                                             (Rendalor_MS46000x.MeasurementParameter)
                                             Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), sParam),
                                             (Rendalor_MS46000x.MeasurementParameter)
@@ -1956,11 +1955,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.StoreTraceToMemory(1);
                 ReportActivity("Setting trace Math operation to division...");
                 vna.SetTraceMemoryMathOperation(1,
-                                                Rendalor_MS46000x.MathOperation.DataDividedMemory);
+                                                Rendalor_MS46000x.MathOperation.DIV);
                 ReportActivity("Displaying new normalized trace (current trace / memory trace)");
                 vna.SetTraceMemoryDisplayOperation(1,
-                                                   Rendalor_MS46000x.TraceMemDisplayOp.
-                                                       DataDivMemory);
+                                                   Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                 ///////////// Trigger Sweep and Wait
                 ReportActivity("Trigger Sweep...");
                 vna.TriggerSweep();
@@ -2005,7 +2003,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // save all info for the next iteration
                 args.Add(vna);
                 args.Add(normalizedTraceData);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -2142,11 +2140,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 GenericTestClass.ReturnCode measResult;
                 if (specDelta > lowerLimit && specDelta < upperLimit)
                 {
-                    measResult = GenericTestClass.ReturnCode.Pass;
+                    measResult = GenericTestClass.ReturnCode.PASS;
                 }
                 else
                 {
-                    measResult = GenericTestClass.ReturnCode.Fail;
+                    measResult = GenericTestClass.ReturnCode.FAIL;
                 }
                 ProgressBar = 95;
                 SaveResultsIntoDatabase(Convert.ToBoolean(measResult), specDelta, specDelta + " dBm",
@@ -2188,7 +2186,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.SetHoldFunction(1,
                                     VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.SetHoldModeRfState(InstrumentObject.State.OFF);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -2296,7 +2294,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 
 				// configure for single trace per channel
 				ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-				vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.Single);
+				vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.R1C1);
 				vna.SetActiveChannel(1);
 				ProgressBar += 3; // measurement in progress 4
 
@@ -2304,13 +2302,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 				ReportActivity("Setting DUT Trace count to 1 ...");
 				vna.SetTraceCount(1, 1);
 				ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-				vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.Single);
+				vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
 				vna.SetActiveTrace(1, 1);
 
 				// set up the trace format
 				ReportActivity("Setting DUT to Log Magnitude measurement mode...");
 				vna.SetTraceFormat(1,
-								   Rendalor_MS46000x.DisplayType.LOGMag);
+								   Rendalor_MS46000x.DisplayType.LogMag);
 				ReportActivity("Setting DUT Trace Smoothing to OFF...");
 				vna.SetSmoothingState(1, InstrumentObject.State.OFF);
 				ReportActivity("Setting DUT Trace averaging to OFF...");
@@ -2320,7 +2318,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 							   "...");
 				vna.SetMeasurementParameter(1,
 											1,
-											Rendalor_MS46000x.MeasurementParameter.User,
+											Rendalor_MS46000x.MeasurementParameter.USR,
 											(Rendalor_MS46000x.MeasurementParameter)
 											Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), sParam),
 											(Rendalor_MS46000x.MeasurementParameter)
@@ -2388,7 +2386,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 				args.Add(vna);
 				args.Add(normalizedTraceData2);
 
-				retVal = GenericTestClass.ReturnCode.Pass;
+				retVal = GenericTestClass.ReturnCode.PASS;
 			}
 			catch (ThreadAbortException)
 			{
@@ -2522,11 +2520,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 				// exactly equal to measLowLimit passes.
 				if (currentMinPower >= measLowLimit)
 				{
-					measResult = GenericTestClass.ReturnCode.Pass;
+					measResult = GenericTestClass.ReturnCode.PASS;
 				}
 				else
 				{
-					measResult = GenericTestClass.ReturnCode.Fail;
+					measResult = GenericTestClass.ReturnCode.FAIL;
 				}
 
 				ProgressBar = 95;
@@ -2570,7 +2568,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 				vna.SetHoldFunction(1,
 									VectorNetworkAnalyzer_Base.HoldMode.Hold);
 				vna.SetHoldModeRfState(InstrumentObject.State.OFF);
-				retVal = GenericTestClass.ReturnCode.Pass;
+				retVal = GenericTestClass.ReturnCode.PASS;
 			}
 			catch (ThreadAbortException)
 			{
@@ -2634,9 +2632,9 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 
                 ReportActivity("Opening Power Meter session...");
                 powerMeter.OpenSession(60000, false, true, true);
-                if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.PortA, false))
+                if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.A, false))
                     throw new Exception("Failed to verify Power sensor on port A");
-                if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.PortA))
+                if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.A))
                     throw new Exception("Failed to calibrate Power Sensor on Port A");
                 ProgressBar += 5;
 
@@ -2645,10 +2643,9 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 powerMeter.SetChannelConfiguration(PowerMeter_Base.ChannelNumber.Number1,
                                                PowerMeter_Base.ChannelConfiguration.Single); // set single port as the configuration
                 powerMeter.SetChannelResolution(PowerMeter_Base.ChannelNumber.Number1, 2);
-                powerMeter.SetAutoLowLevelAveraging(PowerMeter_Base.SensorPort.PortA,
-                                                   PowerMeter_Base.LowLevelAveragingMode.
-                                                       Disable);
-                powerMeter.SetAveraging(PowerMeter_Base.SensorPort.PortA, PowerMeter_Base.AveragingType.Off, -1); // no averaging
+                powerMeter.SetAutoLowLevelAveraging(PowerMeter_Base.SensorPort.A,
+                                                   PowerMeter_Base.LowLevelAveragingMode.OFF);
+                powerMeter.SetAveraging(PowerMeter_Base.SensorPort.A, PowerMeter_Base.AveragingType.OFF, -1); // no averaging
                 ProgressBar += 10;
 
                 // open DUT session
@@ -2673,7 +2670,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ProgressBar += 20; //Step 1 completed
 
                 // a. configure the receiver
-                SetDUTSngTraceLayoutFormatSParamResponse(vna, sParam, VectorNetworkAnalyzer_Base.DisplayType.LOGMag, "Log-Mag"); // show only 1 trace with Log-Mag measurement
+                SetDUTSngTraceLayoutFormatSParamResponse(vna, sParam, VectorNetworkAnalyzer_Base.DisplayType.LogMag, "Log-Mag"); // show only 1 trace with Log-Mag measurement
                 SetDUTRefPosRefLevYScaleRes(vna, user_RefPos, user_RefVal, user_yscale);
                 SetDUTIFBW(vna, user_ifbw);
                 ProgressBar += 40; //Step 2 completed
@@ -2682,7 +2679,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 args.Add(vna);
                 args.Add(powerMeter);
                 
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -2855,7 +2852,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // set up the data for the measurement
                 decimal freqChecked = 0;
                 decimal pmMeasurement = 0;
-                PowerMeter_Base.SensorPort channel = PowerMeter_Base.SensorPort.PortA;
+                PowerMeter_Base.SensorPort channel = PowerMeter_Base.SensorPort.A;
                 PowerMeter_Base.ChannelNumber powerMeterMeasChannelNum =
                     PowerMeter_Base.ChannelNumber.Number1;
                 ProgressBar += 5;
@@ -2932,11 +2929,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 GenericTestClass.ReturnCode measResult;
                 if ((double)minPower > lowerLimit)
                 {
-                    measResult = GenericTestClass.ReturnCode.Pass;
+                    measResult = GenericTestClass.ReturnCode.PASS;
                 }
                 else
                 {
-                    measResult = GenericTestClass.ReturnCode.Fail;
+                    measResult = GenericTestClass.ReturnCode.FAIL;
                 }
                 ProgressBar = 95;
                 SaveResultsIntoDatabase(Convert.ToBoolean(measResult), Convert.ToDouble(minPower),
@@ -2990,7 +2987,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // This Terminate does not switch RF off. It only closes the sessions in its
                 // finally block.
                 ProgressBar = 98;
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
 
             }
             catch (ThreadAbortException)
@@ -3107,7 +3104,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Opening Power Meter session...");
                 powerMeter.OpenSession(60000, false, true, true);
 
-                PowerMeter_Base.SensorPort channelToUse = PowerMeter_Base.SensorPort.PortA;
+                PowerMeter_Base.SensorPort channelToUse = PowerMeter_Base.SensorPort.A;
                 PowerMeter_Base.ChannelNumber channel1 = PowerMeter_Base.ChannelNumber.Number1;
                 PowerMeter_Base.ChannelConfiguration singleChanConfig =
                     PowerMeter_Base.ChannelConfiguration.Single;
@@ -3118,7 +3115,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                     // use Port B on the power meter... if we are using one
                     strVerifyPwrSnsr = "Failed to verify Power sensor on port B";
                     strCalPwrSnsr = "Failed to calibrate Power Sensor on Port B";
-                    channelToUse = PowerMeter_Base.SensorPort.PortB;
+                    channelToUse = PowerMeter_Base.SensorPort.B;
                     singleChanConfig = PowerMeter_Base.ChannelConfiguration.Single2;
                 }
                 if (usePowerMeterKitty)
@@ -3126,16 +3123,16 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                     // use Port A and B on the power meter... if we are using one
                     strVerifyPwrSnsr = "Failed to verify Power sensor on port A";
                     strCalPwrSnsr = "Failed to calibrate Power Sensor on Port A";
-                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.PortA, false))
+                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.A, false))
                         throw new Exception(strVerifyPwrSnsr);
-                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.PortA))
+                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.A))
                         throw new Exception(strCalPwrSnsr);
 
                     strVerifyPwrSnsr = "Failed to verify Power sensor on port B";
                     strCalPwrSnsr = "Failed to calibrate Power Sensor on Port B";
-                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.PortB, false))
+                    if (!VerifyPowerSensor(powerMeter, PowerMeter_Base.SensorPort.B, false))
                         throw new Exception(strVerifyPwrSnsr);
-                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.PortB))
+                    if (!VerifySensorCalibration(powerMeter, PowerMeter_Base.SensorPort.B))
                         throw new Exception(strCalPwrSnsr);
                 }
                 else
@@ -3158,19 +3155,19 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 powerMeter.SetChannelResolution(channel1, 2);
 
                 powerMeter.SetAutoLowLevelAveraging(channelToUse,
-                                                    PowerMeter_Base.LowLevelAveragingMode.Disable);
+                                                    PowerMeter_Base.LowLevelAveragingMode.OFF);
 
                 if (averagePower)
                 {
                     // fixed time averaging is enabled
                     ReportActivity($"Set Power Meter average count to: {averageCount}...");
-                    powerMeter.SetAveraging(channelToUse, PowerMeter_Base.AveragingType.Repeat,
+                    powerMeter.SetAveraging(channelToUse, PowerMeter_Base.AveragingType.RPT,
                                             averageCount);
                 }
                 else
                 {
                     // no averaging
-                    powerMeter.SetAveraging(channelToUse, PowerMeter_Base.AveragingType.Off, -1);
+                    powerMeter.SetAveraging(channelToUse, PowerMeter_Base.AveragingType.OFF, -1);
                 }
 
                 ProgressBar += 3;
@@ -3196,13 +3193,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.SetPhaseCompensationState(1, InstrumentObject.State.OFF); // turn off phase compensation
                 ReportActivity("Setting DUT Sweep type to Linear ...");
                 vna.SetSweepType(1,
-                                                                    Rendalor_MS46000x.SweepType.Linear); // Set sweep type to Linear
+                                                                    Rendalor_MS46000x.SweepType.LINear); // Set sweep type to Linear
                 ReportActivity("Disabling IF Gain Cal ...");
                 vna.SetIfCalState(InstrumentObject.State.OFF);
 
                 // configure for single trace per channel
                 ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveChannel(1);
                 ProgressBar += 3; // measurement in progress 4
 
@@ -3210,13 +3207,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 ReportActivity("Setting DUT Trace count to 1 ...");
                 vna.SetTraceCount(1, 1);
                 ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.Single);
+                vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
                 vna.SetActiveTrace(1, 1);
 
                 // set up the trace format
                 ReportActivity("Setting DUT to Log Magnitude measurement mode...");
                 vna.SetTraceFormat(1,
-                                   Rendalor_MS46000x.DisplayType.LOGMag);
+                                   Rendalor_MS46000x.DisplayType.LogMag);
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
                 vna.SetSmoothingState(1, InstrumentObject.State.OFF);
                 ReportActivity("Setting DUT Trace averaging to OFF...");
@@ -3247,7 +3244,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // channel.
                 args.Add(channelToUse);
                 args.Add(channel1);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -3510,11 +3507,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // Both limits are exclusive, as in the single-sensor test.
                 if ((double)measPower > lowerLimit && (double)measPower < upperLimit)
                 {
-                    measResult = GenericTestClass.ReturnCode.Pass;
+                    measResult = GenericTestClass.ReturnCode.PASS;
                 }
                 else
                 {
-                    measResult = GenericTestClass.ReturnCode.Fail;
+                    measResult = GenericTestClass.ReturnCode.FAIL;
                 }
                 ProgressBar = 95;
                 SaveResultsIntoDatabase(Convert.ToBoolean(measResult), Convert.ToDouble(measPower),
@@ -3573,7 +3570,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 vna.SetHoldFunction(1,
                                     VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.SetHoldModeRfState(InstrumentObject.State.OFF);
-                retVal = GenericTestClass.ReturnCode.Pass;
+                retVal = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {

@@ -11,6 +11,14 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
     /// </summary>
     public class Common : Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.Common
     {
+        /// <summary>
+        /// Test prompt numbers (1-based, in the test's setup order in the database) passed to ShowTestPrompt.
+        /// </summary>
+        protected enum VNAWarningDialogType : uint
+        {
+            ShowDynamicRangeConnection = 1
+        }
+
         private readonly long[] m_selectedTestID;
         private readonly Adapter m_databaseAdapter;
         private readonly string m_pipeName;

@@ -9,7 +9,6 @@ using System.Threading;
 using System.Reflection;
 using Microsoft.VisualBasic;
 using Rendalor.Instrument;
-using Rendalor.Instrument.BenchtopMTDevice;
 using Rendalor.Instrument.VectorNetworkAnalyzer;
 using Rendalor.Instrument.SignalGenerator;
 using Rendalor.DatabaseLibrary;
@@ -460,7 +459,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 PerformPresetWithCond(device, UFLPreset, UFLPortCondition);
                 
                 ProgressBar += 20;                
-                SetDUTSngTraceLayoutFormatSParamResponse(device, SParameter, Rendalor_MS46000x.DisplayType.REAL, "Log-Mag");
+                SetDUTSngTraceLayoutFormatSParamResponse(device, SParameter, Rendalor_MS46000x.DisplayType.Real, "Log-Mag");
 
                 SetDUTIFBW(device, ifbw);
 
@@ -551,7 +550,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // before it is held and stored.
                 System.Threading.Thread.Sleep((int)numOfSweepPoints * 4);
 
-                device.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLD);
+                device.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Hold);
                 device.TriggerSweep();
 
                 ProgressBar = 50;
@@ -562,10 +561,10 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 device.StoreTraceToMemory(1);
 
                 ReportActivity("Setting trace Math operation to division...");
-                device.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIVIDE);
+                device.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
 
                 ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                device.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DATA_DIVIDED_BY_MEMORY);
+                device.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
 
                 SetDUTRefPosRefLevYScaleRes(device, sweepPoints, ScaleRes, SweepRef);
 
@@ -646,7 +645,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportData((TestDescription + " (" + MeasurementDescription + ")"), frequenciesHz, magnitude, upperLimitArray, lowerLimitArray, "", "");
 
                 //set the hold to CONTINUOUS to free the VNA from the hold condition
-                device.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.CONTINUOUS);
+                device.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Continuous);
                 System.Threading.Thread.Sleep(500);
                 device.SetTracePerDivScale(5F);
 
@@ -758,7 +757,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 PerformPresetWithCond(device, UFLPreset, UFLPortCondition);
 
                 ProgressBar += 20;
-                SetDUTSngTraceLayoutFormatSParamResponse(device, SParameter, Rendalor_MS46000x.DisplayType.REAL, "Log-Mag");
+                SetDUTSngTraceLayoutFormatSParamResponse(device, SParameter, Rendalor_MS46000x.DisplayType.Real, "Log-Mag");
 
                 SetDUTRefPosRefLevYScaleRes(device, sweepPoints, ScaleRes, SweepRef);
                 SetDUTStartStopFrequenciesDataPoints(device, dr, 1, 0);

@@ -327,7 +327,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 VNA.RecallCalibrationFile(strFileLocationAndName);
 
                 ReportActivity("Checking Calibration Status...");
-                InstrumentObject.State CalibrationState = VNA.GetCorrectionsCalibrationState();
+                InstrumentObject.State CalibrationState = VNA.GetCorrectionsCalibrationState(1);
                 // Without active corrections the measured noise floor would be uncorrected, so the
                 // step stops here.
                 if (CalibrationState == InstrumentObject.State.OFF)
@@ -350,7 +350,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 bool bool_SegmentedSwitch = false;
                 // Determine Segment Sweep mode
                 ReportActivity("Checking Dut Sweep Type...");
-                if (VNA.GetSweepType() == (Rendalor_MS46000x.SweepType)Rendalor_MS46000x.SweepType.Segmented)
+                if (VNA.GetSweepType(1) == (Rendalor_MS46000x.SweepType)Rendalor_MS46000x.SweepType.FSEGMent)
                 {
                     bool_SegmentedSwitch = true;
                 }
@@ -375,7 +375,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 //Set trace display format to 4 rows and 3 columns based on the number of traces
                 ReportActivity("Setting DUT Trace Display format to 4 rows and 3 columns...");
-                VNA.SetTraceDisplayLayout(1, (VectorNetworkAnalyzer_Base.DisplayLayout)Rendalor_MS46000x.DisplayLayout.TILE_D12X4);
+                VNA.SetTraceDisplayLayout(1, (VectorNetworkAnalyzer_Base.DisplayLayout)Rendalor_MS46000x.DisplayLayout.R4C3);
 
 
                 //For each trace, set trace parameter to forward measurements
@@ -444,7 +444,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity("Setting DUT to Sweep mode to Hold...");
                 // The instrument is put on hold and one sweep is triggered. Smoothing is then
                 // cycled off and back on, with pauses, before the test IFBW is applied.
-                VNA.SetHoldFunction(1, (VectorNetworkAnalyzer_Base.HoldMode)VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                VNA.SetHoldFunction(1, (VectorNetworkAnalyzer_Base.HoldMode)VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 ReportActivity("Triggering Sweep..");
                 VNA.TriggerSweep();
                 System.Threading.Thread.Sleep(500);

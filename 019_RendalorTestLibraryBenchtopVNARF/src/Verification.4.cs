@@ -13,7 +13,7 @@ using Rendalor.TestLibrary.Common;
 namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 {
     public partial class Verification
-        : BenchtopVNACommonTestLibrary.Verification
+        : Common
     {
         public int NoiseFloor_2Port_Initialize(int iteration, ref List<object> args)
         {
@@ -148,7 +148,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 bool isVectorSweep = false;
                 ReportActivity("Checking Dut Sweep Type...");
-                if (analyzer.GetSweepType(1) == Rendalor_MS46000x.SweepType.VECTOR)
+                if (analyzer.GetSweepType(1) == Rendalor_MS46000x.SweepType.FSEGMent)
                 {
                     isVectorSweep = true;
                 }
@@ -166,7 +166,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 analyzer.SetTraceCount(1, tracesToSet.Length);
 
                 ReportActivity("Setting DUT Trace Display format to 2 rows and 1 columnm...");
-                analyzer.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.ROWS2COLUMNS1);
+                analyzer.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C1);
 
                 for (int i = 0; i < tracesToSet.Length; i++)
                 {
@@ -239,7 +239,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity("Setting DUT to Sweep mode to Hold...");
                 // Hold mode makes each TriggerSweep a single sweep so each trace read below comes
                 // from one completed sweep.
-                analyzer.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLD);
+                analyzer.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Hold);
 
                 ReportActivity("Triggering Sweep..");
                 analyzer.TriggerSweep();

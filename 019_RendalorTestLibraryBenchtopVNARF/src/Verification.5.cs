@@ -12,7 +12,7 @@ using Rendalor.Instrument.VectorNetworkAnalyzer;
 
 namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 {
-    public partial class Verification : BenchtopVNACommonTestLibrary.Common
+    public partial class Verification : Common
     {
         #region 3.0x1.x Dynamic Range
         public int DynamicRange3x1x_2Port_Initialize(int iteration, ref List<object> args)
@@ -59,7 +59,8 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 }
 
                 // Create an new VNA object instance
-                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(ModelNumberWithoutRev(devInfo.ModelNumber), out VectorNetworkAnalyzerFactory.ModelNumber modelNum))
+                VectorNetworkAnalyzerFactory.ModelNumber modelNum = default;
+                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(ModelNumberWithoutRev(devInfo.ModelNumber), ref modelNum))
                 {
                     myVNA = (Rendalor_MS46000x)VectorNetworkAnalyzerFactory.Create(modelNum, (VectorNetworkAnalyzer_Base.HWInterfaceType)devInfo.InterfaceType, devInfo.InterfaceAddress);
                 }
@@ -77,10 +78,10 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 myVNA.Preset(false);
 
                 ReportActivity("Turning off High Isolation Mode...");
-                myVNA.SetHighIsolationState(InstrumentObject.State.Off, 1);
+                myVNA.SetHighIsolationState(InstrumentObject.State.OFF, 1);
 
                 ReportActivity("Turning off Phase Compensation...");
-                myVNA.SetPhaseCompensationState(1, InstrumentObject.State.Off);
+                myVNA.SetPhaseCompensationState(1, InstrumentObject.State.OFF);
 
                 string testSetupFileFullPath = Path.Combine(dutCalPath, dutCalFile);
                 ReportActivity("Recall instrument state from file " + testSetupFileFullPath + " .");
@@ -98,7 +99,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     {
                         ReportActivity("Checking DUT if High Isolation mode is ON...");
                         InstrumentObject.State highIsoModeState = myVNA.GetHighIsolationState(1);
-                        if (highIsoModeState == InstrumentObject.State.Off)
+                        if (highIsoModeState == InstrumentObject.State.OFF)
                         {
                             this.ShowExecMessage("DUT reported High Isolation OFF. Please check if transmission calibration has been run or setup properly", MsgBoxStyle.OkOnly, 0);
                             throw new OperationCanceledException("High Isolation Mode is OFF, please make sure to run transmission with High Isolation Mode ON");
@@ -107,12 +108,12 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 }
 
                 ReportActivity("Checking Calibration Status...");
-                InstrumentObject.State calState = myVNA.GetCorrectionsCalibrationState();
+                InstrumentObject.State calState = myVNA.GetCorrectionsCalibrationState(1);
                 // Remove(0, 1) drops the first character of the enum name before it is logged.
                 ReportActivity("Returned Calibration Status = " + calState.ToString().Remove(0, 1) + "...");
                 ProgressBar += 10;
 
-                if (calState == InstrumentObject.State.On)
+                if (calState == InstrumentObject.State.ON)
                 {
                     ReportActivity("Successfully recalled calibrated instrument state from location: " + testSetupFileFullPath + "..." + Environment.NewLine + "Calibration is applied.");
                 }
@@ -150,7 +151,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // Check if dut has segment, step and distribute sweep type and get segment count
                 bool sweepType = false;
                 ReportActivity("Checking Dut Sweep Type...");
-                if (myVNA.GetSweepType() == Rendalor_MS46000x.SweepType.Segment)
+                if (myVNA.GetSweepType(1) == Rendalor_MS46000x.SweepType.Segment)
                 {
                     sweepType = true;
                 }
@@ -164,7 +165,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 // Set Trace Display Layout
                 ReportActivity("Setting DUT Trace Display format to 2 rows and 1 columnm...");
-                myVNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.DIV2X1);
+                myVNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R2C1);
 
                 for (int traceIndex = 0; traceIndex < sParamArray.Length; traceIndex++)
                 {
@@ -257,7 +258,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                         // comes from the active trace.
                         myVNA.SetActiveTrace(1, traceNumber + 1);
                         string actualUnits = "";
-                        double[] sweepData = myVNA.GetTraceData(1, (int)sweepPoint, out actualUnits);
+                        double[] sweepData = myVNA.GetTraceData(1, (int)sweepPoint, ref actualUnits);
                         // Each sweep point is read as dB and turned into a linear amplitude, then
                         // its square (power) is added to the running total for this trace and
                         // point. For example, -80 dB gives an amplitude of 1e-4 and adds 1e-8.
@@ -444,7 +445,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 // Convert.ToBoolean is true for any nonzero ReturnCode value, so the pass flag
                 // depends on how the enum is numbered.
-                SaveResultsIntoDatabase(Convert.ToBoolean(retCode), worstCasePoint, worstCasePoint + " dB", worstCaseFrequency, worstCaseFrequency + " MHz", measurementFileName, out dbLimits);
+                SaveResultsIntoDatabase(Convert.ToBoolean(retCode), worstCasePoint, worstCasePoint + " dB", worstCaseFrequency, worstCaseFrequency + " MHz", measurementFileName, ref dbLimits);
 
                 // This pauses for 2 seconds after the result is saved.
                 Thread.Sleep(2000);
@@ -544,7 +545,8 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 }
 
                 // Create an new VNA object instance
-                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(ModelNumberWithoutRev(devInfo.ModelNumber), out VectorNetworkAnalyzerFactory.ModelNumber modelNum))
+                VectorNetworkAnalyzerFactory.ModelNumber modelNum = default;
+                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(ModelNumberWithoutRev(devInfo.ModelNumber), ref modelNum))
                 {
                     myVNA = (Rendalor_MS46000x)VectorNetworkAnalyzerFactory.Create(modelNum, (VectorNetworkAnalyzer_Base.HWInterfaceType)devInfo.InterfaceType, devInfo.InterfaceAddress);
                 }
@@ -562,20 +564,20 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 myVNA.Preset(false);
 
                 ReportActivity("Turning off High Isolation Mode...");
-                myVNA.SetHighIsolationState(InstrumentObject.State.Off, 1);
+                myVNA.SetHighIsolationState(InstrumentObject.State.OFF, 1);
 
                 ReportActivity("Turning off Phase Compensation...");
-                myVNA.SetPhaseCompensationState(1, InstrumentObject.State.Off);
+                myVNA.SetPhaseCompensationState(1, InstrumentObject.State.OFF);
 
                 string testSetupFileFullPath = Path.Combine(dutCalPath, dutCalFile);
                 myVNA.RecallCalibrationFile(testSetupFileFullPath);
 
                 ReportActivity("Checking Calibration Status...");
-                InstrumentObject.State calState = myVNA.GetCorrectionsCalibrationState();
+                InstrumentObject.State calState = myVNA.GetCorrectionsCalibrationState(1);
                 ReportActivity("Returned Calibration Status = " + calState.ToString().Remove(0, 1) + "...");
                 ProgressBar += 10;
 
-                if (calState == InstrumentObject.State.On)
+                if (calState == InstrumentObject.State.ON)
                 {
                     ReportActivity("Successfully recalled calibrated instrument state from location: " + testSetupFileFullPath + "..." + Environment.NewLine + "Calibration is applied.");
                 }
@@ -610,7 +612,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // Check if dut has segment, step and distribute sweep type and get segment count
                 bool sweepType = false;
                 ReportActivity("Checking Dut Sweep Type...");
-                if (myVNA.GetSweepType() == Rendalor_MS46000x.SweepType.Segment)
+                if (myVNA.GetSweepType(1) == Rendalor_MS46000x.SweepType.Segment)
                 {
                     sweepType = true;
                 }
@@ -710,7 +712,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                     myVNA.SetActiveTrace(1, 1);
                     string actualUnits = "";
-                    double[] sweepData = myVNA.GetTraceData(1, (int)sweepPoint, out actualUnits);
+                    double[] sweepData = myVNA.GetTraceData(1, (int)sweepPoint, ref actualUnits);
                     for (int freqIndex = 0; freqIndex < sweepPoint; freqIndex++)
                     {
                         double mag = Math.Pow(10, sweepData[freqIndex] / 20);

@@ -22,7 +22,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
         public int DynamicRangeMS46121x_1Port_Iterate(int iteration, ref List<object> args)
         {
             // Default to returning a fail
-            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFAIL;
+            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFail;
 
             // args is filled by an earlier step in this order: [0] is the frequency array in Hz,
             // and [1] is the matching trace data of the same length.
@@ -124,11 +124,11 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // at or above the limit.
                 if (worstCaseResult >= specLimitValue)
                 {
-                    ret = GenericTestClass.ReturnCode.TestPASS;
+                    ret = GenericTestClass.ReturnCode.TestPass;
                 }
                 else
                 {
-                    ret = GenericTestClass.ReturnCode.TestFAIL;
+                    ret = GenericTestClass.ReturnCode.TestFail;
                 }
 
                 ProgressBar = 95;
@@ -168,7 +168,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
         public int DynamicRangeMS46121x_1Port_Terminate(int iteration, ref List<object> args)
         {
             // Default to returning a fail
-            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFAIL;
+            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFail;
 
             // The following try/catch/finally block is necessary for any thread abort exceptions and
             // the re-setting of the test progress bar values. DO NOT REMOVE!
@@ -177,7 +177,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ProgressBar = 98;
 
                 //  Operation completed successfully return a pass
-                ret = GenericTestClass.ReturnCode.TestPASS;
+                ret = GenericTestClass.ReturnCode.TestPass;
             }
             catch (System.Threading.ThreadAbortException)
             {
@@ -219,7 +219,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
         public int ReturnLossAccuracy_1Port_Initialize(int iteration, ref List<object> args)
         {
             // Default to returning a fail
-            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFAIL;
+            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFail;
             Rendalor_MS46000x dutVNA = null;
 
             // The following try/catch/finally block is necessary for any thread abort exceptions and
@@ -287,7 +287,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                     ProgressBar += 10;
 
-                    if (calibrationStatusState == InstrumentObject.State.On)
+                    if (calibrationStatusState == InstrumentObject.State.ON)
                     {
                         ReportActivity("Successfully recalled calibrated instrument state from location: " + calibrationData + "..." + Environment.NewLine + "Calibration is applied.");
                     }
@@ -402,7 +402,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 args.Add(sweepSdrValues);
 
                 // operation completed successfully return a pass
-                ret = GenericTestClass.ReturnCode.TestPASS;
+                ret = GenericTestClass.ReturnCode.TestPass;
             }
             catch (System.Threading.ThreadAbortException)
             {
@@ -431,7 +431,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
         public int ReturnLossAccuracy_1Port_Iterate(int iteration, ref List<object> args)
         {
             // Default to returning a fail
-            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFAIL;
+            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFail;
 
             // Same layout as the Initialize step puts in args: [0] is frequencies in Hz, and [1]
             // is the log-mag trace read from the DUT.
@@ -501,7 +501,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // Pass or fail comes from each point checked against both limits, not from the
                 // worst-case point. Any single out-of-range point sets this to fail and it never
                 // returns to pass.
-                GenericTestClass.ReturnCode boRetValue = GenericTestClass.ReturnCode.TestPASS;
+                GenericTestClass.ReturnCode boRetValue = GenericTestClass.ReturnCode.TestPass;
 
                 // process the filtered data for the min/max band values
                 foreach (double sweepFreqValue in sweepFrequencyValues)
@@ -521,12 +521,12 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                         // validate results againts specification
                         if (temp > specUpperValue)
                         {
-                            boRetValue = GenericTestClass.ReturnCode.TestFAIL;
+                            boRetValue = GenericTestClass.ReturnCode.TestFail;
                             ReportError(freq + " MHz data point is out of tolerance on upper limit, upper test limit is: " + specUpperValue + " dB, test result is: " + temp + " dB");
                         }
                         if (temp < specLowerValue)
                         {
-                            boRetValue = GenericTestClass.ReturnCode.TestFAIL;
+                            boRetValue = GenericTestClass.ReturnCode.TestFail;
                             ReportError(freq + " MHz data point is out of tolerance on lower limit, lower test limit is: " + specLowerValue + " dB, test result is: " + temp + " dB");
                         }
 
@@ -593,7 +593,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
         public int ReturnLossAccuracy_1Port_Terminate(int iteration, ref List<object> args)
         {
             // Default to returning a fail
-            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFAIL;
+            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFail;
 
             // The following try/catch/finally block is necessary for any thread abort exceptions and
             // the re-setting of the test progress bar values. DO NOT REMOVE!
@@ -601,7 +601,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
             {
                 ProgressBar = 98;
                 //  Operation completed successfully return a pass
-                ret = GenericTestClass.ReturnCode.TestPASS;
+                ret = GenericTestClass.ReturnCode.TestPass;
             }
             catch (System.Threading.ThreadAbortException)
             {
@@ -642,7 +642,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
         public int CompressionExtSourceDrive_Initialize(int iteration, ref List<object> args)
         {
             // Default to returning a fail
-            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFAIL;
+            GenericTestClass.ReturnCode ret = GenericTestClass.ReturnCode.TestFail;
             Rendalor_MS46000x dutVNA = null;
             Rendalor_MG3690x sigGen = null;
 
@@ -716,7 +716,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 // set source mode to multiple source
                 ReportActivity("Set DUT multiple source mode to ON...");
-                dutVNA.SetReceiverConfiguration(1, Rendalor_MS46000x.ReceiverConfiguration.MultipleSource);
+                dutVNA.SetReceiverConfiguration(1, Rendalor_MS46000x.ReceiverConfiguration.MultiSource);
                 ReportActivity("Get DUT multiple source mode state...");
                 Rendalor_MS46000x.ReceiverConfiguration verifyMode = dutVNA.GetReceiverConfiguration(1);
                 // Only the Standard reading aborts. Any other configuration value is accepted as
@@ -734,7 +734,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 for (indexCounter = 1; indexCounter <= numberOfDataPoints; indexCounter++)
                 {
                     //turn off all internal sources
-                    dutVNA.SetInternalSourceState(1, Rendalor_MS46000x.IntSourceState.Off, indexCounter);
+                    dutVNA.SetInternalSourceState(1, Rendalor_MS46000x.IntSourceState.INACTIVE, indexCounter);
                 }
 
                 ReportActivity("Get DUT internal source state on all sources...");
@@ -751,7 +751,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 decimal frequencySpan_Hz = GetFrequencyInHertz(ref lowFrequency, dr, "SpanFreq");
 
                 //Set VNA Span Freq
-                dutVNA.SetFreqSpan(frequencySpan_Hz, InstrumentObject.FrequencyUnit.Hertz);
+                dutVNA.SetFreqSpan(frequencySpan_Hz, InstrumentObject.FrequencyUnit.Hz);
 
                 // The operator prompt comes after the DUT is configured and before the external
                 // reference is selected.
@@ -770,7 +770,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // back. Only a report of InternalFrequencyReference fails the check.
                 System.Threading.Thread.Sleep(3000);
                 Rendalor_MS46000x.ReferenceSource getRefVal = dutVNA.GetReferenceSource();
-                if (getRefVal == Rendalor_MS46000x.ReferenceSource.InternalFrequencyReference)
+                if (getRefVal == Rendalor_MS46000x.ReferenceSource.Internal)
                 {
                     ReportActivity("Status: Error DUT Reported reference source as internal, expected external...");
                     throw (new ArgumentOutOfRangeException("DUT Reported reference source as internal, expected external. Please check 10 MHz connections between Synthesizer and VNA"));
@@ -788,7 +788,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 args.Add(stopFreq_Hz);
 
                 // operation completed successfully return a pass
-                ret = GenericTestClass.ReturnCode.TestPASS;
+                ret = GenericTestClass.ReturnCode.TestPass;
             }
             catch (System.Threading.ThreadAbortException ex)
             {

@@ -110,7 +110,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 {
                     ReportError("Can't find Source Cal data!");
                     ShowExecMessage("Can't find source cal data for the bridge/coupler!" + "\n" +
-                                    "Please cal using the appropriate bridge/coupler using Asset Utility.\n");
+                                    "Please cal using the appropriate bridge/coupler using Asset Utility.\n", MsgBoxStyle.OkOnly);
                     return 0;
                 }
 
@@ -159,7 +159,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 {
                     ReportError("Can't find bridge/coupler source cal data!");
                     ShowExecMessage("Can't find source cal data for the birdge/coupler!" + "\n" +
-                                    "Please cal using the appropriate bridge/coupler using Asset Utility.\n");
+                                    "Please cal using the appropriate bridge/coupler using Asset Utility.\n", MsgBoxStyle.OkOnly);
                     return 0;
                 }
 
@@ -179,7 +179,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 for (int i = 1; i <= param; i++)
                 {
                     ReportActivity("Setting user defined Parameter type for reciever threshold Pre-check with power OFF to A" + Convert.ToString(i) + "...");
-                    vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.VECTOR_MEASUREMENT_TYPE_USERDEFINED,
+                    vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.USR,
                         (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_A" + Convert.ToString(i)),
                         (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_1"),
                         (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "PORT" + Convert.ToString(i)));
@@ -198,7 +198,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity("Set DUT IFBW and Average Count...");
                 SetDUTIFBW(vna, dut_ifbw);
                 vna.SetAverageCount(dut_averageCount);
-                vna.SetAverageType(Rendalor_MS46000x.AverageType.SWEEP_BY_SWEEP);
+                vna.SetAverageType(Rendalor_MS46000x.AverageType.SWE);
                 vna.SetAverageState(Rendalor_MS46000x.State.OFF);
                 // Averaging is set up but left off until each normalization point, where it is
                 // switched on and filled.
@@ -210,9 +210,9 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity("Set Signal Generator frequency to " + (synthPower / 1000000) + " MHz...");
                 // synthPower holds a frequency in MHz despite its name. It is scaled to Hz, so
                 // 1000 gives 1e9 Hz for the power-on check.
-                synth.SetFreq(synthPower * 1000000, Rendalor_MS46000x.FrequencyUnit.HERTZ);
+                synth.SetFreq(synthPower * 1000000, Rendalor_MS46000x.FrequencyUnit.Hz);
                 ReportActivity("Setting DUT center frequency to " + (synthPower / 1000000) + " MHz...");
-                vna.SetCenterFreq(synthPower * 1000000, Rendalor_MS46000x.FrequencyUnit.HERTZ);
+                vna.SetCenterFreq(synthPower * 1000000, Rendalor_MS46000x.FrequencyUnit.Hz);
                 string synthPortVal = string.Empty;
                 // Maps the reference receiver to the port it is measured against. An unlisted
                 // refPort leaves the value empty, and Enum.Parse on an empty string throws.
@@ -232,7 +232,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                         break;
                 }
                 ReportActivity("Setting user defined Parameter type for receiver threshold Pre-check with power ON to: " + refPort + " Synthesizer Driving...");
-                vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.VECTOR_MEASUREMENT_TYPE_USERDEFINED,
+                vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.USR,
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_" + refPort),
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_1"),
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), synthPortVal));
@@ -249,7 +249,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity("Setting user defined Parameter type for compresison test to: " + testPort + " " + synthPort + " Driving...");
                 // Sets the compression trace, refPort over compAEB with synthPort driving. The
                 // normalization and compression readings below all come from this trace.
-                vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.VECTOR_MEASUREMENT_TYPE_USERDEFINED,
+                vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.USR,
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_" + refPort),
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_" + compAEB),
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), synthPort));
@@ -269,7 +269,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 float tempProgress = ProgressBar;
 
                 ReportActivity("RF Ranging set to normal low which forces IF Gain to low...");
-                vna.SetRfRangingState(Rendalor_MS46000x.RFRangingState.RF_RANGING_NORMAL_LOW);
+                vna.SetRfRangingState(Rendalor_MS46000x.RFRangingState.SETNORMALLOW);
                 // nRow is reused to index the cal rows in step with the test points, so both lists
                 // must be in the same frequency order.
                 nRow = 0;
@@ -304,9 +304,9 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     ReportActivity("Setting DUT: Y Scale resolution = " + dut_yScaleResolution.ToString() + " dB...");
                     vna.SetTracePerDivScale(1, 1, dut_yScaleResolution);
                     ReportActivity("Displaying trace data...");
-                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DISP_DATA);
+                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DATA);
                     ReportActivity("Setting DUT center frequency to " + currentVNAFreq + " MHz...");
-                    vna.SetCenterFreq(currentVNAFreqInHertz, Rendalor_MS46000x.FrequencyUnit.HERTZ);
+                    vna.SetCenterFreq(currentVNAFreqInHertz, Rendalor_MS46000x.FrequencyUnit.Hz);
 
                     colIndex = 1;
                     tempPower = sourceCalValue[nRow][colIndex];
@@ -316,7 +316,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     synth.SetPower(tempPower);
 
                     ReportActivity("Set Signal Generator frequency to " + currentVNAFreq + " MHz...");
-                    synth.SetFreq(currentVNAFreqInHertz, Rendalor_MS46000x.FrequencyUnit.HERTZ);
+                    synth.SetFreq(currentVNAFreqInHertz, Rendalor_MS46000x.FrequencyUnit.Hz);
 
                     Thread.Sleep(500);
 
@@ -341,10 +341,10 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     if (nRow == 0)
                     {
                         ReportActivity("Setting trace Math operation to division...");
-                        vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIVISION);
+                        vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
                     }
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DISP_DATA_AND_MEMORY);
+                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DTM);
                     ReportActivity("Setting DUT: Y Scale resolution = " + dut_refPosition1.ToString() + " dB...");
                     // The second per-division value is read from stimVal[2], which the variable
                     // name calls a reference position.
@@ -513,7 +513,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ProgressBar += 5;
                 vna.Preset(false);
                 ProgressBar += 20;
-                base.SetDUTSngTraceLayoutFormatSParamResponse(vna, SParameter, Rendalor_MS46000x.DisplayType.FREQ_LOG_RESPONSE_DUAL, "Log-Mag");
+                base.SetDUTSngTraceLayoutFormatSParamResponse(vna, SParameter, Rendalor_MS46000x.DisplayType.LogMag, "Log-Mag");
 
                 base.SetDUTRefPosRefLevYScaleRes(vna, tempSpanPoint, tempSpanFreqMHz, tempScaleReso);
                 SetDUTIFBW(vna, tempIFBW);

@@ -15,7 +15,7 @@ using ThreadState = System.Threading.ThreadState;
 
 namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 {
-    public partial class Verification : Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.Common
+    public partial class Verification : Common
     {
         private readonly long[] m_selectedTestID;
         private readonly DatabaseLibrary.Adapter m_databaseAdapter;
@@ -144,7 +144,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity(@"Turning off Phase Compensation...");
                 vna.SetPhaseCompensationState(1, InstrumentObject.State.OFF);
 
-                SetDUTSngTraceLayoutFormatSParamResponse(vna, "SKIP", VectorNetworkAnalyzer_Base.DisplayType.AMPLITUDE_SINGLE, "Log-Mag");
+                SetDUTSngTraceLayoutFormatSParamResponse(vna, "SKIP", VectorNetworkAnalyzer_Base.DisplayType.LogMag, "Log-Mag");
                 SetDUTRefPosRefLevYScaleRes(vna, referenceLevelmLevel, bottomOfScaleYAxisdBLevel, topOfScaleYAxisdBLevel);
                 SetDUTIFBW(vna, ifBandwidthHz);
 
@@ -273,7 +273,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // Driving type and attenuation are matched to enum members by prefixing "_", while
                 // the input port name must equal a member name exactly. An unmatched name throws
                 // ArgumentException, and the catch below turns it into a testing error.
-                vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.USER,
+                vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.USR,
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_" + drivingType),
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "_" + inputAtten),
                     (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), inputPort));
@@ -288,7 +288,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 // The sweep is held before the single trigger so the data read back comes from one
                 // complete sweep.
-                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 Thread.Sleep(200);
                 vna.TriggerSweep();
                 this.ProgressBar = 75;
@@ -321,7 +321,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 this.ProgressBar = 85;
                 // Continuous sweep is restored before saving files, so the instrument is not left
                 // on hold if saving fails.
-                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.CONTINUOUS);
+                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Continuous);
                 Thread.Sleep(500);
 
                 ReportActivity("Storing Trace data to measurement file...");
@@ -585,7 +585,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 }
 
                 // Modification for defect 65464. Choosing dual trace for magnitude phase test
-                SetDUTSngTraceLayoutFormatSParamResponse(vna, SparamName, VectorNetworkAnalyzer_Base.DisplayType.AMPLITUDE_PHASE, "Log-Mag-and-Phase");
+                SetDUTSngTraceLayoutFormatSParamResponse(vna, SparamName, VectorNetworkAnalyzer_Base.DisplayType.LogMagAndPhase, "Log-Mag-and-Phase");
                 // The second (phase) trace uses the same reference and bottom values, but its top
                 // of scale is ten times the magnitude top, for example 5 gives 50.
                 SetDUTRefPosRefLevYScaleResOnDualTraceType(vna, referenceLevelmLevel, bottomOfScaleYAxisdBLevel, topOfScaleYAxisdBLevel,
@@ -638,10 +638,10 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity(@"Setting trace Math operation to division...");
                 // The trace is divided by memory, so an unchanged response shows as 0 dB and only
                 // drift after the store appears in the data.
-                vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV_MEM);
+                vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
 
                 ReportActivity(@"Displaying new normalized trace (current trace / memory trace)");
-                vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DATA_DIV_MEM);
+                vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
 
                 // temperature reporting for measurement quality assessment for the current DUTs
                 if (!CheckDutTemperature(vna, dutRecordTemperature, 70, 10))
@@ -916,7 +916,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // maxValue starts at 0, so if every result is negative the reported maximum stays
                 // 0 with frequency 0. The test passes only when that maximum is at or below the
                 // upper limit.
-                var highLevelNoiseTestResult = maxValue <= upperLimit ? ReturnCode.Success : ReturnCode.Fail;
+                var highLevelNoiseTestResult = maxValue <= upperLimit ? ReturnCode.Success : ReturnCode.FAIL;
                 this.ProgressBar = 95;
                 this.SaveResultsIntoDatabase(Convert.ToBoolean(highLevelNoiseTestResult),
                                               maxValue,

@@ -46,18 +46,18 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 ReportActivity("Resetting DUT to default setup...");
                 vNA.Preset(false);
                 ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-                vNA.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.L_1x1);
+                vNA.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.R1C1);
                 vNA.SetActiveChannel(1);
                 base.ProgressBar += 3;
                 ReportActivity("Setting DUT Trace count to 1 ...");
                 vNA.SetTraceCount(1, 1);
                 ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-                vNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.L_1x1);
+                vNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
                 vNA.SetActiveTrace(1, 1);
                 // args[0] must be the instrument, because both later steps cast args[0] to
                 // Rendalor_MS46000x.
                 args.Add(vNA);
-                res = ReturnCode.Pass;
+                res = ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -76,7 +76,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     vNA = null;
                 }
                 ReportError(ex.Message);
-                res = ReturnCode.Exception;
+                res = ReturnCode.EXCEPTION;
             }
             finally
             {
@@ -122,12 +122,12 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     throw new Exception("Unable to retrive the Test Setup from Database");
                 else if (msgboxResult == MsgBoxResult.No)
                 {
-                    res = ReturnCode.Fail;
+                    res = ReturnCode.FAIL;
                     status = "Fail";
                 }
                 else
                 {
-                    res = ReturnCode.Pass;
+                    res = ReturnCode.PASS;
                     status = "Pass";
                 }
                 ProgressBar = 95;
@@ -153,7 +153,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     vNA = null;
                 }
                 ReportError(ex.Message);
-                res = ReturnCode.Exception;
+                res = ReturnCode.EXCEPTION;
             }
             finally
             {
@@ -174,7 +174,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             try
             {
                 ProgressBar = 98;
-                res = ReturnCode.Pass;
+                res = ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -183,7 +183,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             catch (Exception ex)
             {
                 ReportError(ex.Message);
-                res = ReturnCode.Exception;
+                res = ReturnCode.EXCEPTION;
             }
             finally
             {
@@ -251,7 +251,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 ReportActivity("Resetting DUT to default setup...");
                 vNA.Preset(false);
                 ReportActivity("Setting DUT Sweep type to " + "Linear" + " ...");
-                vNA.SetSweepType(1, Rendalor_MS46000x.SweepType.Linear);
+                vNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
                 ReportActivity("Setting DUT IF Bandwidth to " + ifbw.ToString(locale) + " Hz...");
                 // The IF bandwidth in Hz is truncated to an int and cast to the IFBandwidth enum.
                 vNA.SetIFBW(1, (VectorNetworkAnalyzer_Base.IFBandwidth)(int)ifbw);
@@ -264,12 +264,12 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 if (totalTraces == 2)
                 {
                     ReportActivity("Setting DUT Trace Display format to 2 rows and 2 columns...");
-                    vNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.L_2x2);
+                    vNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C2);
                 }
                 else
                 {
                     ReportActivity("Setting DUT Trace Display format to 2 rows and 4 columns...");
-                    vNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.L_2x4);
+                    vNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C4);
                 }
                 ProgressBar += 3;
                 ReportActivity("Setting Trace 1 to Log Magnitude measurement mode...");
@@ -362,9 +362,9 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     // displayed trace shows only the drift since this point.
                     vNA.StoreTraceToMemory(1);
                     ReportActivity("Setting trace Math operation to division...");
-                    vNA.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DividedBy);
+                    vNA.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                    vNA.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.TraceMemDivTrace);
+                    vNA.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                     // && binds tighter than ||, so the first half of the traces are magnitude
                     // traces. For example, with 4 ports traces 1 to 4 use YScale, the lower-limit
                     // value and dB, and traces 5 to 8 use YScale_phase, the upper-limit value and
@@ -399,7 +399,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     ReportActivity("Set Segment limits: " + (-upperPhase) + " to " + (-upperPhase) + units);
                     vNA.AddLimitSegmentLower(1, rfStartFreq, rfStopFreq, -(double)upperPhase, -(double)upperPhase);
                     ReportActivity("Turning On Limits Display...");
-                    vNA.SetLimitDisplayState(1, Rendalor_MS46000x.State.On);
+                    vNA.SetLimitDisplayState(1, Rendalor_MS46000x.State.ON);
                     ReportActivity("Turning On Limits Test...");
                     Thread.Sleep(1000);
                 }
@@ -422,7 +422,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 args.Add(enableSave);
                 args.Add(count);
                 args.Add(rfStopFreq);
-                res = ReturnCode.Pass;
+                res = ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {                
@@ -435,7 +435,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             {                
                 TurnOffVnaAndClose(ref vNA, 1);
                 ReportError(ex.Message);
-                res = ReturnCode.Exception;
+                res = ReturnCode.EXCEPTION;
             }
             finally
             {
@@ -570,7 +570,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 ReportActivity("Setting DUT to continuous sweep...");
                 // Continuous sweep is restored before reporting, so the instrument is left running
                 // even if a later save fails.
-                vNA.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Continue);
+                vNA.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Continuous);
                 this.ReportData(sTestDescription + " (" + sMeasurementDescription + ")", dFrequencyArray, measTrace, upperLimitArray.ToArray(), lowerLimitArray.ToArray(), "", "");
                 ReportActivity("Storing Trace data to measurement file...");
                 base.SaveTraceToText(measurementFileName, "Frequency (MHz)", dFrequencyArray, measType, measTrace, "Upper Limit", upperLimitArray.ToArray(), "Lower Limit", lowerLimitArray.ToArray());
@@ -579,11 +579,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 // UpperLimit of 0.5 passes.
                 if (Math.Abs(dMagPhaseValue) <= upperLimitValue && enableSave != false)
                 {
-                    res = ReturnCode.Pass;
+                    res = ReturnCode.PASS;
                 }
                 else
                 {
-                    res = ReturnCode.Fail;
+                    res = ReturnCode.FAIL;
                 }
                 ProgressBar = 95;
                 DataTable specTable = null;
@@ -601,7 +601,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             {
                 ReturnVNAToContinuousSweepCloseDUTSession(ref vNA, 1);
                 ReportError(ex.Message);
-                res = ReturnCode.Exception;
+                res = ReturnCode.EXCEPTION;
             }
             finally
             {
@@ -619,7 +619,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             {
                 ProgressBar = 98;
 
-                res = ReturnCode.Pass;
+                res = ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -628,7 +628,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             catch (Exception ex)
             {
                 ReportError(ex.Message);
-                res = ReturnCode.Exception;
+                res = ReturnCode.EXCEPTION;
             }
             finally
             {

@@ -5,8 +5,6 @@ using Microsoft.VisualBasic;
 //** Import Rendalor libraries
 using Rendalor.Instrument.VectorNetworkAnalyzer;
 using Rendalor.DatabaseLibrary;
-using Rendalor.TestLibrary.Common.Reporting;
-using Rendalor.TestLibrary.Common.GenericTestClass.Common;
 //**\
 
 namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
@@ -15,7 +13,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
     {
         public int MechanicalStability_1Port_Initialize(int iteration, ref List<object> args)
         {
-            Common.GenericTestClass.ReturnCode returnCode = Common.GenericTestClass.ReturnCode.Default;
+            ReturnCode returnCode = ReturnCode.Default;
 
             Rendalor_MS46000x dut = null;
 
@@ -129,7 +127,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 //Set Display Layout
                 ReportActivity("Setting DUT Trace Display format to 2 rows and 1 column...");
                 dut.SetTraceDisplayLayout(1, (VectorNetworkAnalyzer_Base.DisplayLayout)
-                Convert.ToInt32(Rendalor_MS46000x.DisplayLayout.xTwoRows));
+                Convert.ToInt32(Rendalor_MS46000x.DisplayLayout.R2C1));
 
                 //Set Trace 1 response
                 ReportActivity("Setting trace 1 response to S11...");
@@ -138,7 +136,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 //Set Trace 1 Type (graph)
                 ReportActivity("Setting Trace 1 display type to Log Magnitude...");
                 dut.SetTraceFormat(1, 1, (VectorNetworkAnalyzer_Base.DisplayType)
-                Convert.ToInt32(Rendalor_MS46000x.DisplayType.xLogMagnitude));
+                Convert.ToInt32(Rendalor_MS46000x.DisplayType.LogMag));
 
                 //Set Trace 2 response
                 ReportActivity("Setting trace 2 response to S11...");
@@ -147,7 +145,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 //Set Trace 2 Type (graph)
                 ReportActivity("Setting Trace 2 display type to Phase...");
                 dut.SetTraceFormat(1, 2, (VectorNetworkAnalyzer_Base.DisplayType)
-                Convert.ToInt32(Rendalor_MS46000x.DisplayType.xPhase));
+                Convert.ToInt32(Rendalor_MS46000x.DisplayType.Phase));
                 ProgressBar = ProgressBar + 5;
 
 
@@ -215,11 +213,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 
                     ReportActivity("Setting trace Math operation to division...");
                     dut.SetTraceMemoryMathOperation(1,
-                        (Rendalor_MS46000x.MathOperation)Convert.ToInt32(Rendalor_MS46000x.MathOperation.MMEMoryDivide));
+                        (Rendalor_MS46000x.MathOperation)Convert.ToInt32(Rendalor_MS46000x.MathOperation.DIV));
 
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
                     dut.SetTraceMemoryDisplayOperation(1,
-                        (Rendalor_MS46000x.TraceMemDisplayOp)Convert.ToInt32(Rendalor_MS46000x.TraceMemDisplayOp.xDataByMem_WHEN_DIV));
+                        (Rendalor_MS46000x.TraceMemDisplayOp)Convert.ToInt32(Rendalor_MS46000x.TraceMemDisplayOp.DMM));
 
                 }
 
@@ -293,11 +291,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 args.Add(dut);
                 args.Add(bDone);
 
-                returnCode = Common.GenericTestClass.ReturnCode.Pass;
+                returnCode = ReturnCode.PASS;
             }
             catch (System.Threading.ThreadAbortException)
             {
-                returnCode = Common.GenericTestClass.ReturnCode.Default;
+                returnCode = ReturnCode.Default;
                 // On abort or error the session is closed here, so Iterate must not run after a
                 // failed Initialize.
                 ReturnVNAToContinuousSweepCloseDUTSession(ref dut, 1);
@@ -305,7 +303,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             catch (Exception e)
             {
                 ReportError(e.Message);
-                returnCode = Common.GenericTestClass.ReturnCode.Error;
+                returnCode = ReturnCode.Error;
                 ReturnVNAToContinuousSweepCloseDUTSession(ref dut, 1);
             }
             finally
@@ -317,7 +315,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 
         public int MechanicalStability_1Port_Iterate(int iteration, ref List<object> args)
         {
-            Common.GenericTestClass.ReturnCode returnCode = Common.GenericTestClass.ReturnCode.Default;
+            ReturnCode returnCode = ReturnCode.Default;
 
             // Initialize puts the open session at index 0 and the operator's Yes answer at index
             // 1; a failed Initialize adds nothing, so these casts throw.
@@ -424,7 +422,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 // Single hold stops continuous sweeping so the following trigger gives one fresh
                 // sweep to read; the catch blocks and Terminate restore continuous sweep.
                 dut.SetHoldFunction(1, (VectorNetworkAnalyzer_Base.HoldMode)
-                    Convert.ToInt32(VectorNetworkAnalyzer_Base.HoldMode.SingleHold));
+                    Convert.ToInt32(VectorNetworkAnalyzer_Base.HoldMode.Hold));
 
                 double traceCheckedVal = 0; // Highest Trace Value
                 double traceCheckedFreq = 0; // Stimulus Freq of highest value
@@ -506,13 +504,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 
                 System.Threading.Thread.Sleep(2000);
 
-                Common.GenericTestClass.ReturnCode tempReturnCode = Common.GenericTestClass.ReturnCode.Fail;
+                ReturnCode tempReturnCode = ReturnCode.FAIL;
                 // The pass check compares only the absolute worst deviation against UpperLimit;
                 // LowerLimit only feeds the saved limit lines. A Yes at the operator prompt in
                 // Initialize (bDone) is also required, so a No answer always fails.
                 if (Math.Abs(traceCheckedVal) <= upperLimitValue && bDone)
                 {
-                    tempReturnCode = Common.GenericTestClass.ReturnCode.Pass;
+                    tempReturnCode = ReturnCode.PASS;
                 }
 
                 ProgressBar = 95;
@@ -528,13 +526,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             catch (System.Threading.ThreadAbortException)
             {
                 ReturnVNAToContinuousSweepCloseDUTSession(ref dut, 1);
-                returnCode = Common.GenericTestClass.ReturnCode.Default;
+                returnCode = ReturnCode.Default;
             }
             catch (Exception e)
             {
                 ReturnVNAToContinuousSweepCloseDUTSession(ref dut, 1);
                 ReportError(e.Message);
-                returnCode = Common.GenericTestClass.ReturnCode.Error;
+                returnCode = ReturnCode.Error;
             }
             finally
             {
@@ -547,7 +545,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
         public int MechanicalStability_1Port_Terminate(int iteration, ref
             System.Collections.Generic.List<object> args)
         {
-            Common.GenericTestClass.ReturnCode returnCode = Common.GenericTestClass.ReturnCode.Default;
+            ReturnCode returnCode = ReturnCode.Default;
 
             Rendalor_MS46000x dut = (Rendalor_MS46000x)(args[0]);
 
@@ -555,16 +553,16 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             {
                 ProgressBar = 98;
 
-                returnCode = Common.GenericTestClass.ReturnCode.Pass;
+                returnCode = ReturnCode.PASS;
             }
             catch (System.Threading.ThreadAbortException)
             {
-                returnCode = Common.GenericTestClass.ReturnCode.Default;
+                returnCode = ReturnCode.Default;
             }
             catch (Exception e)
             {
                 ReportError(e.Message);
-                returnCode = Common.GenericTestClass.ReturnCode.Error;
+                returnCode = ReturnCode.Error;
             }
             finally
             {

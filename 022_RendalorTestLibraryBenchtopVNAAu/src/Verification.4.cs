@@ -139,7 +139,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 ReportActivity("Setting DUT to Hold mode...");
                 // Hold stops continuous sweeping, so the trace data read below comes from the
                 // single triggered sweep.
-                sa.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.HOLD_1);
+                sa.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Hold);
 
                 //Initialize variables for return values and array sizes
                 double OutTestValue = 0.0;
@@ -201,7 +201,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 ReportActivity("Setting DUT to continuous sweep...");
                 // Free-run is restored before reporting and saving, so a failure while saving
                 // still leaves the analyzer sweeping.
-                sa.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.FREE_RUN_0);
+                sa.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Continuous_Sweep);
 
                 ReportData(TestDescription + " (" + MeasurementDescription + ")", FreqMults, pOutSweepData, HFreqLimits.ToArray(), LFreqLimits.ToArray(), "", "");
 
@@ -385,10 +385,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 sa.Preset(false);
 
                 this.ReportActivity("Turning off High Isolation Mode...");
-                sa.SetHighIsolationState(Instrument.InstrumentObject.State.Off, 1);
+                sa.SetHighIsolationState(Instrument.InstrumentObject.State.OFF, 1);
 
                 this.ReportActivity("Turning off Phase Compensation...");
-                sa.SetPhaseCompensationState(1, Instrument.InstrumentObject.State.Off);
+                sa.SetPhaseCompensationState(1, Instrument.InstrumentObject.State.OFF);
 
                 //Set the number of traces to twice the number of ports, one magnitude and one phase trace per port
                 this.ReportActivity("Setting DUT Trace count to " + (numberOfPorts * 2) + " ...");
@@ -404,7 +404,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 
                     //Set display format for traces to 2 rows, row 1 = mag, row 2 = phase
                     this.ReportActivity("Setting DUT Trace Display format to 2 rows and 1 column...");
-                    sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Rect_2ROWxCOL_2);
+                    sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C1);
 
                     //Set response type to input S-Param parameter e.g. S11
                     sa.SetMeasurementParameter(1, 1, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), sParameter)); ;
@@ -426,12 +426,12 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                         if (portCount == 4)
                         {
                             this.ReportActivity("Setting DUT Trace Display format to 4 rows and 2 columns...");
-                            sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.RECT_4ROWxCOL_14);
+                            sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R4C2);
                         }
                         else if (portCount == 6)
                         {
                             this.ReportActivity("Setting DUT Trace Display format to 4 rows and 4 columns...");
-                            sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Rect_4ROWxCOL_21);
+                            sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R4C4);
                         }
                         else
                         {
@@ -442,13 +442,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                                 throw new ArgumentException("Invalid number of ports defined on stimulus field expected 2, 4, 6, 8 value received is: " + numberOfPorts + "...");
                             }
                             this.ReportActivity("Setting DUT Trace Display format to 4 rows and 4 columns...");
-                            sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.Rect_4ROWxCOL_21);
+                            sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R4C4);
                         }
                     }
                     else
                     {
                         this.ReportActivity("Setting DUT Trace Display format to 2 rows and 2 columns...");
-                        sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.RECT_2ROWxCOL_11);
+                        sa.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C2);
                     }
                     Thread.Sleep(500);
 
@@ -579,10 +579,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     sa.StoreTraceToMemory(1);
 
                     this.ReportActivity("Setting trace Math operation on trace " + k + " to division...");
-                    sa.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.Division);
+                    sa.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
 
                     this.ReportActivity("Displaying new normalized trace " + k + " = (current trace / memory trace)");
-                    sa.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.TraceDevideByMemory);
+                    sa.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
 
                     // Traces above numberOfPorts are the phase traces, so they get the phase
                     // scale, phase segments and degree units.
@@ -591,21 +591,21 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                         scalePerDivision = phaseScale;
                         // The limit arrays are rebuilt on every trace from the magnitude or phase
                         // segment fields.
-                        LimitLineFreqSegments(phaseSegments1, phaseSegments2, ref pUpperX1, ref pLowerX1, ref pUpperY1, ref pLowerY1);
+                        LimitLineFreqSegments(phaseSegments1, phaseSegments2, out pUpperX1, out pLowerX1, out pUpperY1, out pLowerY1);
                         unitsSuffix = " deg...";
                     }
                     else
                     {
                         scalePerDivision = magnitudeScale;
-                        LimitLineFreqSegments(magnitudeSegments1, magnitudeSegments2, ref pUpperX1, ref pLowerX1, ref pUpperY1, ref pLowerY1);
+                        LimitLineFreqSegments(magnitudeSegments1, magnitudeSegments2, out pUpperX1, out pLowerX1, out pUpperY1, out pLowerY1);
                         unitsSuffix = " dB...";
                     }
 
                     this.ReportActivity("Setting Trace " + k + " magnitude Y scale to " + scalePerDivision + unitsSuffix);
-                    sa.SetTracePerDivScale(1, k, (double)scalePerDivision);
+                    sa.SetTracePerDivScale(1, k, (float)scalePerDivision);
 
                     this.ReportActivity("Setting Trace " + k + " Reference Level to " + referenceLevel + unitsSuffix);
-                    sa.SetTraceReferenceLevel(1, k, (double)referenceLevel);
+                    sa.SetTraceReferenceLevel(1, k, (float)referenceLevel);
 
                     this.ReportActivity("Setting Trace " + k + " reference position to graticule " + referencePosition + "...");
                     sa.SetTraceReferencePosition(1, k, referencePosition);
@@ -615,7 +615,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     SetLimitLines(sa, 1, pUpperX1, pLowerX1, pUpperY1, pLowerY1, unitsSuffix);
 
                     this.ReportActivity("Turning On Limits Display...");
-                    sa.SetLimitDisplayState(1, Rendalor.Instrument.InstrumentObject.State.On);
+                    sa.SetLimitDisplayState(1, Rendalor.Instrument.InstrumentObject.State.ON);
                     Thread.Sleep(2000);
 
                     ProgressBar += 3;

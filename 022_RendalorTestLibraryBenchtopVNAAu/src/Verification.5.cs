@@ -93,7 +93,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     ReportActivity("Setting DUT to Hold mode...");
                     // In HOLD mode a single triggered sweep is read, so the trace is not updated
                     // while it is being downloaded.
-                    vna.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLD);
+                    vna.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Hold);
                     ReportActivity("Triggering Sweep..");
                     vna.TriggerSweep();
                     Thread.Sleep(500);
@@ -116,9 +116,9 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 System.Collections.Generic.List<double> higherLimit = new System.Collections.Generic.List<double>();
                 System.Collections.Generic.List<double> lowerLimit = new System.Collections.Generic.List<double>();
 
-                ReturnCode result = ReturnCode.ERROR_GENERAL;
+                ReturnCode result = ReturnCode.Success;
 
-                ReturnCode mechanicalStabilityTestResult = ReturnCode.ERROR_GENERAL;
+                ReturnCode mechanicalStabilityTestResult = ReturnCode.Success;
 
                 int noOfFailPoints = 0; // default the number of fail points
                 int inc = 0;
@@ -151,11 +151,8 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                         minMag = mag[inc];
                         higherLimit.Add(Convert.ToDouble(dr["TestPointTestSpecUpperLimit"]));
                         lowerLimit.Add(Convert.ToDouble(dr["TestPointTestSpecLowerLimit"]));
-                        // A SUCCESS from EvaluateTestPointResult is counted as a failing point,
-                        // and the two limit messages below are likewise reported only when the
-                        // result is SUCCESS.
                         result = EvaluateTestPointResult(mag[inc], (long)(int)dr["TestPointID"]);
-                        if (result == ReturnCode.SUCCESS)
+                        if (result == ReturnCode.ERROR_FAIL)
                         {
                             noOfFailPoints++;
                         }
@@ -169,11 +166,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                             worstCaseLimLower = lowerLimit[inc];
                             worstCaseLimUpper = higherLimit[inc];
                         }
-                        if (result == ReturnCode.SUCCESS && (minMag >= higherLimit[inc]))
+                        if (result == ReturnCode.ERROR_FAIL && (minMag >= higherLimit[inc]))
                         {
                             ReportError(minFreq + " MHz data point is out of tolerance on upper limit, upper test limit is: " + higherLimit[inc] + " " + units + ", test result is: " + minMag + " " + units);
                         }
-                        if (result == ReturnCode.SUCCESS && (minMag <= lowerLimit[inc]))
+                        if (result == ReturnCode.ERROR_FAIL && (minMag <= lowerLimit[inc]))
                         {
                             ReportError(minFreq + " MHz data point is out of tolerance on lower limit, lower test limit is: " + lowerLimit[inc] + " " + units + ", test result is: " + minMag + " " + units);
                         }
@@ -213,11 +210,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 // decide final results
                 if (noOfFailPoints < 1 && ignoreErrorPoints != false)
                 {
-                    mechanicalStabilityTestResult = ReturnCode.ERROR_GENERAL;
+                    mechanicalStabilityTestResult = ReturnCode.Success;
                 }
                 else
                 {
-                    mechanicalStabilityTestResult = ReturnCode.SUCCESS;
+                    mechanicalStabilityTestResult = ReturnCode.ERROR_FAIL;
                 }
 
                 ReportActivity("-------------");
@@ -267,7 +264,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             {
                 ProgressBar = 98;
 
-                returnResults = ReturnCode.ERROR_GENERAL;   /* not error i.e. pass */
+                returnResults = ReturnCode.Success;   /* not error i.e. pass */
             }
             catch (System.Threading.ThreadAbortException)
             {

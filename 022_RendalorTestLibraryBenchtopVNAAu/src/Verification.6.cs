@@ -121,23 +121,23 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 if (HighIsolation == true)
                 {
                     this.ReportActivity("Turning on High Isolation Mode...");
-                    vna.SetHighIsolationState(InstrumentObject.State.On, 1);
+                    vna.SetHighIsolationState(InstrumentObject.State.ON, 1);
                 }
                 else
                 {
                     this.ReportActivity("Turning off High Isolation Mode...");
-                    vna.SetHighIsolationState(InstrumentObject.State.Off, 1); // Default off measurement mode
+                    vna.SetHighIsolationState(InstrumentObject.State.OFF, 1); // Default off measurement mode
                 }
 
                 // Turn Phase compensation OFF before running test
                 this.ReportActivity("Turning off Phase Compensation...");
-                vna.SetPhaseCompensationState(1, InstrumentObject.State.Off);
+                vna.SetPhaseCompensationState(1, InstrumentObject.State.OFF);
 
                 // Turn IF Calibration OFF for all drift and stability tests
                 this.ReportActivity("Setting IF calibration state to OFF...");
                 // IF calibration stays off for the whole run, so internal recalibration does not
                 // shift data mid-capture.
-                vna.SetIfCalState(InstrumentObject.State.Off);
+                vna.SetIfCalState(InstrumentObject.State.OFF);
 
                 // Check to see that the DUT has reached required temperature environment before continuing
                 if ((this.CheckDutTemperature(vna, WarmUpTime, 70, 33) == false))
@@ -146,13 +146,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 // Turn phase compensation ON after DUT has reached the required temperature for test
                 if (PhaseCompensation == true)
                 {
-                    vna.SetPhaseCompensationState(1, InstrumentObject.State.On);
+                    vna.SetPhaseCompensationState(1, InstrumentObject.State.ON);
                     this.ReportActivity("Set Phase compensation ON...");
                 }
                 else
                 {
                     this.ReportActivity("Turning off Phase Compensation...");
-                    vna.SetPhaseCompensationState(1, InstrumentObject.State.Off);
+                    vna.SetPhaseCompensationState(1, InstrumentObject.State.OFF);
                 }
 
                 // Set the number traces based on how many ports we they specify in our DB stimulus (6 just as an example)
@@ -179,7 +179,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     // Single-port mode uses the spec row's SParameter for both traces and ignores
                     // the TRANS/REFL value. Its name must parse as a MeasurementParameter enum
                     // member, or Enum.Parse throws.
-                    vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.TwoRowsOneColumn);
+                    vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R2C1);
                     // Set trace 1 measurement parameter
                     // Note both traces will have same S-Parameter but they will just be phase and magnitude/linear etc
                     vna.SetMeasurementParameter(1, 1, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), SParameter));
@@ -206,19 +206,19 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     {
                         case 2:
                             this.ReportActivity("Setting DUT Trace Display format to 2 rows and 2 columns...");
-                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.TwoRowsTwoColumn);
+                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R2C2);
                             break;
                         case 4:
                             this.ReportActivity("Setting DUT Trace Display format to 4 rows and 2 columns...");
-                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.FourRowsTwoColumn);
+                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R4C2);
                             break;
                         case 6:
                             this.ReportActivity("Setting DUT Trace Display format to 4 rows and 4 columns...");
-                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.FourRowsFourColumnAllviews);
+                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R4C4);
                             break;
                         case 8:
                             this.ReportActivity("Setting DUT Trace Display format to 4 rows and 4 columns...");
-                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.FourRowsFourColumnAllviews);
+                            vna.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R4C4);
                             break;
                         default:
                             // Only 1, 2, 4, 6 and 8 ports are accepted. Any other count throws
@@ -336,7 +336,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     {
                         this.ReportActivity("Set trace-" + traceIndex.ToString(locale) + " active, set smoothing " + smoothingLevel.ToString(locale) + "% and apply smoothing...");
                         vna.SetSmoothingAperture(1, traceIndex, smoothingLevel);
-                        vna.SetSmoothingState(1, traceIndex, InstrumentObject.State.On);
+                        vna.SetSmoothingState(1, traceIndex, InstrumentObject.State.ON);
                         Thread.Sleep(200);
                     }
                     this.ReportActivity("Please wait to allow DUT to sweep through all traces...");
@@ -369,9 +369,9 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 
                     // Set Normalization
                     this.ReportActivity("Setting trace Math operation on trace " + traceIndex.ToString(locale) + " to division...");
-                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.Div);
+                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
                     this.ReportActivity("Displaying new normalized trace " + traceIndex.ToString(locale) + " = (current trace / memory trace)");
-                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DisplayMathOperationReplaceCurrentData);
+                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                 }
                 ProgressBar += 3;
 
@@ -431,13 +431,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     if (traceIndex > numOfPorts)
                     {
                         DisplayMax = SecDisplayMax;
-                        this.LimitLineFreqSegments(PhaLimitFreqSegments, PhaLimitFreqSegments2, ref currentLimitType, ref currentMaxAmpLimits, ref currentXSegmentUnits, ref currentYSegmentUnits);
+                        this.LimitLineFreqSegments(PhaLimitFreqSegments, PhaLimitFreqSegments2, out currentLimitType, out currentMaxAmpLimits, out currentXSegmentUnits, out currentYSegmentUnits);
                         limitUnits = " deg...";
                     }
                     else
                     {
                         DisplayMax = PriDisplayMax;
-                        this.LimitLineFreqSegments(MagLimitFreqSegments, MagLimitFreqSegments2, ref currentLimitType, ref currentMaxAmpLimits, ref currentXSegmentUnits, ref currentYSegmentUnits);
+                        this.LimitLineFreqSegments(MagLimitFreqSegments, MagLimitFreqSegments2, out currentLimitType, out currentMaxAmpLimits, out currentXSegmentUnits, out currentYSegmentUnits);
                         limitUnits = " dB...";
                     }
 
@@ -461,7 +461,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     SetLimitLines(vna, 1, currentLimitType, currentMaxAmpLimits, currentXSegmentUnits, currentYSegmentUnits, limitUnits);
 
                     this.ReportActivity("Turning On Limits Display...");
-                    vna.SetLimitDisplayState(1, InstrumentObject.State.On);
+                    vna.SetLimitDisplayState(1, InstrumentObject.State.ON);
                     this.ReportActivity("Turning On Limits Test...");
                     Thread.Sleep(1000);
                     ProgressBar += 2;
@@ -543,7 +543,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 args.Add(traceDataList);
                 args.Add(numberOfDBRows);
                 args.Add(testStopFrequency);
-                rc = GenericTestClass.ReturnCode.Pass;
+                rc = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
             {
@@ -556,7 +556,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             {
                 this.ReturnVNAToContinuousSweepCloseDUTSession(ref vna, 1);
                 this.ReportError(e2.Message);
-                rc = GenericTestClass.ReturnCode.Fail;
+                rc = GenericTestClass.ReturnCode.FAIL;
             }
             finally
             {

@@ -1,6 +1,5 @@
 using Rendalor.Instrument.VectorNetworkAnalyzer;
 using Rendalor.TestLibrary.Common;
-using Rendalor.TestLibrary.Common.GenericTestClass;
 
 using System;
 using System.Collections.Generic;

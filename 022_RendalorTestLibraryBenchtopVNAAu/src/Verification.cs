@@ -1,5 +1,4 @@
 using Rendalor.Instrument.VectorNetworkAnalyzer;
-using Rendalor.Instrument.VectorNetworkAnalyzer.SCPIClasses;
 using Rendalor.TestLibrary.BenchtopVNACommonTestLibrary;
 using Rendalor.TestLibrary.Common;
 using System;
@@ -16,7 +15,7 @@ using System.Reflection;
 namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 {
 	
-	internal class Verification : BenchtopVNACommonTestLibrary.Common
+	internal partial class Verification : Common
 	{
 		readonly long[] m_selectedTestID;
 		readonly Rendalor.DatabaseLibrary.Adapter m_databaseAdapter;
@@ -62,7 +61,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 				}
 				catch
 				{
-					ShowExecMessage("The Oven time entered is not a numeric value!");
+					ShowExecMessage("The Oven time entered is not a numeric value!", MsgBoxStyle.OkOnly);
 					throw new FormatException("The Oven time entered is not a numeric value!");
 					
 				}
@@ -79,7 +78,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 				}
 				catch
 				{
-					ShowExecMessage("The Oven time entered is not a numeric value!");
+					ShowExecMessage("The Oven time entered is not a numeric value!", MsgBoxStyle.OkOnly);
 					throw new FormatException("The Oven time entered is not a numeric value!");
 					
 				}
@@ -90,7 +89,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 				// both times meet their minimums.
 				if (dblOvenTimewithNoFailure >= oventTimeLimit & dblOvenTotalTime >= TotalaboveTimeLimit)
 				{
-                    result = ReturnCode.SUCCESS;
+                    result = ReturnCode.Success;
 				}
 				else
 				{
@@ -144,7 +143,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 				string strResult = string.Empty;
 				if (iErrorCount == 0)
 				{
-					testResult = ReturnCode.SUCCESS;
+					testResult = ReturnCode.Success;
 					strResult = "Pass; No Error";
 				}
 				else
@@ -191,7 +190,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 				// style changes.
 				if ((userResponse == MsgBoxResult.Yes || userResponse == MsgBoxResult.Ok))
 				{
-                    testResult = ReturnCode.SUCCESS;
+                    testResult = ReturnCode.Success;
 					strResult = "Pass";
 				}
 				else if ((userResponse == MsgBoxResult.Cancel))
@@ -279,14 +278,14 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 				}
 				else
 				{
-                    ReturnCode testResult = ReturnCode.SUCCESS;
+                    ReturnCode testResult = ReturnCode.Success;
 					if (blnUpperOrLower)
                     {
 						// A non-numeric entry throws here and is reported as an exception, not as
 						// a failure.
 						if ((Convert.ToDouble(strinput) >= dbllowerlimit & Convert.ToDouble(strinput) <= dblupperlimit))
 						{
-                            testResult = ReturnCode.SUCCESS;
+                            testResult = ReturnCode.Success;
 						}
 						else
 						{
@@ -494,7 +493,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     // OK_Click runs before the dialog closes and leaves the serialized component
                     // table in the form's Tag.
                     resultDisplay = frm.Tag.ToString();
-                    testResult = ReturnCode.SUCCESS;
+                    testResult = ReturnCode.Success;
 					DataTable objResultTable = null;
 					// Cancelling the dialog saves nothing and returns ERROR_CANCELLED.
 					SaveResultsIntoDatabase(Convert.ToBoolean((int)testResult), 0, resultDisplay, 0, "ComponentDescription,ComponentModel,ComponentSN", "", ref objResultTable, true);
@@ -649,16 +648,16 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 				ReportActivity("Resetting DUT to default setup...");
 				objDUT.Preset(false);
 				ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-				objDUT.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.SINGLE);
+				objDUT.SetTraceLayout(VectorNetworkAnalyzer_Base.DisplayLayout.R1C1);
 				objDUT.SetActiveChannel(1);
 				ProgressBar += 3;
 				ReportActivity("Setting DUT Trace count to 1 ...");
 				objDUT.SetTraceCount(1, 1);
 				ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-				objDUT.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.SINGLE);
+				objDUT.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R1C1);
 				objDUT.SetActiveTrace(1, 1);
 				args.Add(objDUT);
-                result = ReturnCode.SUCCESS;
+                result = ReturnCode.Success;
 			}
 
 			catch (ThreadAbortException)
@@ -758,7 +757,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 }
                 else
                 {
-                    testResult = ReturnCode.SUCCESS;
+                    testResult = ReturnCode.Success;
                     strResult = "Pass";
                 }
                 ProgressBar = 95;
@@ -804,7 +803,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             try
             {
                 ProgressBar = 98;
-                result = ReturnCode.SUCCESS;
+                result = ReturnCode.Success;
             }
 
             catch (ThreadAbortException)

@@ -54,7 +54,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 ProgressBar += 3;
                 // open DUT communication session & apply configuration
                 string parameter = specRow["SParameter"].ToString();
-                if (ShowTestPrompt(1) == MsgBoxResult.Cancel) throw new OperationCanceledException();
+                if (ShowTestPrompt(1, MsgBoxStyle.OkCancel) == MsgBoxResult.Cancel) throw new OperationCanceledException();
 
                 bool bUpdated = false;
                 // A twelfth entry, parsed as a boolean, chooses whether the instrument comes from
@@ -106,13 +106,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
 
                 // set output power level
                 int portCount = VNA.GetPortCount();
-                SetDUTPower(VNA, 1, 1, fixedPointPower);
-                SetDUTPower(VNA, 1, 2, fixedPointPower);
+                SetDUTPower(VNA, 1, 1, fixedPointPower, true);
+                SetDUTPower(VNA, 1, 2, fixedPointPower, true);
                 // Ports 3 and 4 only get power on instruments reporting more than two ports.
                 if (portCount > 2)
                 {
-                    SetDUTPower(VNA, 1, 3, fixedPointPower);
-                    SetDUTPower(VNA, 1, 4, fixedPointPower);
+                    SetDUTPower(VNA, 1, 3, fixedPointPower, true);
+                    SetDUTPower(VNA, 1, 4, fixedPointPower, true);
                 }
 
                 ReportActivity("Setting DUT Trace count to " + (channelNum * 2).ToString() + " ...");
@@ -125,19 +125,19 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 {
                     case 1:
                         ReportActivity("Setting DUT Trace Display format to 2 rows and 1 columns...");
-                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.ONErow_TWOcolumns);
+                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C1);
                         break;
                     case 2:
                         ReportActivity("Setting DUT Trace Display format to 2 rows and 2 columns...");
-                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.TWOrows_TWOcolumns);
+                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C2);
                         break;
                     case 3:
                         ReportActivity("Setting DUT Trace Display format to 4 rows and 2 columns...");
-                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.FOURrows_TWOcolumns);
+                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R4C2);
                         break;
                     case 4:
                         ReportActivity("Setting DUT Trace Display format to 4 rows and 4 columns...");
-                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.FOURrows_FOURcolumns);
+                        VNA.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R4C4);
                         break;
                     default:
                         throw new ArgumentException("Invalid number of channels: " + channelNum.ToString(), "ChannelNumber");
@@ -222,7 +222,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     ReportActivity("Setting trace Math operation to division...");
                     VNA.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                    VNA.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DIV);
+                    VNA.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                 }
 
                 // Scale traces
@@ -297,7 +297,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     ReportActivity("Setting trace Math operation to division...");
                     VNA.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                    VNA.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DIV);
+                    VNA.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                 }
 
                 // Perform Test Time
@@ -314,7 +314,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 }
 
                 // Freeze traces while collecting data
-                VNA.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.ON);
+                VNA.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.On);
                 Thread.Sleep(200);
 
                 // Get current active channel sweep point
@@ -350,7 +350,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             {
                 TurnOffVnaAndClose(ref VNA, 1);
                 ReportError(ex.Message);
-                ret = ReturnCode.testFailed;
+                ret = ReturnCode.TestFailed;
             }
             finally
             {
@@ -495,7 +495,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 }
 
                 // unfreeze traces
-                VNA.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.OFF);
+                VNA.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Off);
                 Thread.Sleep(500);
                 ProgressBar = 95;
 
@@ -518,7 +518,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             catch (Exception ex)
             {
                 ReportError(ex.Message);
-                ret = ReturnCode.testFailed;
+                ret = ReturnCode.TestFailed;
                 ReturnVNAToContinuousSweepCloseDUTSession(ref VNA, 1);
             }
             finally
@@ -552,7 +552,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
             catch (Exception ex)
             {
                 ReportError(ex.Message);
-                ret = ReturnCode.testFailed;
+                ret = ReturnCode.TestFailed;
             }
             finally
             {

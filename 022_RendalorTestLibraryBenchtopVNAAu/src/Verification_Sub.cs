@@ -125,7 +125,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 vna.SetTraceCount(1, 2);
 
                 ReportActivity("Setting DUT Trace Display format to 2 rows and 1 column...");
-                vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.TwoRows_OneColumn);
+                vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C1);
 
                 ReportActivity("Setting trace 1 response to S11...");
                 vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.S11);
@@ -193,10 +193,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     vna.StoreTraceToMemory(1);
 
                     ReportActivity("Setting trace Math operation to division...");
-                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DataDividedByMemory);
+                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
 
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DataDividedByMemory);
+                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                 }
 
                 this.ProgressBar += 5;
@@ -253,10 +253,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     vna.StoreTraceToMemory(1);
 
                     ReportActivity("Setting trace Math operation to division...");
-                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DataDividedByMemory);
+                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
 
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DataDividedByMemory);
+                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
                 }
 
                 // Test Time
@@ -668,7 +668,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 vna.Preset(false);
 
                 ReportActivity("Setting DUT Sweep type to Linear ...");
-                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LinearFrequencySweep);
+                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
 
                 ReportActivity("Setting DUT IF Bandwidth to " + dIFBW.ToString(this.locale) + " Hz...");
                 // The IF bandwidth in Hz is cast straight to the enum, so the spec value must
@@ -687,12 +687,12 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 if (TrCount == 2) // 4 traces
                 {
                     ReportActivity("Setting DUT Trace Display format to 2 rows and 2 columns...");
-                    vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.TwoRows_TwoColumns);
+                    vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C2);
                 }
                 else // 8 traces
                 {
                     ReportActivity("Setting DUT Trace Display format to 2 rows and 4 columns...");
-                    vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.TwoRows_FourColumns);
+                    vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C4);
                 }
                 #endregion
 
@@ -782,10 +782,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     vna.StoreTraceToMemory(1);
 
                     ReportActivity("Setting trace Math operation to division...");
-                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DataDividedByMemory);
+                    vna.SetTraceMemoryMathOperation(1, Rendalor_MS46000x.MathOperation.DIV);
 
                     ReportActivity("Displaying new normalized trace (current trace / memory trace)");
-                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DataDividedByMemory);
+                    vna.SetTraceMemoryDisplayOperation(1, Rendalor_MS46000x.TraceMemDisplayOp.DMM);
 
 
                     // Traces 1 and 2 take the magnitude scale and limits. Every trace above 2
@@ -793,13 +793,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     if (iTrace < 3)
                     {
                         magTolerance = mag_PerDiv;
-                        LimitLineFreqSegments(Mag_LimitLineFreqSegments, Mag_LimitLineValues, ref TstPnt_Freq, ref TstPnt_Mags, ref fLineMags, ref fLinePhase);
+                        LimitLineFreqSegments(Mag_LimitLineFreqSegments, Mag_LimitLineValues, out TstPnt_Freq, out TstPnt_Mags, out fLineMags, out fLinePhase);
                         unit = " dB...";
                     }
                     if (iTrace > 2)
                     {
                         magTolerance = phase_PerDiv;
-                        LimitLineFreqSegments(Phase_LimitLineFreqSegments, Phase_LimitLineValues, ref TstPnt_Freq, ref TstPnt_Mags, ref fLineMags, ref fLinePhase);
+                        LimitLineFreqSegments(Phase_LimitLineFreqSegments, Phase_LimitLineValues, out TstPnt_Freq, out TstPnt_Mags, out fLineMags, out fLinePhase);
                         unit = " deg...";
                     }
                     this.ReportActivity("Setting Trace " + iTrace + " magnitude Y scale to " + magTolerance.ToString(this.locale) + unit);
