@@ -243,7 +243,9 @@ namespace SqlServerStandIn
                 if (type == "bit") bits.Add(name);
                 rest = Regex.Replace(rest, @"\bCONSTRAINT\s+\[?\w+\]?\s*(?=DEFAULT)", "", I);
                 rest = Regex.Replace(rest, @"\b(NON)?CLUSTERED\b", "", I);
-                defs.Add("[" + name + "] " + sqliteType + (text ? " COLLATE NOCASE" : "") + rest);
+                // SQL Server refuses text longer than the column; SQLite needs a check for it
+                string check = text && sqliteType != "text" ? " CHECK (length([" + name + "]) <= " + Regex.Match(size, @"\d+").Value + ")" : "";
+                defs.Add("[" + name + "] " + sqliteType + (text ? " COLLATE NOCASE" : "") + rest + check);
             }
             foreach (string c in constraints)
             {

@@ -41,8 +41,8 @@ namespace SqlServerStandIn
                 {
                     if ((status & 0x08) != 0 || (status & 0x10) != 0)
                     {
-                        // RESETCONNECTION: what sp_reset_connection does to an open transaction
-                        if (engine != null) engine.RollbackIfOpen();
+                        // RESETCONNECTION (a pooled connection reused)
+                        if (engine != null) engine.Reset();
                         transactionId = 0;
                     }
                     switch (type)
