@@ -28,6 +28,13 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         private readonly Adapter m_databaseAdapter;
         private readonly string m_pipeName;
 
+        // Result text saved with the pass/fail of a calibration, as the other calibration jobs write it.
+        private const string PassResultText = "Pass";
+        private const string FailResultText = "Fail";
+        // The instrument library's default session timeout (ms) and the VNA's settling delay (ms).
+        private const int DefaultSessionTimeout = 60000;
+        private const int DefaultSetTime = VectorNetworkAnalyzer_Base.EMPIRICAL_DELAY;
+
         #endregion
 
         #region Class constructor
@@ -160,10 +167,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
 
                 ReportActivity("Setting Line Type to Coax...");
-                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Coaxial);
+                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
 
                 ReportActivity("Setting Load type to Fixed...");
-                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.Fixed);
+                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.FIXED);
 
                ReportActivity("Turn Off Isolation correction coeff during Thru Cal...");
                // Isolation coefficients stay off while the thru measurements run. The isolation
@@ -212,7 +219,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 for (int i=0; i<ports.Length;i++)
                 {
                     ReportActivity("Adding Thru Port Cal, PORT" + ports[i] + "...");
-                    currentDut.SetCorrectionPortCalibrationType(1, ports[i], Rendalor_MS46000x.PortCalibrationType.FULL2_THRU);
+                    currentDut.SetCorrectionPortCalibrationType(1, ports[i], Rendalor_MS46000x.PortCalibrationType.TFRB);
 
                     ReportActivity("Set Thru Length to " + length + " mm...");
                     currentDut.SetCorrectionPortCalibrationThruLength(1, ports[i], length);
@@ -439,7 +446,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                currentDut.ClearServiceLog();
 
                ReportActivity("Setting DUT Trace Display format to 2 rows and 1 columnm...");
-                currentDut.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.TwoRow);
+                currentDut.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C1);
 
                 ReportActivity("Setting DUT Trace count to 2...");
                 currentDut.SetTraceCount(1, 2);
@@ -458,7 +465,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     ReportActivity("Setting cal method to SSST...");
                     currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SSLT);
                     ReportActivity("Setting line type to Waveguide...");
-                    currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Waveguide);
+                    currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.WAVEGUIDE);
 
                     ReportActivity("Select Waveguide kit = " + waveguide_kit + "...");
                     currentDut.SetCorrectionWaveGuideKitType(1, waveguide_kit);
@@ -480,11 +487,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     ReportActivity("Setting Cal Method to SOLT...");
                     currentDut.SetCorrectionCalibrationMethod(1,Rendalor_MS46000x.CalibrationMethod.SOLT);
                     ReportActivity("Setting Line Type to Coax...");
-                    currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Coaxial);
+                    currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
                 }
 
                 ReportActivity("Setting Load type to Fixed...");
-                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.Fixed);
+                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.FIXED);
 
                 ReportActivity("Turn Off Isolation correction coeff during Thru Cal...");
                 currentDut.SetCorrectionIsolationCoeffUseState(1, InstrumentObject.State.OFF);
@@ -527,7 +534,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     ReportActivity("Thru-Cal will be run at default ALC setting...");
 
                 ReportActivity("Adding Thru Port Cal, PORT12 ...");
-                currentDut.SetCorrectionPortCalibrationType(1, "12", Rendalor_MS46000x.PortCalibrationType.FULL2_THRU);
+                currentDut.SetCorrectionPortCalibrationType(1, "12", Rendalor_MS46000x.PortCalibrationType.TFRB);
 
                 ReportActivity("Set Thru Length to " + length + " mm...");
                 currentDut.SetCorrectionPortCalibrationThruLength(1, "12", length);
@@ -748,7 +755,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut.ClearServiceLog();
 
                 ReportActivity("Setting DUT Trace Display format to 2 rows and 1 column...");
-                currentDut.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.TwoRow);
+                currentDut.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C1);
 
                 ReportActivity("Setting DUT Trace count to 2...");
                 currentDut.SetTraceCount(1, 2);
@@ -773,7 +780,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                      ReportActivity("Setting cal method to SSLT...");
                      currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SSLT);
                      ReportActivity("Setting line type to Waveguide...");
-                     currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Waveguide);
+                     currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.WAVEGUIDE);
 
                     ReportActivity("Select Waveguide kit = " + calKit + "...");
                     currentDut.SetCorrectionWaveGuideKitType(1, calKit);
@@ -790,10 +797,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     ReportActivity("Setting Cal Method to SOLT...");
                     currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
                     ReportActivity("Setting Line Type to Coax...");
-                    currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Coaxial);
+                    currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
                  }
                 ReportActivity("Setting Load type to Fixed...");
-                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.Fixed);
+                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.FIXED);
 
                ReportActivity("Turn Off Isolation correction coeff during Thru Cal...");
                currentDut.SetCorrectionIsolationCoeffUseState(1, InstrumentObject.State.OFF);
@@ -834,7 +841,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 }
 
                 ReportActivity("Adding Thru PORT" + portPair + " pair...");
-                currentDut.SetCorrectionPortCalibrationType(1, portPair, Rendalor_MS46000x.PortCalibrationType.FULL2_THRU);
+                currentDut.SetCorrectionPortCalibrationType(1, portPair, Rendalor_MS46000x.PortCalibrationType.TFRB);
 
                 ReportActivity("Set Thru Length to " + length + " mm...");
                 currentDut.SetCorrectionPortCalibrationThruLength(1, portPair, length);
@@ -1248,7 +1255,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
 
                     this.ReportActivity("setting scalar Thru Port Cal, PORT12 ...");
-                    currentDut.SetCorrectionPortCalibrationType(deviceNumberAdjusted, param, Rendalor_MS46000x.PortCalibrationType.FULL2_THRU);
+                    currentDut.SetCorrectionPortCalibrationType(deviceNumberAdjusted, param, Rendalor_MS46000x.PortCalibrationType.TFRB);
 
                     this.ReportActivity("Performing Thru calibration for PORT12 pair please wait...");
                     currentDut.PerformPortThruCalibration(deviceNumberAdjusted, param);
@@ -1371,7 +1378,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut = new Rendalor_MS46000x((InstrumentObject.HWInterfaceType)devInfo.InterfaceType, devInfo.InterfaceAddress);
 
                 ReportActivity("Opening DUT session...");
-                currentDut.OpenSession((uint)DefaultSessionTimeout, false, true, true);
+                currentDut.OpenSession(DefaultSessionTimeout, false, true, true);
 
                 ProgressBar += 5;
 
@@ -1393,7 +1400,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //NDA unibody only supports up to 4 traces per channel/id.
                 currentDut.SetTraceCount(2);
-                currentDut.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.TwoRow);
+                currentDut.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R2C1);
 
                 int testPort1 = 1;
                 int testPort2 = 2;
@@ -1454,10 +1461,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
 
                 ReportActivity("Setting Line Type to Coax...");
-                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Coaxial);
+                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
 
                 ReportActivity("Setting Load type to Fixed...");
-                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.Fixed);
+                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.FIXED);
 
                 // Connector types are set only when both entries are non-empty. Otherwise the
                 // instrument keeps whatever the preset or recall left.
@@ -1606,7 +1613,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     throw new Exception("Model Number is not valid: " + devInfo.ModelNumber);
 
                 ReportActivity("Opening DUT session...");
-                currentDut.OpenSession((uint)DefaultSessionTimeout, false, true, true);
+                currentDut.OpenSession(DefaultSessionTimeout, false, true, true);
 
                 ProgressBar += 5;
 
@@ -1632,7 +1639,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Set up DUT for single trace/channel and verify S11 parameter
 
-                SetDUTSngTraceLayoutFormatSParamResponse(currentDut, paramiter, VectorNetworkAnalyzer_Base.DisplayType.LOGMAG, "Log-Mag");
+                SetDUTSngTraceLayoutFormatSParamResponse(currentDut, paramiter, VectorNetworkAnalyzer_Base.DisplayType.LogMag, "Log-Mag");
                 currentDut.SetTraceReferencePosition(1, 1, 10);
 
                 SetDUTIFBW(currentDut, (long)ifbw);
@@ -1676,10 +1683,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
 
                 ReportActivity("Setting Line Type to Coax...");
-                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Coaxial);
+                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
 
                 ReportActivity("Setting Load type to Fixed...");
-                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.Fixed);
+                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.FIXED);
 
                 ReportActivity("Set PORT-" + port + " Connector Type = " + connector + "...");
                 // An empty or unknown connector name makes Enum.Parse throw, which ends as a hard
@@ -1846,7 +1853,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     currentDut = new Rendalor_MS46000x((InstrumentObject.HWInterfaceType)devInfo.InterfaceType, devInfo.InterfaceAddress);
                 
                 ReportActivity("Opening DUT session...");
-                currentDut.OpenSession((uint)DefaultSessionTimeout, false, true, true);
+                currentDut.OpenSession(DefaultSessionTimeout, false, true, true);
 
                 ProgressBar += 5;
 
@@ -1906,7 +1913,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SSST);
 
                 ReportActivity("Setting line type to Waveguide...");
-                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Waveguide);
+                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.WAVEGUIDE);
 
                 ReportActivity("Select Waveguide kit = " + waveguideKit + "...");
                 currentDut.SetCorrectionWaveGuideKitType(1, waveguideKit);
@@ -2297,7 +2304,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 ReportActivity("Opening DUT session...");
                 // The session timeout is three times the default, which leaves room for the long
                 // blocking calibration measurements in this method.
-                currentDut.OpenSession((uint)DefaultSessionTimeout * 3, false, true, true);
+                currentDut.OpenSession(DefaultSessionTimeout * 3, false, true, true);
 
                 ProgressBar += 3;
 
@@ -2407,7 +2414,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 // FULL2_CE sets up a full two-port calibration on the pair. The OPEN, SHORT and
                 // LOAD measurements below and the thru then fill in every term it needs before the
                 // coefficients are calculated.
-                currentDut.SetCorrectionPortCalibrationType(1, portPair, Rendalor_MS46000x.PortCalibrationType.FULL2_CE);
+                currentDut.SetCorrectionPortCalibrationType(1, portPair, Rendalor_MS46000x.PortCalibrationType.FULL2);
 
                 ProgressBar += 5;
 
@@ -2415,10 +2422,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
 
                 ReportActivity("Setting RF Calibration Line Type to Coax...");
-                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.Coaxial);
+                currentDut.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
 
                 ReportActivity("Setting RF Calibration Load type to Fixed...");
-                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.Fixed);
+                currentDut.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.FIXED);
 
                 ReportActivity("Turn RF Calibration Isolation correction coeff to OFF...");
                 currentDut.SetCorrectionIsolationCoeffUseState(1, InstrumentObject.State.OFF);

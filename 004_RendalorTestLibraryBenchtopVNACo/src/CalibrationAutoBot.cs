@@ -125,7 +125,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         decimal measMinFreqGHz = GetFrequencyInHertz(ref startFrequencyMHz, specRowVNASmartCalCalDev, "StartFreq");
 
         // The cable-loss frequency field is taken as gigahertz.
-        decimal cableLossFreqHz = InstrumentObject.ConvertToHertz(cableLossFrequency, InstrumentObject.FrequencyUnit.GIGAHERTZ);
+        decimal cableLossFreqHz = InstrumentObject.ConvertToHertz(cableLossFrequency, InstrumentObject.FrequencyUnit.GHz);
 
         //Acquire measurement instrument
         ProgressBar += 3;
@@ -152,7 +152,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         base.ProgressBar += 3;
         ReportActivity("Setting DUT Sweep type to Linear ...");
-        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINEAR);
+        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
 
         ReportActivity("Clearing Service Log...");
         VNA.ClearServiceLog();
@@ -166,7 +166,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         else
         {
           ReportActivity("Setting up DUT for a FULL 2 Port Calibration...");
-          VNA.SetCorrectionPortCalibrationType(1, "12", Rendalor_MS46000x.PortCalibrationType.FULLN);
+          VNA.SetCorrectionPortCalibrationType(1, "12", Rendalor_MS46000x.PortCalibrationType.FULL2);
           VNA.SetCorrectionCalibrationType(1, Rendalor_MS46000x.CalibrationType.FULL2);
         }
 
@@ -174,7 +174,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         ReportActivity("Setting Cal Method to SOLT...");
         VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
         ReportActivity("Setting Line Type to Coax...");
-        VNA.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAXIAL);
+        VNA.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
         ReportActivity("Setting Load type to Fixed...");
         VNA.SetCorrectionCalibrationLoadType(1, Rendalor_MS46000x.CalibrationLoadType.FIXED);
 
@@ -264,12 +264,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         }
 
         ReportActivity("Setting DUT to user's defined parameters...");
-        VNA.SetCorrectionPortConnectorType(1, 1, Rendalor_MS46000x.CalibrationConnectorType.CC_TYPE_K);
-        VNA.SetCorrectionPortConnectorType(1, 2, Rendalor_MS46000x.CalibrationConnectorType.CC_TYPE_K);
+        VNA.SetCorrectionPortConnectorType(1, 1, Rendalor_MS46000x.CalibrationConnectorType.CMK);
+        VNA.SetCorrectionPortConnectorType(1, 2, Rendalor_MS46000x.CalibrationConnectorType.CMK);
         if (isFourPort)
         {
-          VNA.SetCorrectionPortConnectorType(1, 3, Rendalor_MS46000x.CalibrationConnectorType.CC_TYPE_K);
-          VNA.SetCorrectionPortConnectorType(1, 4, Rendalor_MS46000x.CalibrationConnectorType.CC_TYPE_K);
+          VNA.SetCorrectionPortConnectorType(1, 3, Rendalor_MS46000x.CalibrationConnectorType.CMK);
+          VNA.SetCorrectionPortConnectorType(1, 4, Rendalor_MS46000x.CalibrationConnectorType.CMK);
         }
 
         string thruCalNumber = "12";
@@ -306,30 +306,30 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         string filePathTerm = Path.Combine(subdirectoryPathTerm, fileNameTerm);
         // The termination data is loaded and enabled for both the STLOAD and STLOAD2 parameters.
         // Short and open data use one call each.
-        VNA.LoadS1PFile(1, 1, Rendalor_MS46000x.S1PLoadParameter.STLOAD, filePathTerm);
+        VNA.LoadS1PFile(1, 1, Rendalor_MS46000x.S1PLoadParameter._LOAD1, filePathTerm);
         Thread.Sleep(250);
-        VNA.LoadS1PFile(1, 2, Rendalor_MS46000x.S1PLoadParameter.STLOAD2, filePathTerm);
+        VNA.LoadS1PFile(1, 2, Rendalor_MS46000x.S1PLoadParameter._LOAD2, filePathTerm);
         Thread.Sleep(250);
-        VNA.SetLoadS1PFileState(1, 1, Rendalor_MS46000x.S1PLoadParameter.STLOAD, InstrumentObject.State.ON);
+        VNA.SetLoadS1PFileState(1, 1, Rendalor_MS46000x.S1PLoadParameter._LOAD1, InstrumentObject.State.ON);
         Thread.Sleep(250);
-        VNA.SetLoadS1PFileState(1, 2, Rendalor_MS46000x.S1PLoadParameter.STLOAD2, InstrumentObject.State.ON);
+        VNA.SetLoadS1PFileState(1, 2, Rendalor_MS46000x.S1PLoadParameter._LOAD2, InstrumentObject.State.ON);
         Thread.Sleep(250);
 
         //set VNA short data file to point to the cal kit subdirectory
         string fileNameShort = localKitFilesLocation + "-SHORTL_" + assetSerialNumberCal + ".S1P";
         string subdirectoryPathShort = Path.Combine(assetSerialNumberSearch, assetSerialNumberCal);
         string filePathShort = Path.Combine(subdirectoryPathShort, fileNameShort);
-        VNA.LoadS1PFile(1, 1, Rendalor_MS46000x.S1PLoadParameter.SHORT_VNA, filePathShort);
+        VNA.LoadS1PFile(1, 1, Rendalor_MS46000x.S1PLoadParameter._SHORT, filePathShort);
         Thread.Sleep(250);
-        VNA.SetLoadS1PFileState(1, 1, Rendalor_MS46000x.S1PLoadParameter.SHORT_VNA, InstrumentObject.State.ON);
+        VNA.SetLoadS1PFileState(1, 1, Rendalor_MS46000x.S1PLoadParameter._SHORT, InstrumentObject.State.ON);
 
         //set VNA open data file to point to the cal kit subdirectory
         string fileNameOpen = localKitFilesLocation + "-OPEN_" + assetSerialNumberCal + ".S1P";
         string subdirectoryPathOpen = Path.Combine(assetSerialNumberSearch, assetSerialNumberCal);
         string filePathOpen = Path.Combine(subdirectoryPathOpen, fileNameOpen);
-        VNA.LoadS1PFile(1, 1, Rendalor_MS46000x.S1PLoadParameter.OPEN_VNA, filePathOpen);
+        VNA.LoadS1PFile(1, 1, Rendalor_MS46000x.S1PLoadParameter._OPEN, filePathOpen);
         Thread.Sleep(250);
-        VNA.SetLoadS1PFileState(1, 1, Rendalor_MS46000x.S1PLoadParameter.OPEN_VNA, InstrumentObject.State.ON);
+        VNA.SetLoadS1PFileState(1, 1, Rendalor_MS46000x.S1PLoadParameter._OPEN, InstrumentObject.State.ON);
 
         // Ports are measured in order, each with OPEN, SHORT and LOAD. For a 2-port calibration
         // the break after port 2 stops before ports 3 and 4.
@@ -626,7 +626,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         //get the calibration file name for this SmartCal module
         string smartCalFileInfo = string.Empty;
-        fileName = GetSmartCalFileName(VNA, fileName, ref smartCalFileInfo);
+        fileName = GetSmartCalFileName(VNA, fileName, out smartCalFileInfo);
         string calFilePath = Path.Combine(measurementPath, fileName);
 
         //Deleting Calibration incase one exits
@@ -643,7 +643,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         }
 
         ReportActivity("Setting VNA Sweep type to Linear ...");
-        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINEAR);
+        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
 
         ReportActivity("Clearing Service Log...");
         VNA.ClearServiceLog();
@@ -677,11 +677,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         //set SMARtcal4 mode
         ReportActivity("Set SmartCal method 4-Port = SMARtcal4...");
-        VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMARTCAL4);
+        VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMAR4);
         Thread.Sleep(5000); ProgressBar += 2;
 
         Rendalor_MS46000x.CalibrationMethod smartCalMethod = VNA.GetCorrectionCalibrationMethod(1);
-        if (smartCalMethod != Rendalor_MS46000x.CalibrationMethod.SMARTCAL4)
+        if (smartCalMethod != Rendalor_MS46000x.CalibrationMethod.SMAR4)
         { throw new ArgumentException("Incorrect SmartCal method returned. Expected 'SMAR4' the VNA returned: " + smartCalMethod); }
 
         ReportActivity("Set SmartCal type 4-Port = Full4...");
@@ -701,7 +701,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         ReportActivity("Set SmartCal orientation = " + fourportorientation_ports12 + "," + fourportorientation_ports34 + "...");
         VNA.SetCorrectionEcalPortOrientation4PortCal(1, (Rendalor_MS46000x.EcalPortOrientationType)Enum.Parse(typeof(Rendalor_MS46000x.EcalPortOrientationType), fourportorientation_ports12), (Rendalor_MS46000x.EcalPortOrientationType)Enum.Parse(typeof(Rendalor_MS46000x.EcalPortOrientationType), fourportorientation_ports34));
-        VNA.SetCorrectionEcalPortOrientation4PortCal(1, Rendalor_MS46000x.EcalPortOrientationType.AB, Rendalor_MS46000x.EcalPortOrientationType.CD);
+        VNA.SetCorrectionEcalPortOrientation4PortCal(1, Rendalor_MS46000x.EcalPortOrientationType.A1B2, Rendalor_MS46000x.EcalPortOrientationType.C3D4);
         string smartCalOri = string.Empty;
         smartCalOri = VNA.GetCorrectionEcalPortOrientation4PortCal(1);
         // The readback is compared as the text "ports12,ports34" taken from the stimulus fields.
@@ -1027,7 +1027,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         //get the calibration file name for this SmartCal module
         string smartCalFileInfo = string.Empty;
-        fileName = GetSmartCalFileName(VNA, fileName, ref smartCalFileInfo);
+        fileName = GetSmartCalFileName(VNA, fileName, out smartCalFileInfo);
         string calFilePath = Path.Combine(measurementPath, fileName);
 
         //Deleting Calibration incase one exits
@@ -1045,11 +1045,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         VNA.ClearServiceLog();
 
         ReportActivity("Setting VNA Sweep type to Linear ...");
-        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINEAR);
+        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
 
         //this section is for doing a complex smartCal
         VNA.SetTraceCount(1, 4);
-        VNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.FOUR_ON);
+        VNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R2C2);
         Thread.Sleep(200);
         VNA.SetMeasurementParameter(1, 3, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S12"));
         Thread.Sleep(200);
@@ -1084,11 +1084,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         //set SMARtcal mode
         ReportActivity("Set SmartCal method 2-Port = SMARtcal...");
-        VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMARTCAL);
+        VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMAR);
         Thread.Sleep(5000); ProgressBar += 2;
 
         Rendalor_MS46000x.CalibrationMethod smartCalMethod = VNA.GetCorrectionCalibrationMethod(1);
-        if (smartCalMethod != Rendalor_MS46000x.CalibrationMethod.SMARTCAL)
+        if (smartCalMethod != Rendalor_MS46000x.CalibrationMethod.SMAR)
         { throw new ArgumentException("Incorrect SmartCal method returned. Expected 'SMAR' the VNA returned: " + smartCalMethod); }
 
         ReportActivity("Set SmartCal method type 2-Port = Full2...");
@@ -1375,7 +1375,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         //get the calibration file name for this SmartCal module
         string smartCalFileInfo = string.Empty;
-        fileName = GetSmartCalFileName(VNA, fileName, ref smartCalFileInfo);
+        fileName = GetSmartCalFileName(VNA, fileName, out smartCalFileInfo);
         string calFilePath = Path.Combine(measurementPath, fileName);
 
         //Deleting Calibration incase one exits
@@ -1393,10 +1393,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         VNA.ClearServiceLog();
 
         ReportActivity("Setting VNA Sweep type to Linear ...");
-        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINEAR);
+        VNA.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
 
         VNA.SetTraceCount(1, 1);
-        VNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.ONE);
+        VNA.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
         Thread.Sleep(200);
 
         ProgressBar += 3;
@@ -1426,12 +1426,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         //set 1-Port SMARtcal mode
         ReportActivity("Set SmartCal method 1-Port SMARtcal...");
-        VNA.SetCorrectionPortCalibrationType(1, "1", Rendalor_MS46000x.PortCalibrationType.T);
-        VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMARTCAL1);
+        VNA.SetCorrectionPortCalibrationType(1, "1", Rendalor_MS46000x.PortCalibrationType.FULL1);
+        VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMAR1);
         Thread.Sleep(5000); ProgressBar += 2;
 
         Rendalor_MS46000x.CalibrationMethod smartCalMethod = VNA.GetCorrectionCalibrationMethod(1);
-        if (smartCalMethod != Rendalor_MS46000x.CalibrationMethod.SMARTCAL1)
+        if (smartCalMethod != Rendalor_MS46000x.CalibrationMethod.SMAR1)
         { throw new ArgumentException("Incorrect SmartCal method returned. Expected 'SMAR1' the VNA returned: " + smartCalMethod); }
 
         ReportActivity("Set SmartCal auto orientation = OFF...");
@@ -1711,14 +1711,14 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
             // Setting DUT for Autobot characterization
             this.ReportActivity("Set calibration method to " + portType + "...");
             if (dutIs4Port)
-            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMARTCAL4); }
+            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMAR4); }
             else
-            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMARTCAL); }
+            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMAR); }
 
             //checking the setup is done correctly
             this.ReportActivity("Checking Calibration method...");
             Rendalor_MS46000x.CalibrationMethod methChk = VNA.GetCorrectionCalibrationMethod(1);
-            if (methChk != (dutIs4Port ? Rendalor_MS46000x.CalibrationMethod.SMARTCAL4 : Rendalor_MS46000x.CalibrationMethod.SMARTCAL))
+            if (methChk != (dutIs4Port ? Rendalor_MS46000x.CalibrationMethod.SMAR4 : Rendalor_MS46000x.CalibrationMethod.SMAR))
             {
                 this.ReportActivity("Failed to set DUT SmartCal mode...");
                 throw new OperationCanceledException("Failed to set DUT SmartCal mode...");
@@ -2021,14 +2021,14 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
             // Setting DUT for Autobot characterization
             this.ReportActivity("Set calibration method to " + portType + "...");
             if (dutIs4Port)
-            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMARTCAL4); }
+            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMAR4); }
             else
-            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMARTCAL); }
+            { VNA.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SMAR); }
 
             //checking the setup is done correctly
             this.ReportActivity("Checking Calibration method...");
             Rendalor_MS46000x.CalibrationMethod methChk = VNA.GetCorrectionCalibrationMethod(1);
-            if (methChk != (dutIs4Port ? Rendalor_MS46000x.CalibrationMethod.SMARTCAL4 : Rendalor_MS46000x.CalibrationMethod.SMARTCAL))
+            if (methChk != (dutIs4Port ? Rendalor_MS46000x.CalibrationMethod.SMAR4 : Rendalor_MS46000x.CalibrationMethod.SMAR))
             {
                 this.ReportActivity("Failed to set AutoBot SmartCal mode...");
                 throw new OperationCanceledException("Failed to set AutoBot SmartCal mode...");

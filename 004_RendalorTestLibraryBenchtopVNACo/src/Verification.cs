@@ -98,6 +98,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 }
 
                 // instantiate driver
+                VectorNetworkAnalyzerFactory.ModelNumber modelNum = default(VectorNetworkAnalyzerFactory.ModelNumber);
                 if (cableBenchmark)
                 {
                     // In cable-benchmark mode the analyzer comes from the asset list, not from the
@@ -105,7 +106,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     vna = (Rendalor_MS46000x)VectorNetworkAnalyzerFactory.GetVectorNetworkAnalyzers((List<List<object>>)assets, 1)[0];
                 }
                 else if (VectorNetworkAnalyzerFactory.IsModelNumberValid(GenericTestClass.ModelNumberWithoutRev(devInfo.ModelNumber),
-                                                                          out VectorNetworkAnalyzerFactory.ModelNumber modelNum))
+                                                                          ref modelNum))
                 {
                     vna = (Rendalor_MS46000x)VectorNetworkAnalyzerFactory.Create(modelNum,
                                                       (InstrumentObject.HWInterfaceType)devInfo.InterfaceType,
@@ -131,7 +132,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Turn off phase compensation for all instruments
                 ReportActivity("Turning off Phase Compensation...");
-                vna.SetPhaseCompensationState((ulong)1, InstrumentObject.State.OFF);
+                vna.SetPhaseCompensationState(1, InstrumentObject.State.OFF);
 
                 // perform ecal
                 string fqFilePath = System.IO.Path.Combine(calFileLocation, calFileName);
@@ -182,9 +183,9 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 double[] sweepFreqList = vna.GetSweepFrequencyValues(1, (int)sweepPoints);
                 ProgressBar += 10;
                 // collect corrected address directivity
-                double[] errorAdjReal;
-                double[] errorAdjImag;
-                vna.GetCalErrorCoefficientsRealImag(1, (int)sweepPoints, dstSParam, out errorAdjReal, out errorAdjImag);
+                double[] errorAdjReal = null;
+                double[] errorAdjImag = null;
+                vna.GetCalErrorCoefficientsRealImag(1, (int)sweepPoints, dstSParam, ref errorAdjReal, ref errorAdjImag);
                 List<Double> sigDirectivityList = new List<Double>();
                 // srcSParam is the fifth Stimulas field. When it is empty, raw directivity is
                 // reported without source-match normalisation.
@@ -192,7 +193,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 {
                     double[] srcRealError = null;
                     double[] srcImagError = null;
-                    vna.GetCalErrorCoefficientsRealImag(1, (int)sweepPoints, srcSParam, out srcRealError, out srcImagError);
+                    vna.GetCalErrorCoefficientsRealImag(1, (int)sweepPoints, srcSParam, ref srcRealError, ref srcImagError);
                     // The source-match arrays are indexed by the directivity length. Both reads
                     // must return the same number of points.
                     for (int i = 0; i < errorAdjReal.Length; i++)
@@ -555,7 +556,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 // set the instrument source match
                 ReportActivity("Please wait for single sweep to complete on both directions of the receiver...");
                 // continuous sweep is off just trigger the sweep -don't wait for sweeps to complete
-                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.TriggerSweep();
                 ProgressBar = 75;
                 ReportActivity("Sweep completed...");
@@ -875,7 +876,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 // set the instrument source match
                 ReportActivity("Please wait for single sweep to complete on both directions of the receiver...");
                 // continuous sweep is off just trigger the sweep -don't wait for sweeps to complete
-                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.TriggerSweep();
 
                 ReportActivity("Sweep completed...");
@@ -1170,8 +1171,9 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 ulong portTwo = Convert.ToUInt32(stimulasArray[11].Trim());
 
                 // decide which device we will be using and instantiate
+                VectorNetworkAnalyzerFactory.ModelNumber modelNum = default(VectorNetworkAnalyzerFactory.ModelNumber);
                 if (VectorNetworkAnalyzerFactory.IsModelNumberValid(GenericTestClass.ModelNumberWithoutRev(devInfo.ModelNumber),
-                                                                          out VectorNetworkAnalyzerFactory.ModelNumber modelNum))
+                                                                          ref modelNum))
                 {
                     vna = (Rendalor_MS46000x)VectorNetworkAnalyzerFactory.Create(modelNum,
                                                       (InstrumentObject.HWInterfaceType)devInfo.InterfaceType,
@@ -1192,11 +1194,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Turn off high isolation for 28GHz instrument to be consistent with other instruments
                 ReportActivity("Turning off High Isolation Mode...");
-                vna.SetHighIsolationState(InstrumentObject.State.OFF, (ulong)1);
+                vna.SetHighIsolationState(InstrumentObject.State.OFF, 1);
 
                 //Turn off phase compensation for all instruments
                 ReportActivity("Turning off Phase Compensation...");
-                vna.SetPhaseCompensationState((ulong)1, InstrumentObject.State.OFF);
+                vna.SetPhaseCompensationState(1, InstrumentObject.State.OFF);
 
                 // perform ecal
                 string fqFilePath = System.IO.Path.Combine(calFileLocation, calFileName);
@@ -1264,7 +1266,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 // set the instrument source match
                 ReportActivity("Please wait for single sweep to complete on both directions of the receiver...");
                 // continuous sweep is off just trigger the sweep -don't wait for sweeps to complete
-                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 vna.TriggerSweep();
                 ProgressBar = 75;
                 ReportActivity("Sweep completed...");
@@ -1282,7 +1284,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 // One call returns both parts of the Real-Imag display. The return value and the
                 // out array are stored in args in that order, and Iterate casts them back by
                 // index.
-                double[] corrNoTransformAddressZeroDelayTestDataSetRealImag = vna.GetTraceDataPairDualDisplayType(1, (int)sweepPoints, ref trcRealImagInfo, out corrNoTransformAddressZeroDelayTestDataSet);
+                double[] corrNoTransformAddressZeroDelayTestDataSetRealImag = vna.GetTraceDataPairDualDisplayType(1, (int)sweepPoints, ref trcRealImagInfo, ref corrNoTransformAddressZeroDelayTestDataSet);
                 ReportActivity("Real imaginary data acquisition completed...");
                 // change the format back to log mag
                 vna.SetDisplayFormat(VectorNetworkAnalyzer_Base.DisplayType.Log_Mag);
@@ -1410,7 +1412,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 ReportActivity("Gathering ripple data using 'Classic' peak - trough method.");
                 // This function returns the value and frequency for the 'peak-trough' method to compute verification result
                 ComputePeakToPeakRippleInflectionMethod(testFreqMhzList.ToArray(), testLogMagAddressDUTTestDataSetList.ToArray(),
-                    out tempLogLawValue, out firstClassicLogLawRipple, out firstClassicLogLawRippleFreqMHz);
+                    ref tempLogLawValue, ref firstClassicLogLawRipple, ref firstClassicLogLawRippleFreqMHz);
 
                 // determine the actual reflection coefficient (not rho, or ripple) for the specific frequency
                 double tempRho = IterateRippleToReflectionCoefficient(tempLogLawValue);
@@ -1708,7 +1710,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     tempChannelNumber = i + 1;
                     deviceIDs[i] = vna.GetUserTitle(tempChannelNumber);
                     ReportActivity("Activate channel on DUT with serial number : " + deviceIDs[i]);
-                    vna.SetActiveChannel((ulong)tempChannelNumber);
+                    vna.SetActiveChannel((int)tempChannelNumber);
                     options = vna.GetOptions();
                     // verify that option 021 is available
                     if (!options.Contains("021"))
@@ -1726,13 +1728,13 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     ReportActivity("Activate channel on DUT with serial number : " + deviceIDs[i]);
                     tempChannelNumber = i + 1;
                     // switch to the current device
-                    vna.SetActiveChannel((ulong)tempChannelNumber);
+                    vna.SetActiveChannel((int)tempChannelNumber);
                     // Check if reference is set to external
                     // Loop 3 times if the set and get cmd are not returning the correct value, after 3 times the user is prompted
                     for (int attemptExtRefSetNum = 0; attemptExtRefSetNum < 3; attemptExtRefSetNum++)
                     {
                         ReportActivity("Setting DUT to External Reference...");
-                        vna.SetReferenceSource(Rendalor_MS46000x.ReferenceSource.EXTERNAL);
+                        vna.SetReferenceSource(Rendalor_MS46000x.ReferenceSource.External);
                         System.Threading.Thread.Sleep(3000);
                         ReportActivity("Please wait for two sweeps to complete...");
                         // two sweeps are necessary to verify that the reference source is set properly.
@@ -1742,7 +1744,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                         ProgressBar += 5;
                         ReportActivity("Sweeps completed...");
                         Rendalor_MS46000x.ReferenceSource extRefSetQueryBack = vna.GetReferenceSource();
-                        if (extRefSetQueryBack == Rendalor_MS46000x.ReferenceSource.INTERNAL && attemptExtRefSetNum >= 2)
+                        if (extRefSetQueryBack == Rendalor_MS46000x.ReferenceSource.Internal && attemptExtRefSetNum >= 2)
                         {
                             // ask the user to set the external reference manually
                             if (ShowTestPrompt(2, MsgBoxStyle.OkCancel) == MsgBoxResult.Cancel)
@@ -1750,7 +1752,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                                 throw new NullReferenceException("Failed to get test prompt-2 setup instructions from Database to set external reference manually.");
                             }
                         }
-                        else if (extRefSetQueryBack == Rendalor_MS46000x.ReferenceSource.EXTERNAL)
+                        else if (extRefSetQueryBack == Rendalor_MS46000x.ReferenceSource.External)
                         {
                             break;
                         }
@@ -1765,12 +1767,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     tempChannelNumber = i + 1;
                     // shift to another device for test
 
-                    vna.SetActiveChannel((ulong)tempChannelNumber);
+                    vna.SetActiveChannel((int)tempChannelNumber);
                     // Check if reference is set to external
                     ReportActivity("Check if External Reference is set on DUT with serial number : " + deviceIDs[i]);
                     Rendalor_MS46000x.ReferenceSource refSource = vna.GetReferenceSource();
                     // verify that the external reference was correctly set
-                    if (refSource == Rendalor_MS46000x.ReferenceSource.INTERNAL)
+                    if (refSource == Rendalor_MS46000x.ReferenceSource.Internal)
                     {
                         throw new OperationCanceledException("The external reference is not detected on DUT with serial number : " + deviceIDs[i]);
                     }
@@ -1803,20 +1805,20 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     // shift to another device for test
                     ReportActivity("Activate channel on DUT with serial number : " + deviceIDs[i]);
                     tempChannelNumber = i + 1;
-                    vna.SetActiveChannel((ulong)tempChannelNumber);
+                    vna.SetActiveChannel((int)tempChannelNumber);
 
                     ReportActivity("Setting active DUT Trace count to 2...");
                     // Trace 2 on each channel is the one read later. The scale, reference level
                     // and position are applied to it, with a 100 ms pause after each setting.
-                    vna.SetTraceCount((ulong)tempChannelNumber, 2);
+                    vna.SetTraceCount((int)tempChannelNumber, 2);
                     ReportActivity("Setting resolution of active channel to " + refLev.ToString(locale) + " dB");
                     vna.SetTracePerDivScale(tempChannelNumber, 2, refLev);
                     System.Threading.Thread.Sleep(100);
                     ReportActivity("Setting reference level of active channel to " + reference.ToString(locale) + " dB");
-                    vna.SetTraceReferenceLevel((ulong)tempChannelNumber, 2, reference);
+                    vna.SetTraceReferenceLevel((int)tempChannelNumber, 2, reference);
                     System.Threading.Thread.Sleep(100);
                     ReportActivity("Setting reference position of active channel to " + refPosition);
-                    vna.SetTraceReferencePosition((ulong)tempChannelNumber, 2, refPosition);
+                    vna.SetTraceReferencePosition((int)tempChannelNumber, 2, refPosition);
                     System.Threading.Thread.Sleep(100);
                 }
                 ProgressBar += 15;
@@ -1825,10 +1827,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 ReportActivity("Setting active channel.");
                 // handle if user manually changed instrument port setup after cal was recalled
                 tempChannelNumber = Convert.ToInt32(trcParam.Substring(trcParam.Length - 1, 1));
-                vna.SetActiveChannel((ulong)tempChannelNumber);
+                vna.SetActiveChannel((int)tempChannelNumber);
 
                 ReportActivity("Setting DUT Sweep mode to Hold...");
-                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Hold);
                 System.Threading.Thread.Sleep(2000);
 
                 long numPoints = 0;
@@ -1837,11 +1839,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 string trcInfo = "";
 
                 // Verify nominal number of points
-                numPoints = vna.GetSweepPoint((ulong)tempChannelNumber);
+                numPoints = vna.GetSweepPoint((int)tempChannelNumber);
 
                 // collect sweep data
                 ReportActivity("Retrieving frequency points ...");
-                frequencyPoints = vna.GetSweepFrequencyValues((ulong)tempChannelNumber, (int)numPoints);
+                frequencyPoints = vna.GetSweepFrequencyValues((int)tempChannelNumber, (int)numPoints);
 
                 // Each pass overwrites trace1, so only the final sweep's data is passed on.
                 // Earlier sweeps serve only to settle the instrument.
@@ -1854,10 +1856,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     // If sweep time is greater than ~200ms then this may not be required.
                     System.Threading.Thread.Sleep(500);
                     ReportActivity("Setting Active trace to 2 ...");
-                    vna.SetActiveTrace((ulong)tempChannelNumber, 2);
+                    vna.SetActiveTrace((int)tempChannelNumber, 2);
                     ReportActivity("Retrieving trace data ...");
                     trcInfo = "";
-                    trace1 = vna.GetTraceData((ulong)tempChannelNumber, (int)numPoints, ref trcInfo);
+                    trace1 = vna.GetTraceData((int)tempChannelNumber, (int)numPoints, ref trcInfo);
                 }
                 ProgressBar = 95;
                 ReportActivity("Setting DUT to continuous sweep mode...");
@@ -2106,32 +2108,32 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 ProgressBar += 3;
                 ReportActivity("Setting DUT Sweep type to Linear ...");
-                vna.SetSweepType((ulong)1, Rendalor_MS46000x.SweepType.LINEAR);
+                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
                 ReportActivity("Setting DUT Trace Display format to 4 rows and 1 columnm...");
-                vna.SetTraceDisplayLayout((ulong)1, VectorNetworkAnalyzer_Base.DisplayLayout.L4);
+                vna.SetTraceDisplayLayout(1, VectorNetworkAnalyzer_Base.DisplayLayout.R4C1);
                 ReportActivity("Setting DUT Trace count to 4...");
-                vna.SetTraceCount((ulong)1, 4);
+                vna.SetTraceCount(1, 4);
                 ReportActivity("Setting Trace 1 = S12, trace 2 = 21...");
-                vna.SetActiveTrace((ulong)1);
+                vna.SetActiveTrace(1);
                 // The trace order is fixed: 1 = S12 Mag, 2 = S12 Phase, 3 = S21 Mag, 4 = S21
                 // Phase. parameterNames below depends on this order.
-                vna.SetMeasurementParameter((ulong)1, (ulong)1, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S12"));
-                vna.SetTraceFormat((ulong)1, VectorNetworkAnalyzer_Base.DisplayType.Log_Mag);
-                vna.SetTracePerDivScale((ulong)1, (ulong)1, (float)0.05);
-                vna.SetActiveTrace((ulong)2);
-                vna.SetMeasurementParameter((ulong)1, (ulong)2, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S12"));
-                vna.SetTraceFormat((ulong)1, VectorNetworkAnalyzer_Base.DisplayType.Phase);
-                vna.SetTracePerDivScale((ulong)1, (ulong)2, (float)0.6);
-                vna.SetActiveTrace((ulong)3);
-                vna.SetMeasurementParameter((ulong)1, (ulong)3, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S21"));
-                vna.SetTraceFormat((ulong)1, VectorNetworkAnalyzer_Base.DisplayType.Log_Mag);
-                vna.SetTracePerDivScale((ulong)1, (ulong)3, (float)0.05);
-                vna.SetActiveTrace((ulong)4);
-                vna.SetMeasurementParameter((ulong)1, (ulong)4, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S21"));
-                vna.SetTraceFormat((ulong)1, VectorNetworkAnalyzer_Base.DisplayType.Phase);
-                vna.SetTracePerDivScale((ulong)1, (ulong)4, (float)0.6);
+                vna.SetMeasurementParameter(1, 1, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S12"));
+                vna.SetTraceFormat(1, VectorNetworkAnalyzer_Base.DisplayType.Log_Mag);
+                vna.SetTracePerDivScale(1, 1, (float)0.05);
+                vna.SetActiveTrace(2);
+                vna.SetMeasurementParameter(1, 2, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S12"));
+                vna.SetTraceFormat(1, VectorNetworkAnalyzer_Base.DisplayType.Phase);
+                vna.SetTracePerDivScale(1, 2, (float)0.6);
+                vna.SetActiveTrace(3);
+                vna.SetMeasurementParameter(1, 3, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S21"));
+                vna.SetTraceFormat(1, VectorNetworkAnalyzer_Base.DisplayType.Log_Mag);
+                vna.SetTracePerDivScale(1, 3, (float)0.05);
+                vna.SetActiveTrace(4);
+                vna.SetMeasurementParameter(1, 4, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S21"));
+                vna.SetTraceFormat(1, VectorNetworkAnalyzer_Base.DisplayType.Phase);
+                vna.SetTracePerDivScale(1, 4, (float)0.6);
                 ReportActivity("Clear All existing Thru Calibrations...");
-                vna.ClearCorrectionThruCalibrations((ulong)1);
+                vna.ClearCorrectionThruCalibrations(1);
 
                 // If we are using a coax cal, set the parameters
                 if (!adapterProductNumber.Contains("WR"))
@@ -2139,12 +2141,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     ReportActivity("Setting Cal Method to SOLT...");
                     vna.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
                     ReportActivity("Setting Line Type to Coax...");
-                    vna.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAXIAL);
+                    vna.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.COAX);
                 }
                 else // if waveguide to coax
                 {
                     ReportActivity("Setting cal method to SSST...");
-                    vna.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SSST_WAVEGUIDE);
+                    vna.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SSST);
                     ReportActivity("Setting line type to Waveguide...");
                     vna.SetCorrectionCalibrationLineType(1, Rendalor_MS46000x.CalibrationLineType.WAVEGUIDE);
                     ReportActivity("Select Waveguide kit = " + adapterProductNumber + "...");
@@ -2173,7 +2175,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 ReportActivity("Adding Thru Port Cal, PORT12 ...");
                 // Thru is set with zero length and zero loss, at the current center frequency,
                 // before the thru calibration is performed.
-                vna.SetCorrectionPortCalibrationType(1, "12", Rendalor_MS46000x.PortCalibrationType.THROUGH_LINE);
+                vna.SetCorrectionPortCalibrationType(1, "12", Rendalor_MS46000x.PortCalibrationType.TFRB);
                 ReportActivity("Set Thru Length to " + 0 + " mm...");
                 vna.SetCorrectionPortCalibrationThruLength(1, "12", 0);
                 ReportActivity("Set Thru Line Loss to " + 0 + " dB/mm...");
@@ -2183,7 +2185,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 ProgressBar += 5;
                 ReportActivity("Performing Thru calibration for PORT12 pair please wait...");
-                vna.PerformPortThruCalibration((ulong)1, "12");
+                vna.PerformPortThruCalibration(1, "12");
                 ProgressBar += 15;
 
                 ReportActivity("Turn calibration Frequency response on...");
@@ -2191,9 +2193,9 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 ProgressBar += 15;
 
                 ReportActivity("Calculating and Saving Calibration Coefficients...");
-                vna.CalculateAndSaveCalibrationCoefficients((ulong)1);
+                vna.CalculateAndSaveCalibrationCoefficients(1);
                 ReportActivity("Checking Calibration Status...");
-                var calState = vna.GetCorrectionsCalibrationState((ulong)1);
+                var calState = vna.GetCorrectionsCalibrationState(1);
                 ReportActivity("Returned Calibration Status = " + calState.ToString().Remove(0, 1));
                 // Anything but ON after the coefficients are saved stops the test before any data
                 // is taken.
@@ -2204,7 +2206,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 }
 
                 ReportActivity("Setting DUT to Sweep mode to Hold...");
-                vna.SetHoldFunction((ulong)1, VectorNetworkAnalyzer_Base.HoldMode.HOLD);
+                vna.SetHoldFunction(1, VectorNetworkAnalyzer_Base.HoldMode.Hold);
 
                 int i;
                 // Sweeps on hold bring the new calibration into the trace before the point count
@@ -2234,15 +2236,15 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 for (int traceNum = 1; traceNum <= 4; traceNum++)
                 {
                     ReportActivity("Retrieving data from the trace number " + traceNum.ToString());
-                    vna.SetActiveTrace((ulong)traceNum);
+                    vna.SetActiveTrace((int)traceNum);
 
-                    var traceDataSet = vna.GetTraceData((ulong)1, (int)sweepPoints, ref trcInfo);
+                    var traceDataSet = vna.GetTraceData(1, (int)sweepPoints, ref trcInfo);
                     ReportActivity("Retrieving data " + parameterNames[traceNum]);
                     allTraceData.Add(parameterNames[traceNum], traceDataSet);
                 }
 
                 ReportActivity("Retrieving sweep frequency values and current trace data..");
-                double[] frequencyPointSet = vna.GetSweepFrequencyValues((ulong)1, (int)sweepPoints);
+                double[] frequencyPointSet = vna.GetSweepFrequencyValues(1, (int)sweepPoints);
                 allTraceData.Add(parameterNames[0], frequencyPointSet);
                 ProgressBar = 95;
 

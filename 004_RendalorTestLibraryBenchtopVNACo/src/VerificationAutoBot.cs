@@ -14,8 +14,8 @@ using Microsoft.VisualBasic.CompilerServices;
 using Rendalor.Instrument;
 using Rendalor.Instrument.VectorNetworkAnalyzer;
 using Rendalor.DatabaseLibrary;
-using Rendalor.TestLibrary.BenchtopVNACommon;
-using Rendalor.TestLibrary.Common.GenericTestClass;
+using Rendalor.TestLibrary.BenchtopVNACommonTestLibrary;
+using Rendalor.TestLibrary.Common;
 
 namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 {
@@ -115,7 +115,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
 
                 //Prompt the user and if test selected to abort, then do so.
-                if (ShowTestPrompt(1) == MsgBoxResult.Cancel)
+                if (ShowTestPrompt(1, MsgBoxStyle.OkCancel) == MsgBoxResult.Cancel)
                     throw new System.OperationCanceledException();
 
                 #endregion
@@ -135,7 +135,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 string partialFound = string.Empty;
                 // The name may be replaced by a matched smart calibration file. partialFound is
                 // filled by the call and is used only by the transmission test.
-                calFile = GetSmartCalFileName(control, calFile, ref partialFound);
+                calFile = GetSmartCalFileName(control, calFile, out partialFound);
 
                 //Recall the smart cal file
                 string fullCalPath = System.IO.Path.Combine(calPath, calFile);
@@ -144,7 +144,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Check the calibration state
                 ReportActivity("Checking Calibration Status...");
-                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState();
+                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState(1);
                 // A calibration state other than ON stops the step after the operator acknowledges
                 // it. The cancellation exception leads to FailedCode.
                 if (calibrationState == Rendalor.Instrument.InstrumentObject.State.ON)
@@ -184,7 +184,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 this.ProgressBar = 50;
 
                 //Set the display to a single log mag trace and make it active. No averaging or smoothing because of single sweep. Turn Main operating bits display off
-                SetDUTSngTraceLayoutFormatSParamResponse(control, sParameter, Rendalor_MS46000x.DisplayType.LOGMAG, "Log-Mag");
+                SetDUTSngTraceLayoutFormatSParamResponse(control, sParameter, Rendalor_MS46000x.DisplayType.LogMag, "Log-Mag");
 
                 //Set the DUT Reference level, position and Y scale resolution
                 SetDUTRefPosRefLevYScaleRes(control, referencePosition, referenceLevel, scaleRes);
@@ -215,7 +215,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 ReportActivity("Please wait for single sweep to complete on all directions of the receiver...");
                 // Holding before triggering makes the trace read below come from one completed
                 // sweep rather than a continuously updating one.
-                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLD);
+                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Hold);
                 control.TriggerSweep();
                 this.ProgressBar = 75;
                 ReportActivity("Sweep completed...");
@@ -531,7 +531,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
 
                 //Prompt the user and if test selected to abort, then do so.
-                if (ShowTestPrompt(1) == MsgBoxResult.Cancel)
+                if (ShowTestPrompt(1, MsgBoxStyle.OkCancel) == MsgBoxResult.Cancel)
                     throw new System.OperationCanceledException();
 
                 #endregion
@@ -550,7 +550,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
 
                 string partialFound = string.Empty;
-                calFile = GetSmartCalFileName(control, calFile, ref partialFound);
+                calFile = GetSmartCalFileName(control, calFile, out partialFound);
 
                 //Recall the smart cal file
                 string fullCalPath = System.IO.Path.Combine(calPath, calFile);
@@ -560,7 +560,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Check the calibration state
                 ReportActivity("Checking Calibration Status...");
-                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState();
+                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState(1);
                 if (calibrationState == Rendalor.Instrument.InstrumentObject.State.ON)
                     ReportActivity("Successfully recalled calibrated instrument state from location: " +
                         fullCalPath + "..." + System.Environment.NewLine + "Calibration is applied.");
@@ -658,7 +658,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Trigger the sweep, HOLD after finished. Get Trace Linear Magnitude data
                 ReportActivity("Please wait for single sweep to complete on all directions of the receiver...");
-                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLD);
+                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Hold);
                 control.TriggerSweep();
                 ReportActivity("Sweep completed...");
 
@@ -1081,7 +1081,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 this.ProgressBar += 20;
 
                 string partialFound = string.Empty;
-                calFile = GetSmartCalFileName(control, calFile, ref partialFound);
+                calFile = GetSmartCalFileName(control, calFile, out partialFound);
 
                 //Recall the smart cal file
                 string fullCalPath = System.IO.Path.Combine(calPath, calFile);
@@ -1090,7 +1090,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Check the calibration state
                 ReportActivity("Checking Calibration Status...");
-                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState();
+                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState(1);
                 if (calibrationState == Rendalor.Instrument.InstrumentObject.State.ON)
                     ReportActivity("Successfully recalled calibrated instrument state from location: " +
                         fullCalPath + "..." + System.Environment.NewLine + "Calibration is applied.");
@@ -1149,7 +1149,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 }
 
                 //Set the display to a single log mag trace and make it active. No averaging or smoothing because of single sweep. Turn Main operating bits display off
-                SetDUTSngTraceLayoutFormatSParamResponse(control, sParameter, Rendalor_MS46000x.DisplayType.LOGMAG, "Log-Mag");
+                SetDUTSngTraceLayoutFormatSParamResponse(control, sParameter, Rendalor_MS46000x.DisplayType.LogMag, "Log-Mag");
 
                 //Set the DUT Reference level, position and Y scale resolution
                 SetDUTRefPosRefLevYScaleRes(control, referencePosition, referenceLevel, scaleRes);
@@ -1171,7 +1171,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     control.SetSmoothingState(InstrumentObject.State.OFF);
 
                 //Prompt the user and if test selected to abort, then do so.
-                if (this.ShowTestPrompt(1) == MsgBoxResult.Cancel)
+                if (this.ShowTestPrompt(1, MsgBoxStyle.OkCancel) == MsgBoxResult.Cancel)
                     throw new System.OperationCanceledException();
 
                 // This overrides the earlier 5000 Hz floor with the specification value. The
@@ -1186,7 +1186,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Trigger the sweep, HOLD after finished. Get Trace Log-mag data.
                 ReportActivity("Please wait for single sweep to complete on all directions of the receiver...");
-                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLD);
+                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Hold);
                 control.TriggerSweep();
                 this.ProgressBar = 75;
                 ReportActivity("Sweep completed...");
@@ -1218,7 +1218,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
 
                 //Change display back to LogMag
-                control.SetDisplayFormat(Rendalor_MS46000x.DisplayType.LOGMAG);
+                control.SetDisplayFormat(Rendalor_MS46000x.DisplayType.LogMag);
 
                 ReportActivity("Return to continuous sweep...");
                 control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLDOFF);
@@ -1691,7 +1691,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 string measGroup = paramRow["GroupDescription"].ToString();
 
                 //Prompt the user and if test selected to abort, then do so.
-                if (ShowTestPrompt(1) == MsgBoxResult.Cancel)
+                if (ShowTestPrompt(1, MsgBoxStyle.OkCancel) == MsgBoxResult.Cancel)
                     throw new System.OperationCanceledException("Failed to get Test prompt from Database");
                 base.ProgressBar += 7;
                 #endregion
@@ -1707,7 +1707,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 control.OpenSession(50000);
                 base.ProgressBar += 5;
                 string partialFound = string.Empty;
-                calFile = GetSmartCalFileName(control, calFile, ref partialFound);
+                calFile = GetSmartCalFileName(control, calFile, out partialFound);
 
                 //Setup the full cal path
                 string fullCalPath = Path.Combine(calPath, calFile);
@@ -1729,7 +1729,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 control.RecallCalibrationFile(fullCalPath);
 
                 ReportActivity("Checking Calibration Status...");
-                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState();
+                Rendalor.Instrument.InstrumentObject.State calibrationState = control.GetCorrectionsCalibrationState(1);
                 if (calibrationState == Rendalor.Instrument.InstrumentObject.State.ON)
                     ReportActivity("Successfully recalled calibrated instrument state from location: " +
                         fullCalPath.ToString() + "..." + System.Environment.NewLine + "Calibration is applied.");
@@ -1745,11 +1745,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Set sweep mode to linear frequency, write the VNA to ensure it is in a known state
                 ReportActivity("Setting DUT Sweep type to Linear ...");
-                control.SetSweepType(1, Rendalor_MS46000x.SweepType.LINEAR);
+                control.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
 
                 //Set the display to Single trace
                 ReportActivity("Setting DUT to Single channel display layout and making it Active...");
-                control.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.SINGLE);
+                control.SetTraceLayout(Rendalor_MS46000x.DisplayLayout.R1C1);
                 control.SetActiveChannel(1);
                 base.ProgressBar += 10;
 
@@ -1758,12 +1758,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 control.SetTraceCount(1, 1);
 
                 this.ReportActivity("Setting DUT Trace Display format to one trace display and make it active...");
-                control.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.SINGLE);
+                control.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R1C1);
                 control.SetActiveTrace(1, 1);
 
                 //Set Log Magnitude display format
                 this.ReportActivity("Setting DUT to Log Magnitude measurement mode...");
-                control.SetTraceFormat(1, Rendalor_MS46000x.DisplayType.LOGMAG);
+                control.SetTraceFormat(1, Rendalor_MS46000x.DisplayType.LogMag);
 
                 //Turn Trace Smoothing off
                 this.ReportActivity("Setting DUT Trace Smoothing to OFF...");
@@ -1825,7 +1825,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                 //Set Hold
                 ReportActivity("Setting DUT Sweep mode to Hold...");
-                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.HOLD);
+                control.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Hold);
                 System.Threading.Thread.Sleep(2000);
 
                 //Set up blank arrays for the data

@@ -2249,6 +2249,7 @@ Public Class Rendalor_MS46000x
         DISABLE
         ENABLE
         SETNORMALLOW
+        NORMALLOW = SETNORMALLOW
     End Enum
 
     Public Enum ReceiverConfiguration
@@ -2280,6 +2281,8 @@ Public Class Rendalor_MS46000x
         ISEGMent
         POWer
         Segment = FSEGMent
+        LinearFrequency = LINear
+        FSEGM = FSEGMent
     End Enum
 
     Public Enum TraceMemDisplayOp

@@ -111,6 +111,14 @@ Public Class VectorNetworkAnalyzer_Base
         ForwardReflective = LogMag
         PHASE_6 = Phase
         PhaseInDegree = Phase
+        Log_Mag = LogMag
+        Lin_Mag = LinearMag
+        LIN = LinearMag
+        Real_Imag = RealAndImaginary
+        REALIMAG = RealAndImaginary
+        SMITH = SmithImpedance
+        MagPhaseLin = LinearMagAndPhase
+        [SINGLE] = LogMag
 
     End Enum
 
@@ -224,6 +232,8 @@ Public Class VectorNetworkAnalyzer_Base
         Run = Continuous_Sweep
         [On] = Hold
         [Off] = Continuous_Sweep
+        HOLDOFF = Continuous_Sweep
+        [SINGLE] = Single_Sweep
     End Enum
 
     ''' <summary>
