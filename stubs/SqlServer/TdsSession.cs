@@ -3,6 +3,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Net.Sockets;
 using System.Text;
 
@@ -363,7 +364,7 @@ namespace SqlServerStandIn
                         int n = Byte();
                         if (n == 0) return null;
                         int sign = Byte();
-                        var mag = new System.Numerics.BigInteger(Take(n - 1));
+                        var mag = new System.Numerics.BigInteger(Take(n - 1).Concat(new byte[] { 0 }).ToArray());
                         decimal d = (decimal)mag;
                         for (int i = 0; i < scale; i++) d /= 10;
                         return (double)(sign == 1 ? d : -d);
