@@ -165,7 +165,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
                 ProgressBar = ProgressBar + 3;
 
                 ReportActivity("Setting DUT Sweep type to Linear ...");
-                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LINEAR);
+                vna.SetSweepType(1, Rendalor_MS46000x.SweepType.LINear);
 
                 ReportActivity("Clearing Service Log...");
                 vna.ClearServiceLog();
@@ -198,7 +198,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 
 
                 ReportActivity("Setting up DUT for a FULL 2 Port Calibration...");
-                vna.SetCorrectionPortCalibrationType(1, pname, Rendalor_MS46000x.PortCalibrationType.FULL_2PORTS);
+                vna.SetCorrectionPortCalibrationType(1, pname, Rendalor_MS46000x.PortCalibrationType.FULL2);
                 ProgressBar = ProgressBar + 5;
 
                 ReportActivity("Setting Cal Method to SOLT...");
@@ -494,7 +494,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 
                 // The model number is checked after the revision suffix is removed. An unknown
                 // model throws before any session is opened.
-                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(GenericTestClass.ModelNumberWithoutRev(this.devInfo.ModelNumber), out VectorNetworkAnalyzerFactory.ModelNumber x))
+                VectorNetworkAnalyzerFactory.ModelNumber x = default(VectorNetworkAnalyzerFactory.ModelNumber);
+                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(GenericTestClass.ModelNumberWithoutRev(this.devInfo.ModelNumber), ref x))
                 {
                     vna = (Rendalor_MS46000x)VectorNetworkAnalyzerFactory.Create(
                               x,
@@ -582,7 +583,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
                 //Setup calibration
 
                 ReportActivity("Setting calibration type to FULL1 = 'Reflection only' on PORT- " + portToCalibrate + "...");
-                vna.SetCorrectionPortCalibrationType(1, portToCalibrate.ToString(), Rendalor_MS46000x.PortCalibrationType.FULL_1PORT);
+                vna.SetCorrectionPortCalibrationType(1, portToCalibrate.ToString(), Rendalor_MS46000x.PortCalibrationType.FULL1);
 
                 ReportActivity("Setting Cal Method to SOLT...");
                 vna.SetCorrectionCalibrationMethod(1, Rendalor_MS46000x.CalibrationMethod.SOLT);
@@ -598,21 +599,21 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 
                 // Each MsgBox holds the test until the operator has connected the named standard,
                 // so the measurement that follows uses that standard.
-                MsgBox("Connect: " + calKitConn + " OPEN reflection standard to PORT-" + portToCalibrate + " of DUT");
+                Interaction.MsgBox("Connect: " + calKitConn + " OPEN reflection standard to PORT-" + portToCalibrate + " of DUT");
 
                 ReportActivity("Measuring OPEN standard at PORT-" + portToCalibrate + "...");
                 vna.PerformMeasureOPENCalibrationStandard(1, portToCalibrate);
                 ReportActivity("Measurement completed...");
                 ProgressBar = ProgressBar + 20;
 
-                MsgBox("Connect: " + calKitConn + " SHORT reflection standard to PORT-" + portToCalibrate + " of DUT");
+                Interaction.MsgBox("Connect: " + calKitConn + " SHORT reflection standard to PORT-" + portToCalibrate + " of DUT");
 
                 ReportActivity("Measuring SHORT standard at PORT-" + portToCalibrate + "...");
                 vna.PerformMeasureSHORTCalibrationStandard(1, portToCalibrate);
                 ReportActivity("Measurement completed...");
                 ProgressBar = ProgressBar + 20;
 
-                MsgBox("Connect: " + calKitConn + " LOAD reflection standard to PORT-" + portToCalibrate + " of DUT");
+                Interaction.MsgBox("Connect: " + calKitConn + " LOAD reflection standard to PORT-" + portToCalibrate + " of DUT");
 
                 ReportActivity("Measuring LOAD standard at PORT-" + portToCalibrate + "...");
                 vna.PerformMeasureLOADCalibrationStandard(1, portToCalibrate);
@@ -749,7 +750,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
                 }
                 ProgressBar = ProgressBar + 3;
 
-                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(GenericTestClass.ModelNumberWithoutRev(this.devInfo.ModelNumber), out VectorNetworkAnalyzerFactory.ModelNumber x))
+                VectorNetworkAnalyzerFactory.ModelNumber x = default(VectorNetworkAnalyzerFactory.ModelNumber);
+                if (VectorNetworkAnalyzerFactory.IsModelNumberValid(GenericTestClass.ModelNumberWithoutRev(this.devInfo.ModelNumber), ref x))
                 {
                     vna = (Rendalor_MS46000x)VectorNetworkAnalyzerFactory.Create(
                               x,
@@ -849,7 +851,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
                 vna.SetMeasurementParameter(1, 4, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S" + sPortNumber2 + sPortNumber2));
 
                 ReportActivity("Setting up DUT for a FULL 2 Port RF Calibration...");
-                vna.SetCorrectionPortCalibrationType(1, pname, Rendalor_MS46000x.PortCalibrationType.FULL_2PORTS);
+                vna.SetCorrectionPortCalibrationType(1, pname, Rendalor_MS46000x.PortCalibrationType.FULL2);
                 ProgressBar = ProgressBar + 5;
 
                 ReportActivity("Setting RF Calibration Method to SOLT...");
@@ -882,7 +884,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
                 }
                 ProgressBar = ProgressBar + 10;
 
-                MsgBox("Connect: " + calKitConn + " OPEN reflection standard to PORT-" + sPortNumber1 + " of DUT" + Environment.NewLine +
+                Interaction.MsgBox("Connect: " + calKitConn + " OPEN reflection standard to PORT-" + sPortNumber1 + " of DUT" + Environment.NewLine +
                        "Connect: " + calKitConn + " SHORT reflection standard to PORT-" + sPortNumber2 + " of DUT" + Environment.NewLine);
 
                 ReportActivity("Measuring OPEN standard at PORT-" + sPortNumber1 + ", and SHORT standard at PORT-" + sPortNumber2 + "...");
@@ -891,7 +893,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
                 ReportActivity("Measurement completed...");
                 ProgressBar = ProgressBar + 5;
 
-                MsgBox("Connect: " + calKitConn + " SHORT reflection standard to PORT-" + sPortNumber1 + " of DUT" + Environment.NewLine +
+                Interaction.MsgBox("Connect: " + calKitConn + " SHORT reflection standard to PORT-" + sPortNumber1 + " of DUT" + Environment.NewLine +
                        "Connect: " + calKitConn + " OPEN reflection standard to PORT-" + sPortNumber2 + " of DUT" + Environment.NewLine);
 
 
@@ -901,7 +903,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
                 ReportActivity("Measurement completed...");
                 ProgressBar = ProgressBar + 5;
 
-                MsgBox("Connect: " + calKitConn + " LOAD reflection standard to PORT-" + sPortNumber1 + " of DUT" + Environment.NewLine +
+                Interaction.MsgBox("Connect: " + calKitConn + " LOAD reflection standard to PORT-" + sPortNumber1 + " of DUT" + Environment.NewLine +
                        "Connect: " + calKitConn + " LOAD reflection standard to PORT-" + sPortNumber2 + " of DUT" + Environment.NewLine);
 
 
@@ -919,7 +921,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 
                 if (setupOnly)
                 {
-                    MsgBox(@"Test Operator & Test engineer please note:" + Environment.NewLine +
+                    Interaction.MsgBox(@"Test Operator & Test engineer please note:" + Environment.NewLine +
                         @"The RF Calibration method is set to perform the thru" + Environment.NewLine +
                         @"using 'Hybrid-Recirocal-Thru'(HRT), via stimulus field flag 11" + Environment.NewLine + Environment.NewLine +
                         @"HRT is not yet supported by MS46131A models." + Environment.NewLine + Environment.NewLine +

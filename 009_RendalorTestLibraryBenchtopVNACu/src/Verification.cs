@@ -104,14 +104,14 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 				ReportActivity("Turning RF cal sate to OFF...");
 				// Correction is switched off before the recall, so the state read back afterwards
 				// reflects only the recalled file.
-				dut.SetCorrectionsCalibrationState(1, Rendalor.Instrument.InstrumentObject.State.Off);
+				dut.SetCorrectionsCalibrationState(1, Rendalor.Instrument.InstrumentObject.State.OFF);
 				
 				ReportActivity("Recalling Calibration data file on internal disk. Location and file name = " + kitDataFileName);
 				dut.RecallCalibrationFile(kitDataFileName);
 				
 				ReportActivity("Checking Calibration Status...");
 				Rendalor.Instrument.InstrumentObject.State CalStatus = dut.GetCorrectionsCalibrationState(1);
-				if (CalStatus == Rendalor.Instrument.InstrumentObject.State.Off)
+				if (CalStatus == Rendalor.Instrument.InstrumentObject.State.OFF)
 				{
 					ShowExecMessage("Dut Reported calibration state as OFF. Please make sure the Transmission Calibration has been run on this unit", MsgBoxStyle.OkOnly, 0);
 					throw new OperationCanceledException("Dut Reported calibration state as OFF. Please make sure the Transmission Calibration has been run on this unit");
@@ -126,7 +126,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 				dut.SetTraceCount(1, 4);
 				
 				ReportActivity("Setting DUT Trace Display format to 2 rows and 2 columns...");
-				dut.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.ZZ2x2);
+				dut.SetTraceDisplayLayout(1, Rendalor_MS46000x.DisplayLayout.R2C2);
 
 				bool isMultiSegment = false;
 				ReportActivity("Checking Dut Sweep Type...");
@@ -152,7 +152,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 				ProgressBar += 10;
 				
 				ReportActivity("Setting DUT Trace Smoothing to OFF...");
-				dut.SetSmoothingState(1, Rendalor.Instrument.InstrumentObject.State.Off);
+				dut.SetSmoothingState(1, Rendalor.Instrument.InstrumentObject.State.OFF);
 				
 				ReportActivity("Setting DUT Trace averaging to OFF...");
 				// Segmented sweeps have no averaging on/off state, so an average count of 1 is
@@ -163,7 +163,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 				}
 				else
 				{
-					dut.SetAverageState(1, Rendalor.Instrument.InstrumentObject.State.Off);
+					dut.SetAverageState(1, Rendalor.Instrument.InstrumentObject.State.OFF);
 				}
 				
 				ReportActivity("Setting DUT IF Bandwidth to " + ifBandwidth.ToString(locale) + " Hz...");
@@ -434,8 +434,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 				ReportActivity("Turning Off RF Output...");
 				// Returns to continuous sweep before RF off. The session is closed in finally even
 				// if these calls fail.
-				dut.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.CONTINUOUS);
-				dut.SetHoldModeRfState(Rendalor.Instrument.InstrumentObject.State.Off);
+				dut.SetHoldFunction(1, Rendalor_MS46000x.HoldMode.Continuous);
+				dut.SetHoldModeRfState(Rendalor.Instrument.InstrumentObject.State.OFF);
 				
 				RetVal = GenericTestClass.ReturnCode.TestPass;
 			}
