@@ -126,12 +126,13 @@ Partial Public Class frmMain
 
             ' CSS code (registration) *************************
             myLicense = New OpenLicense("@@@@@@@@@@@@@O`@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@")
-            ' Application.Exit doesn't return from this method, so Load still runs to the window
-            ' title lines below.
+            ' Unregistered, the program ends here: Application.Exit closes the forms and End stops
+            ' the rest of Load and the main window.
             If Not myLicense.IsRegistered Then
                 frmRegisterMe.ShowDialog()
                 WriteLog("The software is not registered.  Shutting down.", TraceEventType.Warning)
                 Application.Exit()
+                End
                 ' end CSS code ************************************
             Else
 
