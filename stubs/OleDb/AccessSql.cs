@@ -210,10 +210,15 @@ namespace OleDbStandIn
                     else if (k.Is("where") || k.Is("group") || k.Is("order") || k.Is("having") || k.Is("union")) inFrom = false;
                 }
                 if (k.IsOp("&")) { o.Add(new Tok(TK.Op, "||")); continue; }
+                if (k.Kind == TK.Bracket && string.Equals(k.Name, "dbo", StringComparison.OrdinalIgnoreCase))
+                {
+                    int a = NextSig(t, i);
+                    if (a < t.Count && t[a].IsOp(".")) { i = a; continue; }
+                }
                 if (k.Kind == TK.Word)
                 {
                     // dbo.Name -> Name
-                    if (k.Is("dbo"))
+                    if (k.Is("dbo") || (k.Kind == TK.Bracket && string.Equals(k.Name, "dbo", StringComparison.OrdinalIgnoreCase)))
                     {
                         int a = NextSig(t, i);
                         if (a < t.Count && t[a].IsOp(".")) { i = a; continue; }

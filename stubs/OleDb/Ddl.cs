@@ -28,6 +28,20 @@ namespace OleDbStandIn
 
         static int NextSig(List<Tok> t, int i) { i++; while (i < t.Count && t[i].Kind == TK.Ws) i++; return i; }
 
+        /// <summary>A table name at i, possibly owner-qualified ([dbo].[T]); i is left on its last part.</summary>
+        static string ReadName(List<Tok> t, ref int i)
+        {
+            string name = t[i].Name;
+            int dot = NextSig(t, i);
+            while (dot < t.Count && t[dot].IsOp(".") && NextSig(t, dot) < t.Count)
+            {
+                i = NextSig(t, dot);
+                name = t[i].Name;
+                dot = NextSig(t, i);
+            }
+            return name;
+        }
+
         static string Text(IEnumerable<Tok> toks) { return string.Concat(toks.Select(x => x.Text)).Trim(); }
 
         /// <summary>Splits the tokens between '(' at open and its matching ')' at top-level commas.</summary>
@@ -98,6 +112,8 @@ namespace OleDbStandIn
                 // SQLite gives a column its storage affinity from the type name: Access text types whose names
                 // lack TEXT/CHAR are written with names that keep text as text ("1.50" stays "1.50").
                 if (bn == "memo" || bn == "note" || bn == "longchar" || bn == "hyperlink") type = "longtext";
+                else if (type.EndsWith("(max)", StringComparison.OrdinalIgnoreCase))   // T-SQL varchar(max) / varbinary(max)
+                    type = AccessTypes.FromDecl(bn).Type == typeof(byte[]) ? "oleobject" : "longtext";
                 else if (bn == "string" || bn == "alphanumeric") type = "text" + type.Substring(bn.Length);
                 c.Decl = type;
             }
@@ -210,7 +226,7 @@ namespace OleDbStandIn
         {
             engine.SchemaChanged();
             int n = NextSig(t, tableKw);
-            var m = new Model { Name = t[n].Name };
+            var m = new Model { Name = ReadName(t, ref n) };
             int open = NextSig(t, n);
             if (open >= t.Count || !t[open].IsOp("(")) throw new SqliteException("Syntax error in CREATE TABLE statement.");
             int close;
@@ -258,7 +274,7 @@ namespace OleDbStandIn
             if (a < t.Count && t[a].Is("table"))
             {
                 int name = NextSig(t, a);
-                return engine.Execute("DROP TABLE " + Engine.Q(t[name].Name), null, false);
+                return engine.Execute("DROP TABLE " + Engine.Q(ReadName(t, ref name)), null, false);
             }
             var tr = AccessSql.Translate(t);
             return engine.Execute(tr.Sql, null, false);
@@ -270,7 +286,7 @@ namespace OleDbStandIn
             int a = NextSig(t, f);
             if (a >= t.Count || !t[a].Is("table")) throw new SqliteException("Syntax error in ALTER TABLE statement.");
             int n = NextSig(t, a);
-            string table = t[n].Name;
+            string table = ReadName(t, ref n);
             if (!engine.Tables().Any(x => string.Equals(x[0], table, StringComparison.OrdinalIgnoreCase)))
                 throw new SqliteException("Cannot find table or constraint '" + table + "'.");
             int act = NextSig(t, n);
