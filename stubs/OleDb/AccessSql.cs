@@ -357,6 +357,7 @@ namespace OleDbStandIn
                 if (into >= 0) return SelectInto(engine, toks, into, parameters);
             }
             NormalizeDates(engine, toks);
+            TextPlus(engine, toks);
             var tr = Translate(toks);
             return Execute(engine, tr, parameters, keyInfo);
         }
@@ -415,6 +416,32 @@ namespace OleDbStandIn
                     else if (depth == 0 && t[i].IsOp(",")) idx++;
                     else if (depth == 0 && t[i].Kind == TK.Str && idx < cols.Count && isDateCol(cols[idx])) canon(i);
                 }
+            }
+        }
+
+        /// <summary>Jet's + joins text: between two text operands (text columns or string literals) it becomes ||.</summary>
+        static void TextPlus(Engine engine, List<Tok> t)
+        {
+            HashSet<string> text = null;
+            Func<int, bool> isText = i =>
+            {
+                if (i < 0 || i >= t.Count) return false;
+                if (t[i].Kind == TK.Str) return true;
+                if (!IsIdent(t[i])) return false;
+                if (text == null) text = engine.TextColumns;
+                string name = t[i].Name;
+                int dot = name.LastIndexOf('.');
+                if (t[i].Kind == TK.Word && dot >= 0) name = name.Substring(dot + 1);
+                return text.Contains(name);
+            };
+            for (int i = 0; i < t.Count; i++)
+            {
+                if (!t[i].IsOp("+")) continue;
+                int p = PrevSig(t, i), n = NextSig(t, i);
+                // a qualified name on the right: table.column
+                int last = n;
+                while (last + 2 < t.Count && t[last + 1].IsOp(".") && IsIdent(t[last + 2])) last += 2;
+                if (isText(p) && isText(last)) t[i] = new Tok(TK.Op, "||");
             }
         }
 

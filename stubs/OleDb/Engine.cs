@@ -78,7 +78,31 @@ namespace OleDbStandIn
             }
         }
 
-        internal void SchemaChanged() { dateColumns = null; }
+        HashSet<string> textColumns;
+
+        /// <summary>Names of the columns that are text in every table that has them (for Jet's + on text).</summary>
+        internal HashSet<string> TextColumns
+        {
+            get
+            {
+                if (textColumns == null)
+                {
+                    var text = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                    var other = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                    foreach (var t in Tables())
+                    {
+                        if (t[1] == "link") continue;
+                        foreach (var c in TableInfo(t[0]))
+                            (AccessTypes.FromDecl(c.DeclType).Type == typeof(string) ? text : other).Add(c.Name);
+                    }
+                    text.ExceptWith(other);
+                    textColumns = text;
+                }
+                return textColumns;
+            }
+        }
+
+        internal void SchemaChanged() { dateColumns = null; textColumns = null; }
 
         internal void CreateFunction(string name, int nArg, Native.FuncCallback f)
         {
