@@ -21,6 +21,8 @@ namespace PowerRFAux.Tests
         public readonly ConcurrentQueue<string> Commands = new ConcurrentQueue<string>();
         /// <summary>Answers to queries by command prefix (case-insensitive); the longest match wins.</summary>
         public readonly Dictionary<string, Func<string, string>> Answers = new Dictionary<string, Func<string, string>>(StringComparer.OrdinalIgnoreCase);
+        /// <summary>Consulted before Answers for every command; a non-null result answers a query.</summary>
+        public Func<string, string> Responder = command => null;
         private readonly TcpListener _listener = new TcpListener(IPAddress.Loopback, 0);
         private volatile bool _stopped;
 
@@ -61,8 +63,9 @@ namespace PowerRFAux.Tests
                         foreach (string part in line.Split(';').Select(p => p.Trim()).Where(p => p.Length > 0))
                         {
                             Commands.Enqueue(part);
+                            string reply = Responder(part);
                             if (part.Contains("?"))
-                                answers.Add(Answer(part));
+                                answers.Add(reply ?? Answer(part));
                         }
                         if (answers.Count > 0)
                         {

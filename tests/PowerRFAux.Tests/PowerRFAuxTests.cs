@@ -44,5 +44,47 @@ namespace PowerRFAux.Tests
             Assert.Contains(":SYSTem:PRESet", _station.Dut.Commands);
             Assert.Contains("*TST?", _station.Dut.Commands);
         }
+
+        /// <summary>An SCPI block of comma-separated values with its #-header, as the analyser sends one.</summary>
+        private static string Block(params string[] values)
+        {
+            string data = string.Join(",", values);
+            return "#" + data.Length.ToString().Length + data.Length + data;
+        }
+
+        [Fact]
+        public void RFPerformance_VerifyVNAFactoryCal_SweepsTheTestPointListAndChecksTheTraceAgainstItsLimits()
+        {
+            // The analyser as the test drives it: discrete list mode after FRC/DFQ/DFD, one sweep.
+            int points = 0;
+            bool listMode = false;
+            _station.Dut.Responder = command =>
+            {
+                if (command == "FRC") { points = 0; listMode = false; }
+                else if (command.StartsWith("DFQ ")) points++;
+                else if (command == "DFD") listMode = true;
+                else if (command.Contains(":SWEep:TYP?")) return listMode ? "FSEGM" : "LIN";
+                else if (command.Contains(":SWEep:POINt?")) return listMode ? points.ToString() : "201";
+                return null;
+            };
+            foreach (string channel in new[] { "", "1" })
+            {
+                _station.Dut.Answers[":SENSe" + channel + ":FREQuency:STARt?"] = q => "1000000";
+                _station.Dut.Answers[":SENSe" + channel + ":FREQuency:STOP?"] = q => "8000000000";
+            }
+            _station.Dut.Answers[":SENS1:FREQ:DATA?"] = q => Block("100000000", "1000000000", "5000000000");
+            _station.Dut.Answers[":CALCulate1:DATA:FDATa?"] = q => Block("-21.5", "-18.25", "-3.5");
+            const string library = "Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary.dll";
+            const string className = "Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary.Verification";
+            long test = _station.AddTest(201, library, className, "VerifyVNAFactoryCal", "1,10,0,5,1000,0", "1,'MHz',8000,'MHz','S11'", "Connect the factory cal kit");
+            _station.AddTestPoints(test, "MHz", new[] { 100.0, 1000.0, 5000.0 }, upper: -10, lower: -40);
+
+            int result = _station.Invoke(library, className, "VerifyVNAFactoryCal", test);
+
+            Assert.True(result == 0, _station.Executive.ActivityText);   // FAIL: 5 GHz lies above the -10 dB limit
+            Assert.Equal(new[] { "DFQ 100 MHZ", "DFQ 1000 MHZ", "DFQ 5000 MHZ" }, _station.Dut.Commands.Where(c => c.StartsWith("DFQ")).ToArray());
+            Assert.Contains("5000 MHz data point is out of tolerance on upper limit", _station.Executive.ActivityText);
+            Assert.DoesNotContain("1000 MHz data point is out of tolerance", _station.Executive.ActivityText);
+        }
     }
 }

@@ -90,6 +90,21 @@ namespace PowerRFAux.Tests
             return testID;
         }
 
+
+        /// <summary>The test's current test points (frequencies in Parameter1) with their limits.</summary>
+        public void AddTestPoints(long testID, string unit, double[] frequencies, double upper, double lower)
+        {
+            Insert("TestPointSet", "SetID,TestID", testID + "," + testID);
+            for (int i = 0; i < frequencies.Length; i++)
+            {
+                long pointID = testID * 100 + i + 1;
+                Insert("TestPoints", "TestPointID,SetID,TestPointSequence,Reported,IsCurrent,Parameter1,Parameter1Unit",
+                       pointID + "," + testID + "," + (i + 1) + ",True,True," + frequencies[i].ToString(System.Globalization.CultureInfo.InvariantCulture) + ",'" + unit + "'");
+                Insert("TestPointsExtension", "TestPointID,TestPointTestSpecUpperLimit,TestPointTestSpecLowerLimit,TestPointSpecUnits",
+                       pointID + "," + upper + "," + lower + ",'dB'");
+            }
+        }
+
         /// <summary>
         /// Runs a test method as the executive's InvokeTest does (frmMain.11.vb): the library loaded
         /// from the program folder, the class by name, the three-argument constructor with the DB
