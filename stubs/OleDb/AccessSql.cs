@@ -164,6 +164,9 @@ namespace OleDbStandIn
         public static Translated Translate(List<Tok> t)
         {
             var r = new Translated();
+            // a trailing ';' is allowed by Jet
+            int end = PrevSig(t, t.Count);
+            if (end >= 0 && t[end].IsOp(";")) t = t.Take(end).ToList();
             var o = new List<Tok>();
             // per parenthesis depth: pending LIMIT of a SELECT TOP n, and whether we are in UPDATE ... SET (assignments)
             var limits = new Dictionary<int, string>();
@@ -317,9 +320,6 @@ namespace OleDbStandIn
             }
             string lim2;
             if (limits.TryGetValue(0, out lim2)) { o.Add(new Tok(TK.Ws, " ")); o.Add(new Tok(TK.Word, "LIMIT " + lim2)); }
-            // a trailing ';' is allowed by Jet
-            int last = PrevSig(o, o.Count);
-            if (last >= 0 && o[last].IsOp(";")) o.RemoveRange(last, o.Count - last);
             r.Sql = Join(o);
             return r;
         }
