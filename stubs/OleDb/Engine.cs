@@ -375,6 +375,13 @@ namespace OleDbStandIn
                 Native.sqlite3_close_v2(db);
                 db = IntPtr.Zero;
             }
+            GC.SuppressFinalize(this);
+        }
+
+        // A connection the caller never closes still lets go of its file.
+        ~Engine()
+        {
+            if (db != IntPtr.Zero) Native.sqlite3_close_v2(db);
         }
     }
 
