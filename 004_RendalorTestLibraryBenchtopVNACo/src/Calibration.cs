@@ -2411,7 +2411,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 currentDut.SetMeasurementParameter(1, 4, (Rendalor_MS46000x.MeasurementParameter)Enum.Parse(typeof(Rendalor_MS46000x.MeasurementParameter), "S" + portPair2 + portPair2));
 
                 ReportActivity("Setting up DUT for a FULL 2 Port RF Calibration...");
-                // FULL2_CE sets up a full two-port calibration on the pair. The OPEN, SHORT and
+                // FULL2 sets up a full two-port calibration on the pair. The OPEN, SHORT and
                 // LOAD measurements below and the thru then fill in every term it needs before the
                 // coefficients are calculated.
                 currentDut.SetCorrectionPortCalibrationType(1, portPair, Rendalor_MS46000x.PortCalibrationType.FULL2);

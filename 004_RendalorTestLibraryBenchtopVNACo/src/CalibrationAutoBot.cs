@@ -304,7 +304,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
         string fileNameTerm = localKitFilesLocation + "-TERM_" + assetSerialNumberCal + ".S1P";
         string subdirectoryPathTerm = Path.Combine(assetSerialNumberSearch, assetSerialNumberCal);
         string filePathTerm = Path.Combine(subdirectoryPathTerm, fileNameTerm);
-        // The termination data is loaded and enabled for both the STLOAD and STLOAD2 parameters.
+        // The termination data is loaded and enabled for both the _LOAD1 and _LOAD2 parameters.
         // Short and open data use one call each.
         VNA.LoadS1PFile(1, 1, Rendalor_MS46000x.S1PLoadParameter._LOAD1, filePathTerm);
         Thread.Sleep(250);
