@@ -357,6 +357,7 @@ namespace OleDbStandIn
                 if (into >= 0) return SelectInto(engine, toks, into, parameters);
             }
             NormalizeDates(engine, toks);
+            TextBooleans(engine, toks);
             TextPlus(engine, toks);
             var tr = Translate(toks);
             return Execute(engine, tr, parameters, keyInfo);
@@ -398,24 +399,61 @@ namespace OleDbStandIn
                 }
             }
             // INSERT INTO t (c1, c2, ...) VALUES (v1, v2, ...)
-            int f = NextSig(t, -1);
-            if (f < t.Count && t[f].Is("insert"))
+            ForInsertValues(t, (col, i) => { if (isDateCol(t[col])) canon(i); });
+        }
+
+        /// <summary>'True' / 'False' text compared with or assigned to a Yes/No column is taken as the Boolean (as the
+        /// SQL Server form of the project's queries, run on the Access backup, writes it).</summary>
+        static void TextBooleans(Engine engine, List<Tok> t)
+        {
+            HashSet<string> bools = null;
+            Func<int, bool> isBool = i =>
             {
-                int open = t.FindIndex(f, k => k.IsOp("("));
-                int values = t.FindIndex(f, k => k.Is("values"));
-                if (open < 0 || values < 0 || open > values) return;
-                var cols = new List<Tok>();
-                for (int i = open + 1; i < values && !t[i].IsOp(")"); i++) if (IsIdent(t[i])) cols.Add(t[i]);
-                int vopen = NextSig(t, values);
-                if (vopen >= t.Count || !t[vopen].IsOp("(")) return;
-                int depth = 0, idx = 0;
-                for (int i = vopen + 1; i < t.Count; i++)
-                {
-                    if (t[i].IsOp("(")) depth++;
-                    else if (t[i].IsOp(")")) { if (depth == 0) break; depth--; }
-                    else if (depth == 0 && t[i].IsOp(",")) idx++;
-                    else if (depth == 0 && t[i].Kind == TK.Str && idx < cols.Count && isDateCol(cols[idx])) canon(i);
-                }
+                if (i < 0 || i >= t.Count || !IsIdent(t[i])) return false;
+                if (bools == null) bools = engine.BoolColumns;
+                return bools.Contains(t[i].Name);
+            };
+            string[] ops = { "=", "<>", "!=" };
+            for (int i = 0; i < t.Count; i++)
+            {
+                if (t[i].Kind != TK.Str) continue;
+                string v = Unquote(t[i].Text).Trim();
+                bool isTrue = string.Equals(v, "true", StringComparison.OrdinalIgnoreCase), isFalse = string.Equals(v, "false", StringComparison.OrdinalIgnoreCase);
+                if (!isTrue && !isFalse) continue;
+                int p = PrevSig(t, i), n = NextSig(t, i);
+                bool near = (p >= 1 && t[p].Kind == TK.Op && ops.Contains(t[p].Text) && isBool(PrevSig(t, p))) ||
+                            (n < t.Count && t[n].Kind == TK.Op && ops.Contains(t[n].Text) && isBool(NextSig(t, n)));
+                if (near) t[i] = new Tok(TK.Word, isTrue ? "True" : "False");
+            }
+            ForInsertValues(t, (col, i) =>
+            {
+                if (!isBool(col)) return;
+                string v = Unquote(t[i].Text).Trim();
+                if (string.Equals(v, "true", StringComparison.OrdinalIgnoreCase)) t[i] = new Tok(TK.Word, "True");
+                else if (string.Equals(v, "false", StringComparison.OrdinalIgnoreCase)) t[i] = new Tok(TK.Word, "False");
+            });
+        }
+
+        /// <summary>For INSERT INTO t (c1, ...) VALUES (v1, ...): calls back with (column token index, value index)
+        /// for each value that is a string literal.</summary>
+        static void ForInsertValues(List<Tok> t, Action<int, int> each)
+        {
+            int f = NextSig(t, -1);
+            if (f >= t.Count || !t[f].Is("insert")) return;
+            int open = t.FindIndex(f, k => k.IsOp("("));
+            int values = t.FindIndex(f, k => k.Is("values"));
+            if (open < 0 || values < 0 || open > values) return;
+            var cols = new List<int>();
+            for (int i = open + 1; i < values && !t[i].IsOp(")"); i++) if (IsIdent(t[i])) cols.Add(i);
+            int vopen = NextSig(t, values);
+            if (vopen >= t.Count || !t[vopen].IsOp("(")) return;
+            int depth = 0, idx = 0;
+            for (int i = vopen + 1; i < t.Count; i++)
+            {
+                if (t[i].IsOp("(")) depth++;
+                else if (t[i].IsOp(")")) { if (depth == 0) break; depth--; }
+                else if (depth == 0 && t[i].IsOp(",")) idx++;
+                else if (depth == 0 && t[i].Kind == TK.Str && idx < cols.Count) each(cols[idx], i);
             }
         }
 

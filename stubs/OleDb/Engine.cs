@@ -102,7 +102,29 @@ namespace OleDbStandIn
             }
         }
 
-        internal void SchemaChanged() { dateColumns = null; textColumns = null; }
+        HashSet<string> boolColumns;
+
+        /// <summary>Names of the Yes/No columns of every table.</summary>
+        internal HashSet<string> BoolColumns
+        {
+            get
+            {
+                if (boolColumns == null)
+                {
+                    var set = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                    foreach (var t in Tables())
+                    {
+                        if (t[1] == "link") continue;
+                        foreach (var c in TableInfo(t[0]))
+                            if (AccessTypes.FromDecl(c.DeclType).Type == typeof(bool)) set.Add(c.Name);
+                    }
+                    boolColumns = set;
+                }
+                return boolColumns;
+            }
+        }
+
+        internal void SchemaChanged() { dateColumns = null; textColumns = null; boolColumns = null; }
 
         internal void CreateFunction(string name, int nArg, Native.FuncCallback f)
         {
