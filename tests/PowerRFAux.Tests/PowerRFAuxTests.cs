@@ -52,10 +52,12 @@ namespace PowerRFAux.Tests
             return "#" + data.Length.ToString().Length + data.Length + data;
         }
 
-        [Fact]
-        public void RFPerformance_VerifyVNAFactoryCal_SweepsTheTestPointListAndChecksTheTraceAgainstItsLimits()
+        /// <summary>
+        /// The analyser as the list-mode tests drive it: a 1 MHz to 8 GHz span, discrete list mode after
+        /// FRC/DFQ/DFD, and one sweep giving these frequencies (Hz) and trace values.
+        /// </summary>
+        private void ListModeAnalyser(string[] frequenciesHz, string[] trace)
         {
-            // The analyser as the test drives it: discrete list mode after FRC/DFQ/DFD, one sweep.
             int points = 0;
             bool listMode = false;
             _station.Dut.Responder = command =>
@@ -72,8 +74,14 @@ namespace PowerRFAux.Tests
                 _station.Dut.Answers[":SENSe" + channel + ":FREQuency:STARt?"] = q => "1000000";
                 _station.Dut.Answers[":SENSe" + channel + ":FREQuency:STOP?"] = q => "8000000000";
             }
-            _station.Dut.Answers[":SENS1:FREQ:DATA?"] = q => Block("100000000", "1000000000", "5000000000");
-            _station.Dut.Answers[":CALCulate1:DATA:FDATa?"] = q => Block("-21.5", "-18.25", "-3.5");
+            _station.Dut.Answers[":SENS1:FREQ:DATA?"] = q => Block(frequenciesHz);
+            _station.Dut.Answers[":CALCulate1:DATA:FDATa?"] = q => Block(trace);
+        }
+
+        [Fact]
+        public void RFPerformance_VerifyVNAFactoryCal_SweepsTheTestPointListAndChecksTheTraceAgainstItsLimits()
+        {
+            ListModeAnalyser(new[] { "100000000", "1000000000", "5000000000" }, new[] { "-21.5", "-18.25", "-3.5" });
             const string library = "Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary.dll";
             const string className = "Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary.Verification";
             long test = _station.AddTest(201, library, className, "VerifyVNAFactoryCal", "1,10,0,5,1000,0", "1,'MHz',8000,'MHz','S11'", "Connect the factory cal kit");
@@ -85,6 +93,27 @@ namespace PowerRFAux.Tests
             Assert.Equal(new[] { "DFQ 100 MHZ", "DFQ 1000 MHZ", "DFQ 5000 MHZ" }, _station.Dut.Commands.Where(c => c.StartsWith("DFQ")).ToArray());
             Assert.Contains("5000 MHz data point is out of tolerance on upper limit", _station.Executive.ActivityText);
             Assert.DoesNotContain("1000 MHz data point is out of tolerance", _station.Executive.ActivityText);
+        }
+
+        [Fact]
+        public void AuxFeatures_MechanicalStabilityComplexLimits_FailsOnlyOnThePointOutsideItsLimits()
+        {
+            ListModeAnalyser(new[] { "1000000000", "2000000000" }, new[] { "0.12", "0.9" });
+            _station.Executive.PromptAnswer = 6;   // Yes: the limits are predefined
+            const string library = "Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary.dll";
+            const string className = "Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary.Verification";
+            // scales, reference, IFBW, REFL, CONT, 1 port, trace 1, no wait, 0.5 dB / 10 deg segments over 1-9 GHz
+            long test = _station.AddTest(302, library, className, "MechanicalStabilityComplexLimits", "1,5,0,5,1000,REFL,CONT,1,1,0,0.5,1:9,10,1:9",
+                "1,'MHz',8000,'MHz','S11'", "Connect the cable", "Flex the cable");
+            _station.AddTestPoints(test, "MHz", new[] { 1000.0, 2000.0 }, upper: 0.5, lower: -0.5);
+
+            int result = _station.Invoke(library, className, "MechanicalStabilityComplexLimits", test);
+
+            string activity = _station.Executive.ActivityText;
+            Assert.True(result == 0, activity);   // FAIL
+            Assert.Contains("2000 MHz data point is out of tolerance on upper limit", activity);
+            Assert.DoesNotContain("1000 MHz data point is out of tolerance", activity);
+            Assert.Contains("Total number of frequency points which are out of tolerance = 1", activity);
         }
     }
 }
