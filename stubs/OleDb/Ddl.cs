@@ -63,7 +63,7 @@ namespace OleDbStandIn
                 cur.Add(t[i]);
             }
             if (cur.Any(x => x.Kind != TK.Ws)) items.Add(cur);
-            return items.Select(it => it.Where(x => x.Kind != TK.Ws || true).ToList()).ToList();
+            return items;
         }
 
         static List<Tok> Sig(List<Tok> item) { return item.Where(x => x.Kind != TK.Ws).ToList(); }
@@ -305,6 +305,10 @@ namespace OleDbStandIn
                 var existing = engine.TableInfo(table);
                 if (existing.Any(c => string.Equals(c.Name, col.Name, StringComparison.OrdinalIgnoreCase)))
                     throw new SqliteException("Field '" + col.Name + "' already exists in table '" + table + "'.");
+                // Jet adds a NOT NULL column to a table that has rows without checking those rows.
+                if (col.NotNull && col.Default == null &&
+                    Convert.ToInt64(engine.Execute("SELECT count(*) FROM " + Engine.Q(table), null, false).Rows[0][0]) > 0)
+                    col.NotNull = false;
                 if ((col.NotNull && col.Default == null) || col.Auto || col.InlinePk || col.Extra.IndexOf("unique", StringComparison.OrdinalIgnoreCase) >= 0)
                 {
                     Rebuild(engine, table, m => m.Cols.Add(col));
