@@ -160,6 +160,11 @@ CREATE TABLE [dbo].[Specifications] (
     [SpecUnits] varchar(50) NULL,
     [SpecDescription] varchar(255) NULL,
     [ReportOptionCode] varchar(255) NULL,
+    [StartFreq] float NULL,
+    [StartFreqUnits] varchar(10) NULL,
+    [StopFreq] float NULL,
+    [StopFreqUnits] varchar(10) NULL,
+    [SParameter] varchar(50) NULL,
     CONSTRAINT [PK_Specifications] PRIMARY KEY CLUSTERED ([SpecsID])
 )
 GO
