@@ -47,11 +47,21 @@ namespace OleDbStandIn
                 db = IntPtr.Zero;
                 throw new SqliteException(msg);
             }
-            Native.sqlite3_busy_timeout(db, 10000);
-            JetFunctions.Register(this);
-            // A file that is not a SQLite database (e.g. a real Jet file) fails here.
-            Execute("SELECT count(*) FROM sqlite_master", null, false);
-            Links.Attach(this);
+            try
+            {
+                Native.sqlite3_busy_timeout(db, 10000);
+                // Jet writes lazily; without a sync per statement the file is still safe if the program stops.
+                Execute("PRAGMA synchronous = OFF", null, false);
+                JetFunctions.Register(this);
+                // A file that is not a SQLite database (e.g. a real Jet file) fails here.
+                Execute("SELECT count(*) FROM sqlite_master", null, false);
+                Links.Attach(this);
+            }
+            catch
+            {
+                Dispose();
+                throw;
+            }
         }
 
         internal IntPtr Handle { get { return db; } }
