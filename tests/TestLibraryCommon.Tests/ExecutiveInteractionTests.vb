@@ -46,7 +46,10 @@ Public Class ExecutiveInteractionTests
         Dim exe As Assembly = GetType(Rendalor.Services.ExecutiveInteraction).Assembly
         Dim globals As Type = exe.GetType("Rendalor.modGlobal", True)
         Dim settings = exe.GetType("Rendalor.My.MySettings", True).GetProperty("Default", NonPublic).GetValue(Nothing)
-        settings("PIPE_NAME") = "net.tcp://127.0.0.1:14341/RendalorTests"
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)   ' a free port on this machine
+        probe.Start()
+        settings("PIPE_NAME") = "net.tcp://127.0.0.1:" & CType(probe.LocalEndpoint, Net.IPEndPoint).Port & "/RendalorTests"
+        probe.Stop()
         settings("DirTestLibrary") = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & Path.DirectorySeparatorChar
 
         ' The test's setup as the DB holds it (TestSetupJoin), on the Access stand-in.
