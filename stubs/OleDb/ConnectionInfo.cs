@@ -36,12 +36,13 @@ namespace OleDbStandIn
             return ds;
         }
 
-        /// <summary>A Windows-style path as this machine names the file: '\' becomes '/', and each part is matched
+        /// <summary>A Windows-style path as this machine names the file: '\' becomes '/', a drive letter is dropped, and each part is matched
         /// without regard to case where the exact name is missing (as MONO_IOMAP=all does for managed file calls).</summary>
         public static string LocalPath(string path)
         {
             if (Path.DirectorySeparatorChar == '\\' || string.IsNullOrEmpty(path)) return path;
             string p = path.Replace('\\', '/');
+            if (p.Length >= 3 && char.IsLetter(p[0]) && p[1] == ':' && p[2] == '/') p = p.Substring(2);   // drive letter, as MONO_IOMAP drops it
             if (File.Exists(p) || Directory.Exists(p)) return p;
             bool rooted = p.StartsWith("/");
             string[] parts = p.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries);
