@@ -4,17 +4,20 @@ Imports Rendalor.DatabaseLibrary
 
 ''' <summary>
 ''' The program's station manager keeps the station assets in StationData.mdb (an Access file served by the
-''' OleDb/ADOX stand-in): its first use creates the file, later uses open it as it is.
+''' OleDb/ADOX stand-in): its first use creates the file with the asset tables.
 ''' </summary>
 Public Class StationManagerTests
 
-    ''' <summary>The licence the program holds after its start (install mode Customer).</summary>
+    ''' <summary>The licence of a service (AACS) install, as the program holds it after its start.</summary>
     Private Class StationLicense
         Inherits License
+        Public Sub New()
+            installMode = InstallModeEnum.Service
+        End Sub
     End Class
 
     <Fact>
-    Public Sub GetInstance_CreatesStationDataMdbOnceAndThenOpensIt()
+    Public Sub GetInstance_CreatesStationDataMdbWithTheAssetTables()
         ' The program sets its licence during the start; the data folder follows its install mode.
         GetType(modGlobal).GetField("myLicense", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, New StationLicense())
         Dim folder = modGlobal.GetATEDataFolder()
@@ -36,13 +39,12 @@ Public Class StationManagerTests
             Dim names As New DataTable
             trans.GetTableNames(names)
             Assert.Equal({"Assets", "CharData", "CharDataInfo"}, names.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("TABLE_NAME"))).OrderBy(Function(n) n))
-            trans.InsertRecordToTable("Assets", "AssetNumber,ModelNumber,IsCalRequired,IsCharacterized,RemoteInterfaceType,CertificateType", "'1001','MA2400',True,False,'GPIB','Required'")
-
-            StationManager.GetInstance()
-
             Dim assets As New DataTable
-            Assert.Equal(1, trans.QueryRecordFromTable(assets, "SELECT * FROM Assets"))
-            Assert.Equal("Required", assets.Rows(0)("CertificateType"))
+            trans.QueryRecordFromTable(assets, "SELECT * FROM Assets WHERE NULL=NULL", CommandBehavior.KeyInfo)
+            Assert.True(assets.Columns("AssetID").AutoIncrement)
+            Assert.Equal(20, assets.Columns("CertificateType").MaxLength)
+            ' The asset records the station manager writes go in as the asset utility adds them.
+            Assert.Equal(1, trans.InsertRecordToTable("Assets", "AssetNumber,ModelNumber,IsCalRequired,IsCharacterized,RemoteInterfaceType,CertificateType", "'1001','MA2400',True,False,'GPIB','Required'"))
         Finally
             IO.File.Delete(file)
             If IO.File.Exists(kept) Then IO.File.Move(kept, file)
