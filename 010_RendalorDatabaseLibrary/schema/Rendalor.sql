@@ -165,6 +165,14 @@ CREATE TABLE [dbo].[Specifications] (
     [StopFreq] float NULL,
     [StopFreqUnits] varchar(10) NULL,
     [SParameter] varchar(50) NULL,
+    [CenterFreq] float NULL,
+    [CenterFreqUnits] varchar(10) NULL,
+    [SpanFreq] float NULL,
+    [SpanFreqUnits] varchar(10) NULL,
+    [RBW] float NULL,
+    [RBWUnits] varchar(10) NULL,
+    [VBW] float NULL,
+    [VBWUnits] varchar(10) NULL,
     CONSTRAINT [PK_Specifications] PRIMARY KEY CLUSTERED ([SpecsID])
 )
 GO
