@@ -1,0 +1,69 @@
+using System.Collections.Generic;
+using System.IO;
+using Xunit;
+
+namespace TestLibraries.Tests
+{
+    /// <summary>
+    /// One job of each C# test library, run as the executive runs it: the library loaded from
+    /// DirTestLibrary, its class found by name, built with (test IDs, adapter, pipe name), the
+    /// public parameterless method invoked and the object disposed; Simulation mode.
+    /// </summary>
+    public class TestLibraryTests
+    {
+        private const long TestID = 21;
+
+        [Fact]
+        public void PulseModeSample_ReportsItsErrorResult()
+        {
+            using (var exec = new Executive(new Executive.Dut()))
+            {
+                exec.AddTest(TestID, "");
+
+                int result = exec.Run("Rendalor.TestLibrary.BenchtopVNAPulseModeTestLibrary.dll",
+                    "Rendalor.TestLibrary.BenchtopVNAPulseModeTestLibrary.Sample", "SampleTest", TestID);
+
+                Assert.Equal(-3, result);               // ErrorCode: no measurement exists yet
+                Assert.DoesNotContain("Pipe name:", exec.Activity);
+                Assert.Equal(100, exec.Progress);
+            }
+        }
+
+        [Fact]
+        public void CommonVersionCheck_PassesWhenTheDutRunsTheReleasedPackage()
+        {
+            string packageDb = Path.GetTempFileName();
+            var vna = new FakeInstrument("Rendalor,MS46122B,1234,2.3.4", new Dictionary<string, string> { ["HVER"] = "2.3.4" });
+            try
+            {
+                Executive.Execute(packageDb,
+                    "CREATE TABLE Product (ProductID LONG, Description TEXT(50))",
+                    "CREATE TABLE [Application Package] (PackageID LONG, Description TEXT(50))",
+                    "CREATE TABLE [Product Application Package] (PackageID LONG, ProductID LONG)",
+                    "CREATE TABLE [Application Package History] (PackageID LONG, Version TEXT(50), [Current] YESNO, InTest YESNO)",
+                    "INSERT INTO Product VALUES (1, 'MS46122B')",
+                    "INSERT INTO [Application Package] VALUES (5, 'Pkg')",
+                    "INSERT INTO [Product Application Package] VALUES (5, 1)",
+                    "INSERT INTO [Application Package History] VALUES (5, '2.3.3', False, False)",
+                    "INSERT INTO [Application Package History] VALUES (5, '2.3.4', True, False)");
+                using (var exec = new Executive(new Executive.Dut { Address = vna.Address }))
+                {
+                    exec.AddTest(TestID, packageDb + ",Pkg");
+
+                    int result = exec.Run("Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.dll",
+                        "Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.VersionCheck", "SWVersionCheck", TestID);
+
+                    Assert.True(result == -1, exec.Activity);  // PASS
+                    Assert.Contains("Installed software version = 2.3.4", exec.Activity);
+                    Assert.Contains("Current released version = 2.3.4", exec.Activity);
+                    Assert.Contains(vna.Received, line => line.StartsWith("HVER"));
+                }
+            }
+            finally
+            {
+                vna.Dispose();
+                File.Delete(packageDb);
+            }
+        }
+    }
+}
