@@ -29,34 +29,39 @@ namespace TestLibraries.Tests
             }
         }
 
-        [Fact]
-        public void CommonVersionCheck_PassesWhenTheDutRunsTheReleasedPackage()
+        /// <summary>The FW package DB: package 'Pkg' of the MS46122B released at 2.3.4, 2.4.0 in test.</summary>
+        private static string PackageDb()
         {
-            string packageDb = Path.GetTempFileName();
-            var vna = new FakeInstrument("Rendalor,MS46122B,1234,2.3.4", new Dictionary<string, string> { ["HVER"] = "2.3.4" });
+            string file = Path.GetTempFileName();
+            Executive.Execute(file,
+                "CREATE TABLE Product (ProductID LONG, Description TEXT(50))",
+                "CREATE TABLE [Application Package] (PackageID LONG, Description TEXT(50))",
+                "CREATE TABLE [Product Application Package] (PackageID LONG, ProductID LONG)",
+                "CREATE TABLE [Application Package History] (PackageID LONG, Version TEXT(50), [Current] YESNO, InTest YESNO)",
+                "INSERT INTO Product VALUES (1, 'MS46122B')",
+                "INSERT INTO [Application Package] VALUES (5, 'Pkg')",
+                "INSERT INTO [Product Application Package] VALUES (5, 1)",
+                "INSERT INTO [Application Package History] VALUES (5, '2.3.3', False, False)",
+                "INSERT INTO [Application Package History] VALUES (5, '2.3.4', True, False)",
+                "INSERT INTO [Application Package History] VALUES (5, '2.4.0', False, True)");
+            return file;
+        }
+
+        /// <summary>017 VersionCheck.SWVersionCheck with the DUT answering HVER with the given version.</summary>
+        private static int SWVersionCheck(string installed, string stimulasTail, out string activity)
+        {
+            string packageDb = PackageDb();
+            var vna = new FakeInstrument("Rendalor,MS46122B,1234," + installed, new Dictionary<string, string> { ["HVER"] = installed });
             try
             {
-                Executive.Execute(packageDb,
-                    "CREATE TABLE Product (ProductID LONG, Description TEXT(50))",
-                    "CREATE TABLE [Application Package] (PackageID LONG, Description TEXT(50))",
-                    "CREATE TABLE [Product Application Package] (PackageID LONG, ProductID LONG)",
-                    "CREATE TABLE [Application Package History] (PackageID LONG, Version TEXT(50), [Current] YESNO, InTest YESNO)",
-                    "INSERT INTO Product VALUES (1, 'MS46122B')",
-                    "INSERT INTO [Application Package] VALUES (5, 'Pkg')",
-                    "INSERT INTO [Product Application Package] VALUES (5, 1)",
-                    "INSERT INTO [Application Package History] VALUES (5, '2.3.3', False, False)",
-                    "INSERT INTO [Application Package History] VALUES (5, '2.3.4', True, False)");
                 using (var exec = new Executive(new Executive.Dut { Address = vna.Address }))
                 {
-                    exec.AddTest(TestID, packageDb + ",Pkg");
-
+                    exec.AddTest(TestID, packageDb + stimulasTail);
                     int result = exec.Run("Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.dll",
                         "Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.VersionCheck", "SWVersionCheck", TestID);
-
-                    Assert.True(result == -1, exec.Activity);  // PASS
-                    Assert.Contains("Installed software version = 2.3.4", exec.Activity);
-                    Assert.Contains("Current released version = 2.3.4", exec.Activity);
+                    activity = exec.Activity;
                     Assert.Contains(vna.Received, line => line.StartsWith("HVER"));
+                    return result;
                 }
             }
             finally
@@ -64,6 +69,24 @@ namespace TestLibraries.Tests
                 vna.Dispose();
                 File.Delete(packageDb);
             }
+        }
+
+        [Fact]
+        public void CommonVersionCheck_PassesWhenTheDutRunsTheReleasedPackage()
+        {
+            int result = SWVersionCheck("2.3.4", ",Pkg", out string activity);
+
+            Assert.True(result == -1, activity);  // PASS
+            Assert.Contains("Installed software version = 2.3.4", activity);
+            Assert.Contains("Current released version = 2.3.4", activity);
+        }
+
+        [Fact]
+        public void CommonVersionCheck_TakesAVersionInTestOnlyWhenLookingForward()
+        {
+            Assert.Equal(0, SWVersionCheck("2.4.0", ",Pkg", out string strict));              // FAIL
+            Assert.True(SWVersionCheck("2.4.0", ",Pkg,True", out string forward) == -1, forward);  // PASS
+            Assert.Contains("Test version(s) = 2.4.0", forward);
         }
     }
 }
