@@ -1,5 +1,3 @@
-Imports TestLibraries.Tests
-
 ''' <summary>
 ''' A job of the frequency test library run as the executive runs it (loaded from
 ''' DirTestLibrary, class by name, three-argument constructor, parameterless method, Dispose), in
