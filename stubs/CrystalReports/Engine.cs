@@ -2,7 +2,8 @@
 // CrystalDecisions.Shared, CrystalDecisions.Windows.Forms), written from the calls 023_Rendalor makes.
 // A ReportDocument loads a report file, takes its data sources, parameter values and formula
 // field texts; subreports are found by name; the viewer shows the data it was given.
-// A report file here is plain text: each line "Subreport=<name>" names a subreport.
+// A report file here is plain text: "Report=<title>" names the report, each line
+// "Subreport=<name>" names a subreport; lines starting with ";" are comments.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -85,15 +86,27 @@ namespace CrystalDecisions.CrystalReports.Engine
 
         public void Load(string filename)
         {
-            if (!File.Exists(filename)) throw new LoadSaveReportException("Load report failed.\r\n" + filename);
-            FileName = filename; Name = Path.GetFileName(filename); IsLoaded = true;
+            // The program names its reports with Windows separators ("...\Crystal Reports\X.rpt").
+            var path = filename;
+            if (!File.Exists(path)) path = filename.Replace('\\', Path.DirectorySeparatorChar);
+            // Application.StartupPath is the host's folder when the program's classes run inside
+            // another host (a test runner): the report folder beside the program's assemblies serves.
+            if (!File.Exists(path))
+            {
+                var dir = Path.GetDirectoryName(path);
+                var local = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(dir ?? ""), Path.GetFileName(path));
+                if (File.Exists(local)) path = local;
+            }
+            if (!File.Exists(path)) throw new LoadSaveReportException("Load report failed.\r\n" + filename);
+            FileName = path; Name = Path.GetFileNameWithoutExtension(path); IsLoaded = true;
             var section = new Section { Name = "Section1" };
-            foreach (var line in File.ReadAllLines(filename))
+            foreach (var line in File.ReadAllLines(path))
             {
                 var t = line.Trim();
+                if (t.StartsWith("Report=", StringComparison.OrdinalIgnoreCase)) { Name = t.Substring("Report=".Length).Trim(); continue; }
                 if (!t.StartsWith("Subreport=", StringComparison.OrdinalIgnoreCase)) continue;
                 var name = t.Substring("Subreport=".Length).Trim();
-                subreports[name] = new ReportDocument { Name = name, FileName = filename, IsLoaded = true };
+                subreports[name] = new ReportDocument { Name = name, FileName = path, IsLoaded = true };
                 section.ReportObjects.items.Add(new SubreportObject { Name = name, SubreportName = name, Parent = this });
             }
             ReportDefinition.Sections.items.Add(section);

@@ -1,12 +1,12 @@
 // Stand-in for AppLimit.NetSparkle's Sparkle (the updater), written from the calls 023_Rendalor
-// makes: StartLoop reads the appcast it was given (a URL or a file) now and then every check
-// period, and reports the newest version it finds there against the reference assembly's
-// version through Trace. It downloads and installs nothing.
+// makes: StartLoop reads the appcast it was given (a local path or a file: URL) now and then every
+// check period, and reports the newest version it finds there against the running (or reference)
+// assembly's version through Trace. It goes to no network, downloads and installs nothing: an
+// appcast at an http(s) address is reported as not read.
 using System;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
-using System.Net;
 using System.Reflection;
 using System.Threading;
 using System.Xml.Linq;
@@ -29,6 +29,10 @@ namespace AppLimit.NetSparkle
         public bool ShowDiagnosticWindow { get; set; }
         /// <summary>The newest version the last read of the appcast found, or Nothing.</summary>
         public string LatestVersion { get; private set; }
+        /// <summary>The running (or reference) assembly's version at the last read.</summary>
+        public string InstalledVersion { get; private set; }
+        /// <summary>True when the last read found a version newer than the installed one.</summary>
+        public bool UpdateAvailable { get; private set; }
 
         public void StartLoop(bool doInitialCheck, bool forceInitialCheck, TimeSpan checkFrequency)
         {
@@ -43,9 +47,16 @@ namespace AppLimit.NetSparkle
         {
             try
             {
-                string xml;
-                if (File.Exists(appcastUrl)) xml = File.ReadAllText(appcastUrl);
-                else using (var wc = new WebClient()) xml = wc.DownloadString(appcastUrl);
+                string path = appcastUrl;
+                if (Uri.TryCreate(appcastUrl, UriKind.Absolute, out var uri) && uri.Scheme != Uri.UriSchemeFile && appcastUrl.Contains("://"))
+                {
+                    LatestVersion = null;
+                    Trace.WriteLine("NetSparkle: " + appcastUrl + ": not read (no network here)");
+                    return;
+                }
+                if (uri != null && uri.IsFile) path = uri.LocalPath;
+                if (!File.Exists(path)) path = path.Replace('\\', Path.DirectorySeparatorChar);
+                string xml = File.ReadAllText(path);
                 XNamespace sparkle = "http://www.andymatuschak.org/xml-namespaces/sparkle";
                 var versions = XDocument.Parse(xml).Descendants("enclosure")
                     .Select(e => (string)e.Attribute(sparkle + "version")).Where(v => v != null).ToList();
@@ -53,7 +64,10 @@ namespace AppLimit.NetSparkle
                 var current = referenceAssembly != null && File.Exists(referenceAssembly)
                     ? AssemblyName.GetAssemblyName(referenceAssembly).Version
                     : Assembly.GetEntryAssembly()?.GetName().Version;
-                Trace.WriteLine("NetSparkle: " + appcastUrl + ": latest " + (LatestVersion ?? "none") + ", installed " + current);
+                InstalledVersion = current?.ToString();
+                UpdateAvailable = LatestVersion != null && current != null && Version.TryParse(LatestVersion, out var latest) && latest > current;
+                Trace.WriteLine("NetSparkle: " + appcastUrl + ": latest " + (LatestVersion ?? "none") + ", installed " + current
+                    + (UpdateAvailable ? " - update available" : " - up to date"));
             }
             catch (Exception ex)
             {
