@@ -37,6 +37,9 @@ Public Class ChartReportExportTests
             ' A DUT tab as frmMain adds one for a second device.
             Dim tabs As New TabControl With {.Dock = DockStyle.Fill}
             Dim page As New TabPage("M1 (S/N: 42)") With {.Name = "M1_42"}
+            ' The instrument library (interface types) is loaded from the test library folder.
+            Dim settings = CType(GetType(frmMain).Assembly.GetType("Rendalor.My.MySettings").GetProperty("Default", Any).GetValue(Nothing), System.Configuration.ApplicationSettingsBase)
+            settings("DirTestLibrary") = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & Path.DirectorySeparatorChar
             Dim noInterface = CType(GetType(frmMain).Assembly.GetType("Rendalor.modGlobal").GetMethod("GetInterfaceType", Any).Invoke(Nothing, {"None"}), [Enum])
             Dim dut As New DeviceStatus("M1", "42", noInterface, "") With {.Name = "M1_42", .Dock = DockStyle.Fill}
             page.Controls.Add(dut)
