@@ -1,6 +1,8 @@
 // Stand-in for System.Windows.Forms.DataVisualization.Charting (MSChart), written from the
 // calls 023_Rendalor makes: it holds chart areas, series, points, axes, titles and legends as
-// the code sets and reads them, and paints each series as lines. Members nobody calls are absent.
+// the code sets and reads them, and paints them (background, grid, axis labels and titles, each
+// series' points joined as lines, point markers and labels, legend), again whenever one changes.
+// Members nobody calls are absent.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -21,8 +23,9 @@ namespace System.Windows.Forms.DataVisualization.Charting
     public abstract class ChartNamedElement
     {
         public string Name { get; set; }
-        public object Tag { get; set; }
         internal Chart Owner;
+        // A value the chart paints was changed: paint again.
+        internal void Changed() { Owner?.Invalidate(); }
     }
 
     public class ChartNamedElementCollection<T> : Collection<T> where T : ChartNamedElement
@@ -38,38 +41,40 @@ namespace System.Windows.Forms.DataVisualization.Charting
             }
         }
         public T FindByName(string name) { return this.FirstOrDefault(i => i.Name == name); }
-        public int IndexOf(string name) { for (int i = 0; i < Count; i++) if (this[i].Name == name) return i; return -1; }
         protected override void InsertItem(int index, T item) { item.Owner = Owner; base.InsertItem(index, item); Owner?.Invalidate(); }
         protected override void RemoveItem(int index) { base.RemoveItem(index); Owner?.Invalidate(); }
         protected override void ClearItems() { base.ClearItems(); Owner?.Invalidate(); }
     }
 
-    public class Grid { public Color LineColor { get; set; } public ChartDashStyle LineDashStyle { get; set; } public bool Enabled { get; set; } = true; }
-    public class LabelStyle { public Font Font { get; set; } public string Format { get; set; } public bool Enabled { get; set; } = true; public double Angle { get; set; } }
-    public class AxisScrollBar { public bool IsPositionedInside { get; set; } public bool Enabled { get; set; } = true; }
+    public class Grid { public Color LineColor { get; set; } public ChartDashStyle LineDashStyle { get; set; } }
+    public class LabelStyle { public Font Font { get; set; } public string Format { get; set; } }
+    public class AxisScrollBar { public bool IsPositionedInside { get; set; } }
 
     public class AxisScaleView
     {
         public bool Zoomable { get; set; } = true;
-        public bool IsZoomed { get; private set; }
-        public void ZoomReset(int numberOfViews) { IsZoomed = false; }
-        public void ZoomReset() { IsZoomed = false; }
+        public void ZoomReset(int numberOfViews) { }
     }
 
     public class Axis
     {
         public bool IsLabelAutoFit { get; set; } = true;
         public bool IsStartedFromZero { get; set; } = true;
-        public bool IsLogarithmic { get; set; }
         public int LabelAutoFitMaxFontSize { get; set; } = 10;
         public int LabelAutoFitMinFontSize { get; set; } = 6;
         public LabelStyle LabelStyle { get; set; } = new LabelStyle();
         public Grid MajorGrid { get; set; } = new Grid();
-        public Grid MinorGrid { get; set; } = new Grid { Enabled = false };
-        public double Minimum { get; set; } = double.NaN;
-        public double Maximum { get; set; } = double.NaN;
-        public double Interval { get; set; }
-        public string Title { get; set; } = "";
+        internal ChartArea Area;
+        private double minimum = double.NaN, maximum = double.NaN;
+        private string title = "";
+        private bool isLogarithmic;
+        public double Minimum { get => minimum; set { minimum = value; Area?.Changed(); } }
+        public double Maximum { get => maximum; set { maximum = value; Area?.Changed(); } }
+        public string Title { get => title; set { title = value; Area?.Changed(); } }
+        public bool IsLogarithmic { get => isLogarithmic; set { isLogarithmic = value; Area?.Changed(); } }
+        // A value on the axis's scale (base-10 logarithm on a logarithmic axis) and back.
+        internal double Scale(double v) { return IsLogarithmic ? (v > 0 ? Math.Log10(v) : double.NaN) : v; }
+        internal double Unscale(double v) { return IsLogarithmic ? Math.Pow(10, v) : v; }
         public AxisScaleView ScaleView { get; } = new AxisScaleView();
         public AxisScrollBar ScrollBar { get; } = new AxisScrollBar();
     }
@@ -84,24 +89,21 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class ChartArea : ChartNamedElement
     {
-        public ChartArea() { }
-        public ChartArea(string name) { Name = name; }
+        public ChartArea() { AxisX.Area = this; AxisY.Area = this; }
+        public ChartArea(string name) : this() { Name = name; }
         public Axis AxisX { get; } = new Axis();
         public Axis AxisY { get; } = new Axis();
-        public Axis AxisX2 { get; } = new Axis();
-        public Axis AxisY2 { get; } = new Axis();
         public Cursor CursorX { get; } = new Cursor();
         public Cursor CursorY { get; } = new Cursor();
         public Color BackColor { get; set; } = Color.Transparent;
         public ChartDashStyle BorderDashStyle { get; set; }
-        public Color BorderColor { get; set; } = Color.Black;
     }
 
     public class Legend : ChartNamedElement
     {
         public Legend() { }
-        public Legend(string name) { Name = name; }
-        public bool Enabled { get; set; } = true;
+        private bool enabled = true;
+        public bool Enabled { get => enabled; set { enabled = value; Changed(); } }
         public Color BackColor { get; set; }
         public Color BorderColor { get; set; }
     }
@@ -109,28 +111,27 @@ namespace System.Windows.Forms.DataVisualization.Charting
     public class Title : ChartNamedElement
     {
         public Title() { }
-        public Title(string text) { Text = text; }
-        public string Text { get; set; } = "";
+        private string text = "";
+        public string Text { get => text; set { text = value; Changed(); } }
         public Font Font { get; set; }
-        public Color ForeColor { get; set; } = Color.Black;
     }
 
     public class DataPoint
     {
         public DataPoint() { YValues = new double[] { 0 }; }
-        public DataPoint(double xValue, double yValue) { XValue = xValue; YValues = new double[] { yValue }; }
         public double XValue { get; set; }
         public double[] YValues { get; set; }
-        public string AxisLabel { get; set; } = "";
         public string ToolTip { get; set; } = "";
-        public string Label { get; set; } = "";
-        public Color Color { get; set; } = Color.Empty;
-        public MarkerStyle MarkerStyle { get; set; }
-        public int MarkerSize { get; set; } = 5;
-        public Color MarkerColor { get; set; } = Color.Empty;
-        public Color MarkerBorderColor { get; set; } = Color.Empty;
-        public bool IsValueShownAsLabel { get; set; }
-        public object Tag { get; set; }
+        internal Series Series;
+        private string label = "";
+        private MarkerStyle markerStyle;
+        private int markerSize = 5;
+        private Color markerColor = Color.Empty, markerBorderColor = Color.Empty;
+        public string Label { get => label; set { label = value; Series?.Changed(); } }
+        public MarkerStyle MarkerStyle { get => markerStyle; set { markerStyle = value; Series?.Changed(); } }
+        public int MarkerSize { get => markerSize; set { markerSize = value; Series?.Changed(); } }
+        public Color MarkerColor { get => markerColor; set { markerColor = value; Series?.Changed(); } }
+        public Color MarkerBorderColor { get => markerBorderColor; set { markerBorderColor = value; Series?.Changed(); } }
     }
 
     public class DataPointCollection : Collection<DataPoint>
@@ -139,22 +140,16 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public int AddXY(object xValue, params object[] yValue)
         {
             var p = new DataPoint();
-            if (xValue is string s) { p.AxisLabel = s; p.XValue = Count + 1; }
+            if (xValue is string) p.XValue = Count + 1;
             else p.XValue = Convert.ToDouble(xValue);
             p.YValues = yValue.Select(v => Convert.ToDouble(v)).ToArray();
             Add(p);
             return Count - 1;
         }
-        public int AddY(params object[] yValue)
-        {
-            var p = new DataPoint { XValue = Count + 1, YValues = yValue.Select(v => Convert.ToDouble(v)).ToArray() };
-            Add(p);
-            return Count - 1;
-        }
         public DataPoint FindMaxByValue() { return this.OrderByDescending(p => p.YValues[0]).FirstOrDefault(); }
         public DataPoint FindMinByValue() { return this.OrderBy(p => p.YValues[0]).FirstOrDefault(); }
-        protected override void InsertItem(int index, DataPoint item) { base.InsertItem(index, item); Owner?.Owner?.Invalidate(); }
-        protected override void ClearItems() { base.ClearItems(); Owner?.Owner?.Invalidate(); }
+        protected override void InsertItem(int index, DataPoint item) { item.Series = Owner; base.InsertItem(index, item); Owner?.Changed(); }
+        protected override void ClearItems() { base.ClearItems(); Owner?.Changed(); }
     }
 
     public class Series : ChartNamedElement
@@ -162,23 +157,19 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public Series() { Points = new DataPointCollection { Owner = this }; }
         public Series(string name) : this() { Name = name; }
         public DataPointCollection Points { get; private set; }
-        public SeriesChartType ChartType { get; set; } = SeriesChartType.Column;
+        private SeriesChartType chartType = SeriesChartType.Column;
+        private Color color = Color.Empty;
+        private int borderWidth = 1;
+        public SeriesChartType ChartType { get => chartType; set { chartType = value; Changed(); } }
         public string ChartArea { get; set; } = "";
         public string Legend { get; set; } = "";
-        public Color Color { get; set; } = Color.Empty;
-        public int BorderWidth { get; set; } = 1;
-        public ChartDashStyle BorderDashStyle { get; set; } = ChartDashStyle.Solid;
-        public MarkerStyle MarkerStyle { get; set; }
-        public int MarkerSize { get; set; } = 5;
-        public bool IsVisibleInLegend { get; set; } = true;
-        public bool IsValueShownAsLabel { get; set; }
-        public string ToolTip { get; set; } = "";
-        public string LegendText { get; set; } = "";
+        public Color Color { get => color; set { color = value; Changed(); } }
+        public int BorderWidth { get => borderWidth; set { borderWidth = value; Changed(); } }
     }
 
-    public class ChartAreaCollection : ChartNamedElementCollection<ChartArea> { public ChartArea Add(string name) { var a = new ChartArea(name); Add(a); return a; } }
-    public class LegendCollection : ChartNamedElementCollection<Legend> { public Legend Add(string name) { var l = new Legend(name); Add(l); return l; } }
-    public class TitleCollection : ChartNamedElementCollection<Title> { public Title Add(string text) { var t = new Title(text); Add(t); return t; } }
+    public class ChartAreaCollection : ChartNamedElementCollection<ChartArea> { }
+    public class LegendCollection : ChartNamedElementCollection<Legend> { }
+    public class TitleCollection : ChartNamedElementCollection<Title> { }
     public class SeriesCollection : ChartNamedElementCollection<Series> { public Series Add(string name) { var s = new Series(name); Add(s); return s; } }
 
     public class HitTestResult
@@ -186,8 +177,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public ChartElementType ChartElementType { get; internal set; }
         public int PointIndex { get; internal set; } = -1;
         public Series Series { get; internal set; }
-        public ChartArea ChartArea { get; internal set; }
-        public object Object { get; internal set; }
     }
 
     public class PrintingManager
@@ -222,7 +211,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public GradientStyle BackGradientStyle { get; set; }
         public Color BackSecondaryColor { get; set; }
         public Color BorderlineColor { get; set; }
-        public ChartDashStyle BorderlineDashStyle { get; set; }
         public void BeginInit() { }
         public void EndInit() { Invalidate(); }
 
@@ -244,32 +232,48 @@ namespace System.Windows.Forms.DataVisualization.Charting
         }
 
         private Rectangle plot;
+        private double px0, px1, py0, py1;
 
-        private void Range(Func<Axis> axis, Func<DataPoint, double> value, out double min, out double max)
+        private IEnumerable<DataPoint> AllPoints => Series.SelectMany(s => s.Points).Where(p => p.YValues.Length > 0);
+
+        // The axis range: the Minimum/Maximum the code set, otherwise the data's.
+        private void Range(Axis axis, Func<DataPoint, double> value, out double min, out double max)
         {
-            var vals = Series.SelectMany(s => s.Points).Select(value).Where(v => !double.IsNaN(v) && !double.IsInfinity(v)).ToList();
+            var vals = AllPoints.Select(value).Select(axis.Scale).Where(v => !double.IsNaN(v) && !double.IsInfinity(v)).ToList();
             min = vals.Count > 0 ? vals.Min() : 0; max = vals.Count > 0 ? vals.Max() : 1;
-            var a = axis();
-            if (a != null) { if (!double.IsNaN(a.Minimum)) min = a.Minimum; if (!double.IsNaN(a.Maximum)) max = a.Maximum; }
+            if (vals.Count > 0 && axis.IsStartedFromZero && !axis.IsLogarithmic) { min = Math.Min(min, 0); max = Math.Max(max, 0); }
+            if (!double.IsNaN(axis.Scale(axis.Minimum))) min = axis.Scale(axis.Minimum);
+            if (!double.IsNaN(axis.Scale(axis.Maximum))) max = axis.Scale(axis.Maximum);
             if (max <= min) { max = min + 1; }
+        }
+
+        private Axis xAxis = new Axis(), yAxis = new Axis();
+
+        // A data point's place in the plot; x and y are in the axes' own values.
+        private PointF ToScreen(double x, double y)
+        {
+            x = xAxis.Scale(x); y = yAxis.Scale(y);
+            return new PointF(plot.Left + (float)((x - px0) / (px1 - px0) * plot.Width),
+                              plot.Bottom - (float)((y - py0) / (py1 - py0) * plot.Height));
         }
 
         public HitTestResult HitTest(int x, int y)
         {
-            var r = new HitTestResult { ChartElementType = plot.Contains(x, y) ? ChartElementType.PlottingArea : ChartElementType.Nothing };
-            if (ChartAreas.Count == 0) return r;
-            var area = ChartAreas[0];
-            Range(() => area.AxisX, p => p.XValue, out double x0, out double x1);
-            Range(() => area.AxisY, p => p.YValues.Length > 0 ? p.YValues[0] : double.NaN, out double y0, out double y1);
+            var r = new HitTestResult { ChartElementType = ChartElementType.Nothing };
+            if (ChartAreas.Count == 0 || plot.Width <= 0) return r;
             foreach (var s in Series)
                 for (int i = 0; i < s.Points.Count; i++)
                 {
                     var p = s.Points[i];
-                    float px = plot.Left + (float)((p.XValue - x0) / (x1 - x0) * plot.Width);
-                    float py = plot.Bottom - (float)((p.YValues[0] - y0) / (y1 - y0) * plot.Height);
-                    if (Math.Abs(px - x) <= 4 && Math.Abs(py - y) <= 4)
-                        return new HitTestResult { ChartElementType = ChartElementType.DataPoint, PointIndex = i, Series = s, ChartArea = area, Object = p };
+                    if (p.YValues.Length == 0) continue;
+                    var sp = ToScreen(p.XValue, p.YValues[0]);
+                    if (float.IsNaN(sp.X) || float.IsNaN(sp.Y)) continue;
+                    if (Math.Abs(sp.X - x) <= 4 && Math.Abs(sp.Y - y) <= 4)
+                        return new HitTestResult { ChartElementType = ChartElementType.DataPoint, PointIndex = i, Series = s };
                 }
+            if (plot.Contains(x, y)) r.ChartElementType = ChartElementType.PlottingArea;
+            else if (x < plot.Left && y >= plot.Top && y <= plot.Bottom) r.ChartElementType = ChartElementType.AxisLabels;
+            else if (y > plot.Bottom && x >= plot.Left && x <= plot.Right) r.ChartElementType = ChartElementType.AxisLabels;
             return r;
         }
 
@@ -279,45 +283,157 @@ namespace System.Windows.Forms.DataVisualization.Charting
             PaintTo(e.Graphics, ClientRectangle);
         }
 
+        private static string Label(Axis axis, double v)
+        {
+            var f = axis.LabelStyle.Format;
+            if (!string.IsNullOrEmpty(f))
+            {
+                try { return f.StartsWith("{") && f.EndsWith("}") ? v.ToString(f.Substring(1, f.Length - 2)) : v.ToString(f); }
+                catch (FormatException) { }
+            }
+            return v.ToString("G6");
+        }
+
+        private static Pen GridPen(Grid grid)
+        {
+            var pen = new Pen(grid.LineColor.IsEmpty ? Color.Black : grid.LineColor);
+            switch (grid.LineDashStyle)
+            {
+                case ChartDashStyle.Dash: pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash; break;
+                case ChartDashStyle.DashDot: pen.DashStyle = System.Drawing.Drawing2D.DashStyle.DashDot; break;
+                case ChartDashStyle.DashDotDot: pen.DashStyle = System.Drawing.Drawing2D.DashStyle.DashDotDot; break;
+                case ChartDashStyle.Dot: pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dot; break;
+            }
+            return pen;
+        }
+
+        private static void DrawMarker(Graphics g, MarkerStyle style, PointF c, int size, Color fill, Color border)
+        {
+            float h = Math.Max(size, 3);
+            var r = new RectangleF(c.X - h, c.Y - h, 2 * h, 2 * h);
+            PointF[] shape;
+            switch (style)
+            {
+                case MarkerStyle.Circle: using (var b = new SolidBrush(fill)) g.FillEllipse(b, r); using (var p = new Pen(border)) g.DrawEllipse(p, r); return;
+                case MarkerStyle.Square: using (var b = new SolidBrush(fill)) g.FillRectangle(b, r); using (var p = new Pen(border)) g.DrawRectangle(p, r.X, r.Y, r.Width, r.Height); return;
+                case MarkerStyle.Triangle: shape = new[] { new PointF(c.X, c.Y - h), new PointF(c.X + h, c.Y + h), new PointF(c.X - h, c.Y + h) }; break;
+                default: shape = new[] { new PointF(c.X, c.Y - h), new PointF(c.X + h, c.Y), new PointF(c.X, c.Y + h), new PointF(c.X - h, c.Y) }; break;
+            }
+            using (var b = new SolidBrush(fill)) g.FillPolygon(b, shape);
+            using (var p = new Pen(border)) g.DrawPolygon(p, shape);
+        }
+
         internal void PaintTo(Graphics g, Rectangle bounds)
         {
-            g.FillRectangle(new SolidBrush(BackColor), bounds);
+            if (bounds.Width <= 0 || bounds.Height <= 0) return;
+            if (BackGradientStyle == GradientStyle.TopBottom || BackGradientStyle == GradientStyle.LeftRight)
+                using (var b = new System.Drawing.Drawing2D.LinearGradientBrush(bounds, BackColor, BackSecondaryColor.IsEmpty ? BackColor : BackSecondaryColor,
+                    BackGradientStyle == GradientStyle.TopBottom ? 90f : 0f))
+                    g.FillRectangle(b, bounds);
+            else using (var b = new SolidBrush(BackColor)) g.FillRectangle(b, bounds);
+
             int top = bounds.Top + 4;
             foreach (var t in Titles)
                 if (!string.IsNullOrEmpty(t.Text))
                 {
                     var f = t.Font ?? Font;
-                    g.DrawString(t.Text, f, Brushes.Black, bounds.Left + 4, top);
-                    top += (int)g.MeasureString(t.Text, f).Height + 2;
+                    var size = g.MeasureString(t.Text, f);
+                    g.DrawString(t.Text, f, Brushes.Black, bounds.Left + (bounds.Width - size.Width) / 2, top);
+                    top += (int)size.Height + 2;
                 }
-            plot = Rectangle.FromLTRB(bounds.Left + 50, top + 4, bounds.Right - 10, bounds.Bottom - 24);
-            if (plot.Width <= 0 || plot.Height <= 0 || ChartAreas.Count == 0) return;
+            if (ChartAreas.Count == 0) return;
             var area = ChartAreas[0];
-            if (area.BackColor != Color.Transparent) g.FillRectangle(new SolidBrush(area.BackColor), plot);
+            var xFont = area.AxisX.LabelStyle.Font ?? Font;
+            var yFont = area.AxisY.LabelStyle.Font ?? Font;
+            xAxis = area.AxisX; yAxis = area.AxisY;
+            Range(xAxis, p => p.XValue, out px0, out px1);
+            Range(yAxis, p => p.YValues[0], out py0, out py1);
+            const int divisions = 5;
+            float yLabelWidth = Enumerable.Range(0, divisions + 1).Select(i => g.MeasureString(Label(yAxis, yAxis.Unscale(py0 + (py1 - py0) * i / divisions)), yFont).Width).Max();
+            float yTitleWidth = string.IsNullOrEmpty(yAxis.Title) ? 0 : g.MeasureString(yAxis.Title, Font).Height + 4;
+            float xTitleHeight = string.IsNullOrEmpty(xAxis.Title) ? 0 : g.MeasureString(xAxis.Title, Font).Height + 2;
+
+            // Legend on the right, listing the series shown in it.
+            var legend = Legends.Count > 0 && Legends[0].Enabled ? Series.Where(s => s.Points.Count > 0).ToList() : new List<Series>();
+            float legendWidth = legend.Count == 0 ? 0 : legend.Max(s => g.MeasureString(s.Name ?? "", Font).Width) + 30;
+
+            plot = Rectangle.FromLTRB(bounds.Left + (int)(yTitleWidth + yLabelWidth) + 8, top + 6, bounds.Right - 14 - (int)legendWidth,
+                bounds.Bottom - (int)(g.MeasureString("0", xFont).Height + xTitleHeight) - 8);
+            if (plot.Width <= 0 || plot.Height <= 0) return;
+            if (area.BackColor != Color.Transparent && !area.BackColor.IsEmpty) using (var b = new SolidBrush(area.BackColor)) g.FillRectangle(b, plot);
+
+            // Grid lines and axis labels at even divisions of each axis.
+            using (var xGrid = GridPen(area.AxisX.MajorGrid))
+            using (var yGrid = GridPen(area.AxisY.MajorGrid))
+                for (int i = 0; i <= divisions; i++)
+                {
+                    double xv = xAxis.Unscale(px0 + (px1 - px0) * i / divisions), yv = yAxis.Unscale(py0 + (py1 - py0) * i / divisions);
+                    var sx = ToScreen(xv, yAxis.Unscale(py0)).X; var sy = ToScreen(xAxis.Unscale(px0), yv).Y;
+                    g.DrawLine(xGrid, sx, plot.Top, sx, plot.Bottom);
+                    g.DrawLine(yGrid, plot.Left, sy, plot.Right, sy);
+                    var xl = Label(area.AxisX, xv); var xs = g.MeasureString(xl, xFont);
+                    g.DrawString(xl, xFont, Brushes.Black, Math.Min(Math.Max(sx - xs.Width / 2, bounds.Left), bounds.Right - xs.Width), plot.Bottom + 3);
+                    var yl = Label(area.AxisY, yv); var ys = g.MeasureString(yl, yFont);
+                    g.DrawString(yl, yFont, Brushes.Black, plot.Left - ys.Width - 3, sy - ys.Height / 2);
+                }
             g.DrawRectangle(Pens.Black, plot);
-            Range(() => area.AxisX, p => p.XValue, out double x0, out double x1);
-            Range(() => area.AxisY, p => p.YValues.Length > 0 ? p.YValues[0] : double.NaN, out double y0, out double y1);
-            g.DrawString(y1.ToString("G4"), Font, Brushes.Black, bounds.Left + 2, plot.Top);
-            g.DrawString(y0.ToString("G4"), Font, Brushes.Black, bounds.Left + 2, plot.Bottom - 12);
-            g.DrawString(x0.ToString("G6"), Font, Brushes.Black, plot.Left, plot.Bottom + 2);
-            var xs = x1.ToString("G6");
-            g.DrawString(xs, Font, Brushes.Black, plot.Right - g.MeasureString(xs, Font).Width, plot.Bottom + 2);
+            if (xTitleHeight > 0)
+            {
+                var size = g.MeasureString(xAxis.Title, Font);
+                g.DrawString(xAxis.Title, Font, Brushes.Black, plot.Left + (plot.Width - size.Width) / 2, bounds.Bottom - size.Height - 2);
+            }
+            if (yTitleWidth > 0)
+            {
+                var size = g.MeasureString(yAxis.Title, Font);
+                var state = g.Save();
+                g.TranslateTransform(bounds.Left + 2, plot.Top + (plot.Height + size.Width) / 2);
+                g.RotateTransform(-90);
+                g.DrawString(yAxis.Title, Font, Brushes.Black, 0, 0);
+                g.Restore(state);
+            }
+
             Color[] palette = { Color.Blue, Color.Green, Color.DarkOrange, Color.Purple, Color.Teal, Color.Brown };
+            var colours = new Dictionary<Series, Color>();
             int n = 0;
-            var clip = g.Clip; g.SetClip(plot);
+            var clip = g.Clip;
+            g.SetClip(Rectangle.Inflate(plot, 1, 1));
             foreach (var s in Series)
             {
                 var color = s.Color.IsEmpty ? palette[n++ % palette.Length] : s.Color;
-                var pts = s.Points.Where(p => p.YValues.Length > 0).Select(p => new PointF(
-                    plot.Left + (float)((p.XValue - x0) / (x1 - x0) * plot.Width),
-                    plot.Bottom - (float)((p.YValues[0] - y0) / (y1 - y0) * plot.Height))).ToArray();
+                colours[s] = color;
+                var pts = s.Points.Where(p => p.YValues.Length > 0).Select(p => ToScreen(p.XValue, p.YValues[0])).Where(p => !float.IsNaN(p.X) && !float.IsNaN(p.Y)).ToArray();
                 using (var pen = new Pen(color, Math.Max(1, s.BorderWidth)))
                 {
-                    if (pts.Length > 1) g.DrawLines(pen, pts);
-                    else if (pts.Length == 1) g.DrawEllipse(pen, pts[0].X - 2, pts[0].Y - 2, 4, 4);
+                    if (s.ChartType == SeriesChartType.Point || s.ChartType == SeriesChartType.FastPoint || pts.Length == 1)
+                        foreach (var p in pts) g.DrawEllipse(pen, p.X - 2, p.Y - 2, 4, 4);
+                    else if (pts.Length > 1) g.DrawLines(pen, pts);
                 }
             }
             g.Clip = clip;
+
+            // Markers and labels the code set on single points ("#VALX"/"#VALY" stand for the point's values).
+            foreach (var s in Series)
+                foreach (var p in s.Points.Where(p => p.YValues.Length > 0))
+                {
+                    var c = ToScreen(p.XValue, p.YValues[0]);
+                    if (float.IsNaN(c.X) || float.IsNaN(c.Y) || !plot.Contains(Point.Round(c))) continue;
+                    if (p.MarkerStyle != MarkerStyle.None)
+                        DrawMarker(g, p.MarkerStyle, c, p.MarkerSize, p.MarkerColor.IsEmpty ? colours[s] : p.MarkerColor, p.MarkerBorderColor.IsEmpty ? colours[s] : p.MarkerBorderColor);
+                    if (!string.IsNullOrEmpty(p.Label))
+                    {
+                        var text = p.Label.Replace("#VALX", p.XValue.ToString("G6")).Replace("#VALY", p.YValues[0].ToString("G6"));
+                        var size = g.MeasureString(text, Font);
+                        g.DrawString(text, Font, Brushes.Black, Math.Min(c.X + 4, plot.Right - size.Width), Math.Max(c.Y - size.Height - 4, plot.Top));
+                    }
+                }
+
+            float ly = plot.Top;
+            foreach (var s in legend)
+            {
+                using (var pen = new Pen(colours[s], 2)) g.DrawLine(pen, plot.Right + 8, ly + 7, plot.Right + 22, ly + 7);
+                g.DrawString(s.Name ?? "", Font, Brushes.Black, plot.Right + 24, ly);
+                ly += g.MeasureString("X", Font).Height + 2;
+            }
         }
     }
 }
