@@ -4,9 +4,9 @@ namespace Busylight
 {
     public class BusylightColor
     {
-        public int RedRgbValue { get; set; }
-        public int GreenRgbValue { get; set; }
-        public int BlueRgbValue { get; set; }
+        public int RedRgbValue { get; private set; }
+        public int GreenRgbValue { get; private set; }
+        public int BlueRgbValue { get; private set; }
         public static BusylightColor Red => new BusylightColor { RedRgbValue = 100 };
         public static BusylightColor Green => new BusylightColor { GreenRgbValue = 100 };
         public static BusylightColor Yellow => new BusylightColor { RedRgbValue = 100, GreenRgbValue = 100 };
@@ -21,8 +21,6 @@ namespace Busylight
         public int Step3 { get; set; }
         public int Step4 { get; set; }
         public int Step5 { get; set; }
-        public int Step6 { get; set; }
-        public int Step7 { get; set; }
     }
 
     public class SDK
@@ -31,6 +29,7 @@ namespace Busylight
         public PulseSequence CurrentPulse { get; private set; }
         public void Light(BusylightColor color) { CurrentColor = color; CurrentPulse = null; }
         public void Pulse(PulseSequence pulse) { CurrentPulse = pulse; CurrentColor = pulse.Color; }
+        /// <summary>Lets the light go: it goes off.</summary>
         public void Terminate() { Light(BusylightColor.Off); }
     }
 }

@@ -36,13 +36,12 @@ namespace CrystalDecisions.CrystalReports.Engine
                 return f;
             }
         }
-        public int Count => items.Count;
         public IEnumerator GetEnumerator() => items.GetEnumerator();
     }
 
     public class DataDefinition { public FormulaFieldDefinitions FormulaFields { get; } = new FormulaFieldDefinitions(); }
 
-    public class ReportObject { public string Name { get; internal set; } public virtual ReportObjectKind Kind { get; internal set; } }
+    public class ReportObject { public virtual ReportObjectKind Kind { get; internal set; } }
 
     public class SubreportObject : ReportObject
     {
@@ -55,34 +54,29 @@ namespace CrystalDecisions.CrystalReports.Engine
     public class ReportObjects : IEnumerable
     {
         internal readonly List<ReportObject> items = new List<ReportObject>();
-        public int Count => items.Count;
-        public ReportObject this[int index] => items[index];
         public IEnumerator GetEnumerator() => items.GetEnumerator();
     }
 
-    public class Section { public string Name { get; internal set; } public ReportObjects ReportObjects { get; } = new ReportObjects(); }
+    public class Section { public ReportObjects ReportObjects { get; } = new ReportObjects(); }
 
     public class Sections : IEnumerable
     {
         internal readonly List<Section> items = new List<Section>();
-        public int Count => items.Count;
-        public Section this[int index] => items[index];
         public IEnumerator GetEnumerator() => items.GetEnumerator();
     }
 
     public class ReportDefinition { public Sections Sections { get; } = new Sections(); }
 
-    public class ReportDocument : IDisposable
+    public class ReportDocument
     {
         private readonly Dictionary<string, ReportDocument> subreports = new Dictionary<string, ReportDocument>(StringComparer.OrdinalIgnoreCase);
         public ReportDefinition ReportDefinition { get; } = new ReportDefinition();
         public DataDefinition DataDefinition { get; } = new DataDefinition();
-        public string FileName { get; private set; } = "";
-        public string Name { get; private set; } = "";
-        public bool IsLoaded { get; private set; }
-        /// <summary>The data handed to SetDataSource (a DataTable or a DataSet), for the viewer.</summary>
-        public object DataSource { get; private set; }
-        public Dictionary<string, object> ParameterValues { get; } = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+        // For the viewer: the report's title, the data handed to SetDataSource (a DataTable or a
+        // DataSet) and the parameter values set.
+        internal string Name { get; private set; } = "";
+        internal object DataSource { get; private set; }
+        internal Dictionary<string, object> ParameterValues { get; } = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
 
         public void Load(string filename)
         {
@@ -98,23 +92,22 @@ namespace CrystalDecisions.CrystalReports.Engine
                 if (File.Exists(local)) path = local;
             }
             if (!File.Exists(path)) throw new LoadSaveReportException("Load report failed.\r\n" + filename);
-            FileName = path; Name = Path.GetFileNameWithoutExtension(path); IsLoaded = true;
-            var section = new Section { Name = "Section1" };
+            Name = Path.GetFileNameWithoutExtension(path);
+            var section = new Section();
             foreach (var line in File.ReadAllLines(path))
             {
                 var t = line.Trim();
                 if (t.StartsWith("Report=", StringComparison.OrdinalIgnoreCase)) { Name = t.Substring("Report=".Length).Trim(); continue; }
                 if (!t.StartsWith("Subreport=", StringComparison.OrdinalIgnoreCase)) continue;
                 var name = t.Substring("Subreport=".Length).Trim();
-                subreports[name] = new ReportDocument { Name = name, FileName = path, IsLoaded = true };
-                section.ReportObjects.items.Add(new SubreportObject { Name = name, SubreportName = name, Parent = this });
+                subreports[name] = new ReportDocument { Name = name };
+                section.ReportObjects.items.Add(new SubreportObject { SubreportName = name, Parent = this });
             }
             ReportDefinition.Sections.items.Add(section);
         }
 
         public void SetDataSource(DataTable dataTable) { DataSource = dataTable; }
         public void SetDataSource(DataSet dataSet) { DataSource = dataSet; }
-        public void SetDataSource(object dataSource) { DataSource = dataSource; }
         public void SetParameterValue(string name, object val) { ParameterValues[name] = val; }
 
         public ReportDocument OpenSubreport(string subreportName)
@@ -123,10 +116,7 @@ namespace CrystalDecisions.CrystalReports.Engine
             return r;
         }
 
-        /// <summary>The subreports by name, for the viewer.</summary>
-        public IEnumerable<ReportDocument> Subreports => subreports.Values;
-
-        public void Close() { }
-        public void Dispose() { Close(); }
+        // The subreports, for the viewer.
+        internal IEnumerable<ReportDocument> Subreports => subreports.Values;
     }
 }

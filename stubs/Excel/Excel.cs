@@ -19,20 +19,17 @@ namespace Microsoft.Office.Interop.Excel
             get => visible;
             set { visible = value; if (value) foreach (var wb in Workbooks.items) wb.WriteFiles(); }
         }
-        public void Quit() { }
     }
 
     public class Workbooks
     {
         internal readonly List<Workbook> items = new List<Workbook>();
         public Workbook Add(object template = null) { var wb = new Workbook(); items.Add(wb); return wb; }
-        public int Count => items.Count;
     }
 
     public class Workbook
     {
         public Sheets Worksheets { get; } = new Sheets();
-        public Sheets Sheets => Worksheets;
         public Workbook() { Worksheets.items.Add(new Worksheet { Name = "Sheet1" }); }
         internal void WriteFiles()
         {
@@ -40,7 +37,6 @@ namespace Microsoft.Office.Interop.Excel
             {
                 var path = Path.Combine(Path.GetTempPath(), string.Join("_", ws.Name.Split(Path.GetInvalidFileNameChars())) + ".csv");
                 File.WriteAllText(path, ws.ToCsv());
-                ws.SavedPath = path;
             }
         }
     }
@@ -56,7 +52,6 @@ namespace Microsoft.Office.Interop.Excel
             if (index is string name) return items.First(w => w.Name == name);
             return items[Convert.ToInt32(index) - 1];
         }
-        public int Count => items.Count;
     }
 
     public class Font { public object Bold { get; set; } = false; }
@@ -70,7 +65,6 @@ namespace Microsoft.Office.Interop.Excel
             get { sheet.cells.TryGetValue((row, col), out var v); return v; }
             set { sheet.cells[(row, col)] = value; }
         }
-        public object Value2 { get => Value; set => Value = value; }
         public Font Font
         {
             get { if (!sheet.fonts.TryGetValue((row, col), out var f)) sheet.fonts[(row, col)] = f = new Font(); return f; }
@@ -83,10 +77,8 @@ namespace Microsoft.Office.Interop.Excel
         internal readonly Dictionary<(int, int), object> cells = new Dictionary<(int, int), object>();
         internal readonly Dictionary<(int, int), Font> fonts = new Dictionary<(int, int), Font>();
         public string Name { get; set; } = "";
-        public string SavedPath { get; internal set; }
         public Range Columns => new Range(this, 0, 0);
         /// <summary>A cell in A1 notation ("B4").</summary>
-        public Range get_Range(object cell1, object cell2 = null) => Range(cell1, cell2);
         public Range Range(object cell1, object cell2 = null)
         {
             var m = Regex.Match(Convert.ToString(cell1).ToUpperInvariant(), @"^\$?([A-Z]+)\$?(\d+)$");

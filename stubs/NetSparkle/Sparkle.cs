@@ -13,7 +13,7 @@ using System.Xml.Linq;
 
 namespace AppLimit.NetSparkle
 {
-    public class Sparkle : IDisposable
+    public class Sparkle
     {
         private readonly string appcastUrl;
         private readonly string referenceAssembly;
@@ -74,7 +74,5 @@ namespace AppLimit.NetSparkle
                 Trace.WriteLine("NetSparkle: cannot read appcast " + appcastUrl + ": " + ex.Message);
             }
         }
-
-        public void Dispose() { StopLoop(); }
     }
 }
