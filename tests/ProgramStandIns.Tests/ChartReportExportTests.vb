@@ -1,6 +1,9 @@
 Imports System.Windows.Forms.DataVisualization.Charting
 Imports CrystalDecisions.CrystalReports.Engine
 
+' Mono's WinForms runs its forms on one thread at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The program's charts, reports and data export as its own classes drive them, on the stand-ins
 ''' for the chart control, the report engine and viewer, and Excel (run under Mono and Xvfb).
