@@ -37,6 +37,7 @@ namespace Microsoft.Office.Interop.Excel
             {
                 var path = Path.Combine(Path.GetTempPath(), string.Join("_", ws.Name.Split(Path.GetInvalidFileNameChars())) + ".csv");
                 File.WriteAllText(path, ws.ToCsv());
+                System.Diagnostics.Trace.WriteLine("Excel: worksheet " + ws.Name + " written to " + path);
             }
         }
     }
