@@ -22,8 +22,11 @@ Public Class StartTests
         Return target.GetType().GetMethod(name, Any).Invoke(target, Nothing)
     End Function
 
+    ' A field of the form, or a control (WithEvents fields compile to properties).
     Private Shared Function Field(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, Any).GetValue(target)
+        Dim f As FieldInfo = target.GetType().GetField(name, Any)
+        If f IsNot Nothing Then Return f.GetValue(target)
+        Return target.GetType().GetProperty(name, Any).GetValue(target)
     End Function
 
     <Fact>
@@ -42,6 +45,8 @@ Public Class StartTests
                 ' Load's steps after the licence check, in its order.
                 testExecutive = frm
                 myLicense = New ProductionLicense()
+                ' The station's data folder, which the installer makes.
+                Directory.CreateDirectory(GetATEDataFolder())
                 appMode = CType([Enum].Parse(GetType(Services.ApplicationModeEnum), "Simulation"), Services.ApplicationModeEnum)
                 stnType = GetStationTypeFromAppMode(appMode)
                 Invoke(frm, "InitializeAdapter")
