@@ -137,7 +137,7 @@ Namespace My
         
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("net.pipe://localhost/RendalorTestExecutive")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("net.tcp://127.0.0.1:14340/RendalorTestExecutive")>  _
         Public ReadOnly Property PIPE_NAME() As String
             Get
                 Return CType(Me("PIPE_NAME"),String)
