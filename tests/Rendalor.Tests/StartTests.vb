@@ -29,8 +29,29 @@ Public Class StartTests
         Return target.GetType().GetProperty(name, Any).GetValue(target)
     End Function
 
+    ' Runs the start on its own STA thread named MAIN, as Load names the UI thread.
+    Private Shared Sub OnMainThread(start As Action)
+        Dim failure As Exception = Nothing
+        Dim ui As New Threading.Thread(Sub()
+                                           Try
+                                               start()
+                                           Catch ex As Exception
+                                               failure = ex
+                                           End Try
+                                       End Sub)
+        ui.Name = "MAIN"
+        ui.SetApartmentState(Threading.ApartmentState.STA)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
     <Fact>
     Public Sub StartBehindTheLicenceCheck_OpensAdapterStationManagerServiceAndWindow()
+        OnMainThread(AddressOf Start)
+    End Sub
+
+    Private Sub Start()
         Using sql As New SqlStandIn()
             Dim settings = Global.Rendalor.My.MySettings.Default
             settings("UseNetwork") = True
@@ -38,6 +59,7 @@ Public Class StartTests
             settings("SQLServerName") = sql.Source
             settings("DatabaseName") = SqlStandIn.Database
             settings("PIPE_NAME") = "net.tcp://127.0.0.1:" & SqlStandIn.FreePort() & "/RendalorTests"
+            settings("DirAllAssets") = Path.Combine(Path.GetTempPath(), "RendalorAssets-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
             settings("DirTestLibrary") = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & Path.DirectorySeparatorChar
 
             Dim frm As New frmMain()
@@ -59,6 +81,9 @@ Public Class StartTests
                 Assert.Equal(CommunicationState.Opened, CType(Field(frm, "host"), ServiceHost).State)
                 stationName = "STATION-1"
                 Invoke(frm, "SetupUserInterface")
+                ' Shown: the bus scans and the asset checks, reported in the default tab's activity log.
+                Invoke(frm, "CheckStation")
+                Assert.Contains("Searching for GPIB devices", CType(Field(Field(frm, "DeviceStatus1"), "rtbActivityLog"), RichTextBox).Text)
 
                 ' The window: the DUT tab area with its default tab, the toolbars and the status strip.
                 Assert.Equal("TabPage1", CType(Field(frm, "tabDevices"), TabControl).TabPages(0).Name)
