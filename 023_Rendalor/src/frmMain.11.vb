@@ -134,8 +134,8 @@ Partial Public Class frmMain
             End SyncLock
         End If
 
-        AddItemToToolStripComboBox(cmbModelNumFilter, modelNumber)
-        AddItemToToolStripComboBox(cmbSerialNumFilter, serialNumber)
+        AddItemToToolStripComboBox(New Object() {cmbModelNumFilter, modelNumber})
+        AddItemToToolStripComboBox(New Object() {cmbSerialNumFilter, serialNumber})
 
         'Update the status icon based on the results
         If latestResult.Rows(0).Item("Passed") Then

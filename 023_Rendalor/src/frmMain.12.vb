@@ -282,7 +282,7 @@ Partial Public Class frmMain
 #End Region
 
 
-    Private Sub AddItemToToolStripComboBox(ByVal ParamArray args() As Object)
+    Private Sub AddItemToToolStripComboBox(ByVal args As Object)
         Dim combo As ToolStripComboBox = args(0)
         Dim item As String = args(1)
         Dim parentToolStrip As ToolStrip = combo.GetCurrentParent()
