@@ -78,6 +78,13 @@ Public Module modGlobal
 
 #Region "Methods that write to application logs"
 
+  ''' <summary>
+  ''' My.Application, and so its Log, is one per thread, and under Mono a second Log's file writer
+  ''' cannot open the log file the first holds. Every thread writes through the Log of the thread
+  ''' that first uses this module (the UI thread, which creates frmMain).
+  ''' </summary>
+  Private ReadOnly applicationLog As Microsoft.VisualBasic.Logging.Log = My.Application.Log
+
   Friend Sub WriteLog(ByVal ex As Exception, ByVal severity As TraceEventType)
     WriteLog("An exception occured: ", ex, severity)
   End Sub
@@ -98,12 +105,12 @@ Public Module modGlobal
   End Sub
 
   Friend Sub WriteLog(ByVal message As String, Optional ByVal severity As TraceEventType = TraceEventType.Information)
-    My.Application.Log.WriteEntry("[" & System.DateTime.Now.ToString() & "] " & message, severity)
+    applicationLog.WriteEntry("[" & System.DateTime.Now.ToString() & "] " & message, severity)
 
     'Instead of relying on the auto flushing mechanism which flushes every 3 seconds as specified 
     'by the My.Settings.AutoFlushTime parameter in the App.config file, explicitly flush the log
     'file when 'WriteLog' is executed.
-    My.Application.Log.DefaultFileLogWriter.Flush()
+    applicationLog.DefaultFileLogWriter.Flush()
 
   End Sub
 
@@ -117,9 +124,9 @@ Public Module modGlobal
     Friend Sub WriteDebugLog(ByVal message As String, ByVal severity As TraceEventType)
     ' Calls to this Sub, including the evaluation of their arguments, are dropped from callers
     ' compiled without DEBUG.
-    My.Application.Log.WriteEntry("[" & System.DateTime.Now.ToString() & "] " & message, severity)
+    applicationLog.WriteEntry("[" & System.DateTime.Now.ToString() & "] " & message, severity)
     'Explicitly flush the log file when 'WriteLog' is executed.
-    My.Application.Log.DefaultFileLogWriter.Flush()
+    applicationLog.DefaultFileLogWriter.Flush()
   End Sub
 
 #End Region
