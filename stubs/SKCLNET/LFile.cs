@@ -1,10 +1,15 @@
 // Stand-in for the SKCLNET licensing library (licence files, class LFile), which is not available here.
-// 003_ProgramDataAccess only creates an LFile (Module1.vb: Dim WithEvents licFile As New SKCLNET.LFile) and
-// calls none of its members. This stand-in opens no licence file and grants no licence: the licence check
-// stays in force.
+// 003_ProgramDataAccess creates an LFile and calls none of its members; 023's OpenLicense opens the licence
+// file with the product key. This stand-in grants no licence: OpenLicense always refuses, so the licence
+// check stays in force.
 namespace SKCLNET
 {
     public class LFile
     {
+        /// <summary>Always refuses the licence file (a non-zero result).</summary>
+        public int OpenLicense(string fileName, string productKey)
+        {
+            return -1;
+        }
     }
 }
