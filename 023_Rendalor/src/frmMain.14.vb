@@ -571,6 +571,9 @@ Partial Public Class frmMain
 			' Step 5 :Start this service.
 			WriteLog("Starting service", TraceEventType.Information)
 			host.Open()
+			' Under Mono, Open leaves an ambient transaction on this (UI) thread; every database
+			' connection opened here afterwards would enlist in it and fail for want of a DTC.
+			System.Transactions.Transaction.Current = Nothing
 			WriteLog("Service started successfully", TraceEventType.Information)
 		Catch ex As CommunicationException
 			WriteLog(ex.Message, TraceEventType.Error)
