@@ -1,0 +1,211 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports Rendalor
+Imports Rendalor.Services
+
+''' <summary>
+''' The service session (Start, Finish, Close), running a test of a test library on the DUT tab and
+''' aborting it, and the executive's service the test libraries call, driven through the main
+''' window's handlers against the SQL Server stand-in and a DUT on 127.0.0.1.
+''' </summary>
+Public Class TestingJobsTests
+
+    Private Const Model As String = "MS46122B"
+    Private Const Serial As String = "1234"
+    Private Const DutKey As String = Model & "_" & Serial
+    Private Const CommonLibrary As String = "Rendalor.TestLibrary.BenchtopVNACommonTestLibrary"
+
+    ''' <summary>
+    ''' A DUT on 127.0.0.1 as the NI-VISA stand-in reaches it (a socket resource named in
+    ''' VISANS_RESOURCES): answers the queries it is given line by line and keeps what it was sent.
+    ''' </summary>
+    Private NotInheritable Class FakeDut
+        Implements IDisposable
+        Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
+        Private ReadOnly answers As Dictionary(Of String, String)
+        Public ReadOnly Received As New Concurrent.ConcurrentQueue(Of String)
+
+        Public Sub New(queries As Dictionary(Of String, String))
+            answers = New Dictionary(Of String, String)(queries, StringComparer.OrdinalIgnoreCase)
+            answers("*OPC?") = "1"
+            listener.Start()
+            Dim accept As New Thread(AddressOf AcceptLoop)
+            accept.IsBackground = True
+            accept.Start()
+            Environment.SetEnvironmentVariable("VISANS_RESOURCES", "TCPIP0::127.0.0.1::" & Port & "::SOCKET=127.0.0.1:" & Port)
+        End Sub
+
+        Public ReadOnly Property Port As Integer
+            Get
+                Return CType(listener.LocalEndpoint, IPEndPoint).Port
+            End Get
+        End Property
+
+        Private Sub AcceptLoop()
+            Try
+                Do
+                    Dim client As TcpClient = listener.AcceptTcpClient()
+                    Dim server As New Thread(AddressOf Serve)
+                    server.IsBackground = True
+                    server.Start(client)
+                Loop
+            Catch ex As SocketException
+            Catch ex As ObjectDisposedException
+            End Try
+        End Sub
+
+        Private Sub Serve(connection As Object)
+            Dim client = CType(connection, TcpClient)
+            Try
+                Using client
+                    Dim reader As New StreamReader(client.GetStream(), Text.Encoding.ASCII)
+                    Dim writer As New StreamWriter(client.GetStream(), Text.Encoding.ASCII) With {.AutoFlush = True, .NewLine = vbLf}
+                    Dim line As String = reader.ReadLine()
+                    While line IsNot Nothing
+                        Dim command As String = line.Trim()
+                        If command.EndsWith("\n") Then command = command.Substring(0, command.Length - 2)
+                        If command <> "" Then
+                            Received.Enqueue(command)
+                            Dim reply As String = Nothing
+                            If answers.TryGetValue(command, reply) Then writer.WriteLine(reply)
+                        End If
+                        line = reader.ReadLine()
+                    End While
+                End Using
+            Catch ex As IOException
+            Catch ex As ObjectDisposedException
+            End Try
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            listener.Stop()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Answers the modal message boxes a handler shows on the UI thread (OK/Yes, or No when a
+    ''' caption is given in <paramref name="noTo"/>) and keeps their captions and texts.
+    ''' </summary>
+    Private Shared Function Answering(action As Action, Optional noTo As String = Nothing) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim timer As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                    If Not f.Modal OrElse TypeOf f Is frmMain Then Continue For
+                    Dim text As String = ""
+                    Dim textField As FieldInfo = f.GetType().GetField("msgbox_text", RunningProgram.Any)
+                    If textField IsNot Nothing Then text = CStr(textField.GetValue(f))
+                    shown.Add(f.Text & ": " & text)
+                    Dim buttonsField As FieldInfo = f.GetType().GetField("msgbox_buttons", RunningProgram.Any)
+                    Dim buttons As MessageBoxButtons = If(buttonsField Is Nothing, MessageBoxButtons.OK, CType(buttonsField.GetValue(f), MessageBoxButtons))
+                    Dim yesNo As Boolean = buttons = MessageBoxButtons.YesNo OrElse buttons = MessageBoxButtons.YesNoCancel
+                    If noTo IsNot Nothing AndAlso f.Text = noTo Then
+                        f.DialogResult = If(yesNo, DialogResult.No, DialogResult.Cancel)
+                    Else
+                        f.DialogResult = If(yesNo, DialogResult.Yes, DialogResult.OK)
+                    End If
+                Next
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+        End Try
+        Return shown
+    End Function
+
+    ''' <summary>Inserts one row through the Adapter's own transaction, as its Add methods do.</summary>
+    Private Shared Sub Insert(program As RunningProgram, table As String, ParamArray values As Object())
+        Dim dt As New DataTable
+        Dim row As New List(Of Object)
+        For i As Integer = 0 To values.Length - 1 Step 2
+            dt.Columns.Add(CStr(values(i)), values(i + 1).GetType())
+            row.Add(values(i + 1))
+        Next
+        dt.Rows.Add(row.ToArray())
+        Dim trans = CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction)
+        Assert.Equal(1, trans.InsertRecordToTable(dt, table))
+    End Sub
+
+    ''' <summary>
+    ''' The model (ID 1) with one service test (ID 1) run by a method of the common test library,
+    ''' its specification for every serial number and its group (the schema holds the other lookup rows).
+    ''' </summary>
+    Private Shared Sub AddServiceTest(program As RunningProgram, className As String, methodName As String, stimulas As String)
+        Insert(program, "Models", "ModelDescription", Model, "Service", True)
+        Insert(program, "TestGroup", "GroupDescription", "Software")
+        Insert(program, "ServiceTestGroup", "ServiceGroupDescription", "Software")
+        Insert(program, "Tests", "Test", "Version", "Measurement", "Software", "TestDescription", "Version", "MeasurementDescription", "Software",
+               "GroupID", 1, "ServiceGroupID", 1, "TestListModID", 1, "TestFlowID", 1, "ResultTypeID", 1, "TestType", 2,
+               "LibraryName", CommonLibrary & ".dll", "ClassName", CommonLibrary & "." & className, "MethodName", methodName, "Stimulas", stimulas)
+        Insert(program, "Specifications", "TestID", 1, "TestSpecUpperLimit", 1.0, "TestSpecLowerLimit", 0.0, "SpecUnits", "", "SpecDescription", "Software version")
+        Insert(program, "ModelSpecsFilter", "MinSerialNumber", "0", "MaxSerialNumber", "9999999999")
+        Insert(program, "ModelSpecsJoin", "ModelID", 1, "SpecsID", 1, "Revision", 1, "FilterID", 1,
+               "ProductionTest", True, "ProductionSequence", 1, "ServiceTest", True, "ServiceSequence", 1)
+    End Sub
+
+    ''' <summary>Switches the running program to a mode, as its start sets it from the install.</summary>
+    Private Shared Sub SetMode(mode As String)
+        appMode = CType([Enum].Parse(GetType(ApplicationModeEnum), mode), ApplicationModeEnum)
+        stnType = GetStationTypeFromAppMode(appMode)
+    End Sub
+
+    ''' <summary>Start Session on the DUT at the fake's port, answering its messages.</summary>
+    Private Shared Function StartSession(program As RunningProgram, dut As FakeDut) As List(Of String)
+        CType(program.Field("cmbInterface"), ToolStripComboBox).Text = "TcpipSocket"
+        CType(program.Field("txtAddress"), ToolStripTextBox).Text = "127.0.0.1"
+        CType(program.Field("txtPort"), ToolStripTextBox).Text = CStr(dut.Port)
+        Return Answering(Sub() program.Invoke("btnStart_Click", Nothing, EventArgs.Empty))
+    End Function
+
+    Private Shared Function Activity(program As RunningProgram) As String
+        Dim tabs = CType(program.Field("tabDevices"), TabControl)
+        Return String.Join(vbLf, tabs.TabPages.Cast(Of TabPage)().Select(
+            Function(p) CType(RunningProgram.FieldOf(p.Controls(0), "rtbActivityLog"), RichTextBox).Text))
+    End Function
+
+    ''' <summary>The DUT's identity, options (frequency option 010) and software version.</summary>
+    Private Shared Function DutAnswers() As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String) From {{"*IDN?", "Rendalor," & Model & "," & Serial & ",2.3.4"}, {"*OPT?", Model & "-010"}, {"HVER", "2.3.4"}}
+    End Function
+
+    <Fact>
+    Public Sub ServiceSession_StartOpensTheDutTabOnANewCalibration_FinishClosesIt()
+        Using dut As New FakeDut(DutAnswers())
+            RunningProgram.Run(
+                Sub(program)
+                    SetMode("Service")
+                    AddServiceTest(program, "VersionCheck", "SWVersionCheck", "")
+                    Dim adapter = program.Form.GetAdapter()
+
+                    Dim shown = StartSession(program, dut)
+
+                    Dim tabs = CType(program.Field("tabDevices"), TabControl)
+                    Assert.True(DutKey = tabs.SelectedTab.Name, String.Join(vbLf, shown) & vbLf & Activity(program))
+                    Assert.Contains(shown, Function(s) s.Contains("Creating a new performance verification session"))
+                    Dim tree = CType(RunningProgram.FieldOf(tabs.SelectedTab.Controls(0), "tvTestStatus"), TreeView)
+                    Assert.True(tree.Nodes.Count > 0, Activity(program))
+                    Dim calID As Long
+                    Assert.True(adapter.GetActiveCalibrationID(calID, Serial, 1))
+                    Assert.NotEqual(0L, calID)
+                    Dim cal As New DataTable
+                    Assert.True(adapter.GetCalibrationInformation(cal, calID))
+                    Assert.Equal(1, CInt(cal.Rows(0)("CalStatus")))
+                    Assert.False(IsDBNull(cal.Rows(0)("PreCalProductID")))
+
+                    ' Finish: the tab goes and the calibration is complete.
+                    shown = Answering(Sub() program.Invoke("btnFinish_Click", Nothing, EventArgs.Empty))
+                    Assert.False(workerLookup.ContainsKey(DutKey), String.Join(vbLf, shown) & Activity(program))
+                    Assert.Equal("TabPage1", tabs.SelectedTab.Name)
+                    cal.Clear()
+                    Assert.True(adapter.GetCalibrationInformation(cal, calID))
+                    Assert.Equal(4, CInt(cal.Rows(0)("CalStatus")))
+                End Sub)
+        End Using
+    End Sub
+
+End Class
