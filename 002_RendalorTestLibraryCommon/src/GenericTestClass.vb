@@ -255,6 +255,9 @@ Public Class GenericTestClass
             exec = New AppInteractionClient(pipebinding, New EndpointAddress(pipeName))
             ' The longest a socket waits (about 24.8 days); Mono's TCP channel refuses TimeSpan.MaxValue here.
             exec.InnerChannel.OperationTimeout = TimeSpan.FromMilliseconds(Integer.MaxValue)
+            ' Under Mono, creating the channel leaves an ambient transaction on this thread; the
+            ' test's database connections would enlist in it and fail for want of a DTC.
+            System.Transactions.Transaction.Current = Nothing
 
             ' allSetupAssets is keyed by setup ID. GetSetupIDsForTest must run before
             ' GetCurrentSetupAssets because it is what sets currentSetupID. With no setups,
