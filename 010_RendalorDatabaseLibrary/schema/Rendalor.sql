@@ -145,6 +145,7 @@ CREATE TABLE [dbo].[Tests] (
     [ClassName] varchar(255) NULL,
     [MethodName] varchar(255) NULL,
     [Stimulas] varchar(max) NULL,
+    [StimulasDescription] varchar(255) NULL,
     [SectionTitle] varchar(255) NULL,
     CONSTRAINT [PK_Tests] PRIMARY KEY CLUSTERED ([TestID])
 )
