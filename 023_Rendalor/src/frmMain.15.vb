@@ -457,8 +457,9 @@ Partial Public Class frmMain
 
     Public Function GetAssetsByThread(threadName As String) As Dictionary(Of Int64, List(Of List(Of Object)))
 
-        ' Item throws KeyNotFoundException for an unknown thread name. The caller gets the same
-        ' dictionary instance that is held here.
+        ' A thread that was allocated no assets (Simulation mode allocates none) gets an empty
+        ' dictionary. Otherwise the caller gets the same dictionary instance that is held here.
+        If Not assetsInUse.ContainsKey(threadName) Then Return New Dictionary(Of Int64, List(Of List(Of Object)))
         Return assetsInUse.Item(threadName)
 
     End Function
