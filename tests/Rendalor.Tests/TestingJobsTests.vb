@@ -18,7 +18,7 @@ Public Class TestingJobsTests
 
     ''' <summary>
     ''' A DUT on 127.0.0.1 as the NI-VISA stand-in reaches it (a socket resource named in
-    ''' VISANS_RESOURCES): answers the queries it is given line by line and keeps what it was sent.
+    ''' VISANS_RESOURCES): answers the queries it is given line by line (parts split on ";" answered together) and keeps what it was sent.
     ''' </summary>
     Private NotInheritable Class FakeDut
         Implements IDisposable
@@ -63,12 +63,17 @@ Public Class TestingJobsTests
                     Dim writer As New StreamWriter(client.GetStream(), Text.Encoding.ASCII) With {.AutoFlush = True, .NewLine = vbLf}
                     Dim line As String = reader.ReadLine()
                     While line IsNot Nothing
-                        Dim command As String = line.Trim()
-                        If command.EndsWith("\n") Then command = command.Substring(0, command.Length - 2)
-                        If command <> "" Then
-                            Received.Enqueue(command)
-                            Dim reply As String = Nothing
-                            If answers.TryGetValue(command, reply) Then writer.WriteLine(reply)
+                        If line.Trim() <> "" Then
+                            Received.Enqueue(line.Trim())
+                            ' Commands joined with ";" are answered together.
+                            Dim replies As New List(Of String)
+                            For Each part As String In line.Split(";"c)
+                                Dim command As String = part.Trim()
+                                If command.EndsWith("\n") Then command = command.Substring(0, command.Length - 2)
+                                Dim reply As String = Nothing
+                                If answers.TryGetValue(command, reply) Then replies.Add(reply)
+                            Next
+                            If replies.Count > 0 Then writer.WriteLine(String.Join(";", replies))
                         End If
                         line = reader.ReadLine()
                     End While
@@ -148,8 +153,17 @@ Public Class TestingJobsTests
                "ProductionTest", True, "ProductionSequence", 1, "ServiceTest", True, "ServiceSequence", 1)
     End Sub
 
-    ''' <summary>Switches the running program to a mode, as its start sets it from the install.</summary>
+    ''' <summary>
+    ''' Switches the running program to a mode, as its start sets it from the install, with Load's
+    ''' steps the start fixture leaves out: the table of assets allocated to each test thread and
+    ''' the USB status light.
+    ''' </summary>
     Private Shared Sub SetMode(mode As String)
+        Dim program = CType(testExecutive, frmMain)
+        Dim assetsInUse = GetType(frmMain).GetField("assetsInUse", RunningProgram.Any)
+        If assetsInUse.GetValue(program) Is Nothing Then assetsInUse.SetValue(program, New Dictionary(Of String, Dictionary(Of Long, List(Of List(Of Object)))))
+        Dim busylight = GetType(frmMain).GetField("busylight", RunningProgram.Any)
+        If busylight.GetValue(program) Is Nothing Then busylight.SetValue(program, New Busylight.SDK())
         appMode = CType([Enum].Parse(GetType(ApplicationModeEnum), mode), ApplicationModeEnum)
         stnType = GetStationTypeFromAppMode(appMode)
     End Sub
@@ -206,6 +220,128 @@ Public Class TestingJobsTests
                     Assert.Equal(4, CInt(cal.Rows(0)("CalStatus")))
                 End Sub)
         End Using
+    End Sub
+
+    ''' <summary>The firmware package DB the version check reads: package 'Pkg' of the model released at 2.3.4.</summary>
+    Private Shared Function PackageDb() As String
+        Dim file As String = Path.GetTempFileName()
+        Using conn As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            conn.Open()
+            For Each sql As String In {"CREATE TABLE Product (ProductID LONG, Description TEXT(50))",
+                                       "CREATE TABLE [Application Package] (PackageID LONG, Description TEXT(50))",
+                                       "CREATE TABLE [Product Application Package] (PackageID LONG, ProductID LONG)",
+                                       "CREATE TABLE [Application Package History] (PackageID LONG, Version TEXT(50), [Current] YESNO, InTest YESNO)",
+                                       "INSERT INTO Product VALUES (1, '" & Model & "')",
+                                       "INSERT INTO [Application Package] VALUES (5, 'Pkg')",
+                                       "INSERT INTO [Product Application Package] VALUES (5, 1)",
+                                       "INSERT INTO [Application Package History] VALUES (5, '2.3.4', True, False)"}
+                Using cmd As New OleDbCommand(sql, conn)
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+        Return file
+    End Function
+
+    ''' <summary>
+    ''' A service session on the DUT with the software version check as its one test, then the
+    ''' program in the given mode with that test ticked in the DUT tab's tree.
+    ''' </summary>
+    Private Shared Sub OpenSessionWithVersionCheck(program As RunningProgram, dut As FakeDut, packageDb As String, mode As String)
+        SetMode("Service")
+        AddServiceTest(program, "VersionCheck", "SWVersionCheck", packageDb & ",Pkg")
+        StartSession(program, dut)
+        SetMode(mode)
+        Dim tabs = CType(program.Field("tabDevices"), TabControl)
+        Dim tree = CType(RunningProgram.FieldOf(tabs.SelectedTab.Controls(0), "tvTestStatus"), TreeView)
+        For Each category As TreeNode In tree.Nodes
+            For Each test As TreeNode In category.Nodes
+                For Each measurement As Rendalor.Forms.TreeNode In test.Nodes
+                    measurement.Checked = True
+                Next
+            Next
+        Next
+    End Sub
+
+    ''' <summary>Pumps the UI thread while the DUT's test thread runs; <paramref name="during"/> runs until it returns True.</summary>
+    Private Shared Sub WaitForTestThread(program As RunningProgram, Optional during As Func(Of Boolean) = Nothing)
+        Dim deadline As Date = Now.AddSeconds(60)
+        Dim task As Thread = workerLookup(DutKey).Task
+        While task IsNot Nothing AndAlso task.IsAlive AndAlso Now < deadline
+            Application.DoEvents()
+            If during IsNot Nothing AndAlso during() Then during = Nothing
+            Thread.Sleep(5)
+        End While
+        Assert.False(task.IsAlive, "the test thread did not end: " & Activity(program))
+        ' The thread's last calls to the window (buttons, tree) are posted to this thread.
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Thread.Sleep(5)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RunTest_RunsTheLibraryMethodOfTheDbRowOnTheDutAndSavesItsResult()
+        Dim db As String = PackageDb()
+        Using dut As New FakeDut(DutAnswers())
+            RunningProgram.Run(
+                Sub(program)
+                    OpenSessionWithVersionCheck(program, dut, db, "Service")
+                    Dim devStatus = CType(program.Field("tabDevices"), TabControl).SelectedTab.Controls(0)
+
+                    Dim progressBar = CType(RunningProgram.FieldOf(devStatus, "ProgressBar"), ProgressBar)
+                    Dim progress As Integer = 0
+
+                    program.Invoke("btnRunTest_Click", Nothing, EventArgs.Empty)
+                    WaitForTestThread(program, Function()
+                                                   progress = Math.Max(progress, progressBar.Value)
+                                                   Return False
+                                               End Function)
+
+                    Dim log As String = Activity(program)
+                    Assert.Contains(dut.Received, Function(c) c.StartsWith("HVER"))
+                    Assert.Contains("Installed software version = 2.3.4", log)
+                    Assert.Contains("Test PASSED", log)
+                    Assert.True(progress >= 90, progress & log)
+                    ' The result row the library saved, read back through the Adapter.
+                    Dim results As New DataTable
+                    Assert.True(program.Form.GetAdapter().GetMeasurementResultLatestService(results, Serial, Model, stnType, "Test,Measurement,Passed", 1, Rendalor.DatabaseLibrary.Adapter.ProductStatus.PreCal), log)
+                    Assert.True(1 = results.Rows.Count, "rows " & results.Rows.Count & log)
+                    Assert.True(CBool(results.Rows(0)("Passed")))
+                    ' Dispose and the thread's end hand the buttons back.
+                    Assert.True(CType(program.Field("btnRunTest"), ToolStripItem).Enabled, log)
+                    Assert.False(CType(program.Field("btnAbortTest"), ToolStripItem).Enabled)
+                End Sub)
+        End Using
+        File.Delete(db)
+    End Sub
+
+    <Fact>
+    Public Sub AbortTest_StopsATestWaitingOnTheDut()
+        Dim db As String = PackageDb()
+        Dim answers = DutAnswers()
+        answers.Remove("HVER")   ' the DUT never answers the version query
+        Using dut As New FakeDut(answers)
+            RunningProgram.Run(
+                Sub(program)
+                    OpenSessionWithVersionCheck(program, dut, db, "Simulation")
+                    Dim started As Date = Now
+
+                    program.Invoke("btnRunTest_Click", Nothing, EventArgs.Empty)
+                    WaitForTestThread(program, Function()
+                                                   If Not dut.Received.Any(Function(c) c.StartsWith("HVER")) Then Return False
+                                                   program.Invoke("btnAbort_Click", Nothing, EventArgs.Empty)
+                                                   Return True
+                                               End Function)
+
+                    Dim log As String = Activity(program)
+                    Assert.Contains("*** Test Aborted ***", log)
+                    Assert.DoesNotContain("Installed software version", log)
+                    Assert.True(Now - started < TimeSpan.FromSeconds(15), log)
+                    Assert.True(CType(program.Field("btnRunTest"), ToolStripItem).Enabled, log)
+                End Sub)
+        End Using
+        File.Delete(db)
     End Sub
 
 End Class
