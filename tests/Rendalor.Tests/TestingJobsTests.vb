@@ -344,4 +344,103 @@ Public Class TestingJobsTests
         File.Delete(db)
     End Sub
 
+    <Fact>
+    Public Sub Service_EveryOperationKindOfTheTestLibrariesClientReachesTheWindowAndTheDutTab()
+        Using dut As New FakeDut(DutAnswers())
+            RunningProgram.Run(
+                Sub(program)
+                    SetMode("Service")
+                    AddServiceTest(program, "VersionCheck", "SWVersionCheck", "")
+                    StartSession(program, dut)
+                    Dim devStatus = CType(program.Field("tabDevices"), TabControl).SelectedTab.Controls(0)
+                    Dim chart = CType(RunningProgram.FieldOf(devStatus, "chartResult"), DataVisualization.Charting.Chart)
+
+                    ' A test library's calls, from a thread named by the DUT's tab as the test thread is.
+                    Dim got As New Dictionary(Of String, Object)
+                    Dim failure As Exception = Nothing
+                    Dim calling As String = ""
+                    Dim caller As New Thread(
+                        Sub()
+                            Try
+                                Dim client As New Rendalor.TestLibrary.Common.AppInteractionClient(New ServiceModel.NetTcpBinding(ServiceModel.SecurityMode.None),
+                                                                                                  New ServiceModel.EndpointAddress(CStr(Global.Rendalor.My.MySettings.Default("PIPE_NAME"))))
+                                calling = "GetDirectoryPath"
+                                got("dir") = client.GetDirectoryPath("TestLibrary")
+                                calling = "GetDirectoryPath"
+                                got("otherDir") = client.GetDirectoryPath("Reports")
+                                calling = "GetATEDataFolder"
+                                got("data") = client.GetATEDataFolder()
+                                calling = "AppStartupPath"
+                                got("startup") = client.AppStartupPath()
+                                calling = "GetDUTInfo"
+                                got("dut") = client.GetDUTInfo(DutKey)
+                                calling = "GetTestingMode"
+                                got("mode") = client.GetTestingMode(DutKey)
+                                calling = "GetStringParameter"
+                                got("parameter") = client.GetStringParameter(DutKey)
+                                calling = "GetBatchSize"
+                                got("batch") = client.GetBatchSize(DutKey)
+                                calling = "UpdateLog"
+                                client.UpdateLog("logged by a test", TraceEventType.Information)
+                                calling = "UpdateChartXValueStringAndLabels"
+                                client.UpdateChartXValueStringAndLabels(DutKey, "S11", New List(Of String) From {"1000000", "2000000"}, New List(Of Double) From {-20, -25}, New List(Of Double) From {-10, -10}, New List(Of Double) From {-30, -30}, "Frequency (Hz)", "S11 (dB)")
+                                calling = "SetChartLogarithmic"
+                                client.SetChartLogarithmic(DutKey, True)
+                                calling = "SetInterfaceAddress"
+                                client.SetInterfaceAddress(DutKey, "127.0.0.1::" & dut.Port + 1)
+                                calling = "ReloadTestListAfterTest"
+                                client.ReloadTestListAfterTest(DutKey)
+                                calling = "SetCurrentTestID"
+                                client.SetCurrentTestID(7)
+                                calling = "DisplayMsgBox"
+                                got("answer") = client.DisplayMsgBox(DutKey, "Connect the cal kit.", MsgBoxStyle.YesNo, 3)
+                                calling = "DisplayMsgBox"
+                                got("again") = client.DisplayMsgBox(DutKey, "Connect the cal kit.", MsgBoxStyle.YesNo, 3)
+                                client.Close()
+                            Catch ex As Exception
+                                failure = ex
+                            End Try
+                        End Sub)
+                    caller.Name = DutKey
+                    caller.IsBackground = True
+                    ' This (UI) thread serves the calls and answers the prompt.
+                    Dim shown = Answering(Sub()
+                                              caller.Start()
+                                              Dim deadline As Date = Now.AddSeconds(60)
+                                              While caller.IsAlive AndAlso Now < deadline
+                                                  Application.DoEvents()
+                                                  Thread.Sleep(5)
+                                              End While
+                                          End Sub)
+
+                    Assert.True(failure Is Nothing, calling & ": " & If(failure Is Nothing, "", failure.Message))
+                    Assert.Equal(Global.Rendalor.My.MySettings.Default("DirTestLibrary"), got("dir"))
+                    Assert.Equal("", got("otherDir"))
+                    Assert.Equal(GetATEDataFolder(), got("data"))
+                    Assert.Equal(Application.StartupPath, got("startup"))
+                    Dim info = CType(got("dut"), Rendalor.TestLibrary.Common.Rendalor.Services.DeviceInfo)
+                    Assert.Equal({Model, Serial, "127.0.0.1::" & dut.Port}, {info.ModelNumber, info.SerialNumber, info.InterfaceAddress})
+                    Assert.Equal("TestProduction", got("mode").ToString())
+                    Assert.Equal("0;", got("parameter"))
+                    Assert.Equal(1, got("batch"))
+                    ' chart: the series (X values sent as text) with its limits and axis labels, logarithmic X axis
+                    Assert.Equal(2000000.0, chart.Series("S11").Points(1).XValue)
+                    Assert.Equal(-25.0, chart.Series("S11").Points(1).YValues(0))
+                    Assert.Equal(-10.0, chart.Series("Upper Limit").Points(0).YValues(0))
+                    Assert.Equal(-30.0, chart.Series("Lower Limit").Points(1).YValues(0))
+                    Assert.Equal({"Frequency (Hz)", "S11 (dB)"}, {chart.ChartAreas(0).AxisX.Title, chart.ChartAreas(0).AxisY.Title})
+                    Assert.True(chart.ChartAreas(0).AxisX.IsLogarithmic)
+                    ' the DUT's address, the worker's reload flag, the window's current test
+                    Assert.Equal("127.0.0.1::" & dut.Port + 1, workerLookup(DutKey).DUT.Address)
+                    Assert.Equal("127.0.0.1::" & dut.Port + 1, CStr(RunningProgram.FieldOf(devStatus, "InterfaceAddress")))
+                    Assert.True(workerLookup(DutKey).ReloadTestList)
+                    Assert.Equal(7, CInt(RunningProgram.FieldOf(program.Form, "CurrentTestID")))
+                    ' the prompt: shown once for its setup, titled by the DUT, answered Yes
+                    Assert.Equal(CInt(MsgBoxResult.Yes), got("answer"))
+                    Assert.Equal(CInt(MsgBoxResult.Ignore), got("again"))
+                    Assert.Equal({Model & " (S/N: " & Serial & "): Connect the cal kit."}, shown.ToArray())
+                End Sub)
+        End Using
+    End Sub
+
 End Class
