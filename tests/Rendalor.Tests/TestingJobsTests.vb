@@ -169,11 +169,11 @@ Public Class TestingJobsTests
     End Sub
 
     ''' <summary>Start Session on the DUT at the fake's port, answering its messages.</summary>
-    Private Shared Function StartSession(program As RunningProgram, dut As FakeDut) As List(Of String)
+    Private Shared Function StartSession(program As RunningProgram, dut As FakeDut, Optional noTo As String = Nothing) As List(Of String)
         CType(program.Field("cmbInterface"), ToolStripComboBox).Text = "TcpipSocket"
         CType(program.Field("txtAddress"), ToolStripTextBox).Text = "127.0.0.1"
         CType(program.Field("txtPort"), ToolStripTextBox).Text = CStr(dut.Port)
-        Return Answering(Sub() program.Invoke("btnStart_Click", Nothing, EventArgs.Empty))
+        Return Answering(Sub() program.Invoke("btnStart_Click", Nothing, EventArgs.Empty), noTo)
     End Function
 
     Private Shared Function Activity(program As RunningProgram) As String
@@ -188,7 +188,7 @@ Public Class TestingJobsTests
     End Function
 
     <Fact>
-    Public Sub ServiceSession_StartOpensTheDutTabOnANewCalibration_FinishClosesIt()
+    Public Sub ServiceSession_StartOpensTheDutTabOnANewCalibration_FinishEndsIt_CloseKeepsIt()
         Using dut As New FakeDut(DutAnswers())
             RunningProgram.Run(
                 Sub(program)
@@ -218,6 +218,24 @@ Public Class TestingJobsTests
                     cal.Clear()
                     Assert.True(adapter.GetCalibrationInformation(cal, calID))
                     Assert.Equal(4, CInt(cal.Rows(0)("CalStatus")))
+
+                    ' A new session on the unit; Close takes the tab away and leaves the session open.
+                    StartSession(program, dut)
+                    Dim secondID As Long
+                    Assert.True(adapter.GetActiveCalibrationID(secondID, Serial, 1))
+                    Assert.NotEqual(calID, secondID)
+                    Answering(Sub() program.Invoke("btnClose_Click", Nothing, EventArgs.Empty))
+                    Assert.False(workerLookup.ContainsKey(DutKey))
+                    Dim activeID As Long
+                    Assert.True(adapter.GetActiveCalibrationID(activeID, Serial, 1))
+                    Assert.Equal(secondID, activeID)
+
+                    ' Starting again on the open session without finishing it (No) reopens it.
+                    shown = StartSession(program, dut, noTo:="Start Session")
+                    Assert.Contains(shown, Function(m) m.Contains("A performance verification session exists"))
+                    Assert.Equal(DutKey, tabs.SelectedTab.Name)
+                    Assert.True(adapter.GetActiveCalibrationID(activeID, Serial, 1))
+                    Assert.Equal(secondID, activeID)
                 End Sub)
         End Using
     End Sub
