@@ -154,12 +154,14 @@ Public Class TestingJobsTests
     End Sub
 
     ''' <summary>
-    ''' Switches the running program to a mode, as its start sets it from the install, with Load's
-    ''' steps the start fixture leaves out: the table of assets allocated to each test thread and
-    ''' the USB status light.
+    ''' Switches the running program to a mode, as its start sets it from the install, with what
+    ''' the start fixture leaves out: Load's table of assets allocated to each test thread and USB
+    ''' status light, and the DUT tabs' window handle, which the shown window has (without it
+    ''' Mono raises no tab change).
     ''' </summary>
     Private Shared Sub SetMode(mode As String)
         Dim program = CType(testExecutive, frmMain)
+        Dim tabsHandle As IntPtr = program.tabDevices.Handle
         Dim assetsInUse = GetType(frmMain).GetField("assetsInUse", RunningProgram.Any)
         If assetsInUse.GetValue(program) Is Nothing Then assetsInUse.SetValue(program, New Dictionary(Of String, Dictionary(Of Long, List(Of List(Of Object)))))
         Dim busylight = GetType(frmMain).GetField("busylight", RunningProgram.Any)
@@ -211,8 +213,10 @@ Public Class TestingJobsTests
                     Assert.Equal(1, CInt(cal.Rows(0)("CalStatus")))
                     Assert.False(IsDBNull(cal.Rows(0)("PreCalProductID")))
 
-                    ' Finish: the tab goes and the calibration is complete.
+                    ' Finish: the operator is told the test has not run; the tab goes and the
+                    ' calibration is complete.
                     shown = Answering(Sub() program.Invoke("btnFinish_Click", Nothing, EventArgs.Empty))
+                    Assert.Contains(shown, Function(m) m.Contains("1 tests have not been run"))
                     Assert.False(workerLookup.ContainsKey(DutKey), String.Join(vbLf, shown) & Activity(program))
                     Assert.Equal("TabPage1", tabs.SelectedTab.Name)
                     cal.Clear()
