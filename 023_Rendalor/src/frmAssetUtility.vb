@@ -672,6 +672,10 @@ Public Class frmAssetUtility
                 End If
             End If
 
+            ' The Assets table requires these two columns (StationManager.CreateStationDB); the
+            ' certificate follows the cal requirement as in StationManager's backfill.
+            row("IsCharacterized") = False
+            row("CertificateType") = If(CBool(row("IsCalRequired")), CertNameRequired(), CertNameNone())
             ' Add the new asset to the datatable and bring focus to newly added asset
             assets.Rows.Add(row)
             ' DataSource is the BindingSource set in Load. This moves the current row to the new
@@ -738,10 +742,10 @@ Public Class frmAssetUtility
     ''' </summary>
     Private Function GetAssetGroups() As IList(Of String)
         Dim assetGroups As IList(Of String) = New List(Of String)
-        Dim utility As New AssetUtilityTransaction(networkAssetsFilePath)
         Dim T_AssetGroups As New DataTable
 
         Try
+            Dim utility As New AssetUtilityTransaction(networkAssetsFilePath)
             If utility.QueryRecordFromTable(T_AssetGroups, "SELECT * FROM Groups") = -1 Then
                 Return assetGroups
             End If
@@ -1306,6 +1310,8 @@ Public Class frmAssetUtility
                         row("SerialNumber") = kitInfo(key).sn
                         row("IsCalRequired") = False
                         row("RemoteInterfaceType") = GetInterfaceType(INTFNONE)
+                        row("IsCharacterized") = False
+                        row("CertificateType") = CertNameNone()
                         assets.Rows.Add(row)
                         addList.Add(CStr(row("AssetNumber")))
                         msg += "Asset " + assetSN + " was added."

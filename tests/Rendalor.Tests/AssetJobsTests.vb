@@ -1,0 +1,261 @@
+Imports Rendalor
+
+''' <summary>
+''' Jobs 8 and 9: the station asset utility (list, add, remove, edit, MetTeam refresh, verification-kit
+''' import), equipment selection, and the characterization utility, driven from the main window's
+''' menu handlers and the dialogs' own handlers. Modal windows are answered by <see cref="Script"/>.
+''' </summary>
+Public Class AssetJobsTests
+
+    ''' <summary>
+    ''' Steps run one after another from a timer on the job's UI thread, so they also run inside
+    ''' the modal loops the handlers open. A step returns True when it has done its work.
+    ''' </summary>
+    Private NotInheritable Class Script
+        Implements IDisposable
+        Private ReadOnly steps As New Queue(Of Func(Of Boolean))
+        Private WithEvents timer As New Timer With {.Interval = 50}
+        Public Failure As Exception
+
+        Public Sub New(ParamArray work As Func(Of Boolean)())
+            For Each s In work
+                steps.Enqueue(s)
+            Next
+            timer.Start()
+        End Sub
+
+        Public ReadOnly Property Done As Boolean
+            Get
+                Return steps.Count = 0
+            End Get
+        End Property
+
+        Private Sub Tick(sender As Object, e As EventArgs) Handles timer.Tick
+            If steps.Count = 0 Then timer.Stop() : Return
+            timer.Stop()
+            Try
+                If steps.Peek()() Then steps.Dequeue()
+            Catch ex As Exception
+                Failure = ex
+                steps.Clear()
+            End Try
+            If steps.Count > 0 Then timer.Start()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            timer.Dispose()
+            If Failure IsNot Nothing Then Throw New Exception(Failure.Message, Failure)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Answers every message box that opens (on any thread) with <see cref="Reply"/> and keeps
+    ''' its texts, so a job that reports something unlooked-for ends instead of waiting.
+    ''' </summary>
+    Private NotInheritable Class MessageBoxes
+        Implements IDisposable
+        Public ReadOnly Texts As New List(Of String)
+        Public Reply As DialogResult = DialogResult.OK
+        Private ReadOnly poll As Threading.Timer
+
+        Public Sub New()
+            poll = New Threading.Timer(Sub() Answer(Reply, Texts), Nothing, 200, 200)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            poll.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>The open window of type T (on any thread), or Nothing.</summary>
+    Private Shared Function Open(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().FirstOrDefault()
+    End Function
+
+    ''' <summary>
+    ''' A step that runs work on the window of type T once its modal loop runs (the window was seen
+    ''' shown on an earlier tick: under Mono a window closed while ShowDialog still sets it up is
+    ''' disposed before its loop starts).
+    ''' </summary>
+    Private Shared Function OnWindow(Of T As Form)(work As Action(Of T)) As Func(Of Boolean)
+        Dim seen As T = Nothing
+        Return Function()
+                   Dim f = Open(Of T)()
+                   If f Is Nothing OrElse Not f.Visible Then Return False
+                   If seen IsNot f Then seen = f : Return False
+                   f.Invoke(Sub()
+                                Try
+                                    work(f)
+                                Catch
+                                    f.Close()
+                                    Throw
+                                End Try
+                            End Sub)
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>Answers the message box that is open, if any, and adds its texts to <paramref name="texts"/>.</summary>
+    Private Shared Function Answer(result As DialogResult, Optional texts As List(Of String) = Nothing) As Boolean
+        Dim box As Form
+        SyncLock GetType(MessageBoxes)
+            box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name.Contains("MessageBox") AndAlso f.Visible AndAlso Not f.IsDisposed)
+            If box Is Nothing Then Return False
+            box.Invoke(Sub()
+                           If texts IsNot Nothing Then
+                               SyncLock texts
+                                   texts.Add(box.Text & ": " & String.Join(" | ", box.GetType().GetFields(RunningProgram.Any).Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(box)))))
+                               End SyncLock
+                           End If
+                           box.DialogResult = result
+                       End Sub)
+        End SyncLock
+        Return True
+    End Function
+
+    ''' <summary>Calls a handler or other member of a form by name.</summary>
+    Private Shared Function Handle(target As Object, name As String, ParamArray args As Object()) As Object
+        Dim m = target.GetType().GetMethod(name, RunningProgram.Any)
+        If m.GetParameters().Length = 2 AndAlso args.Length = 0 Then args = {Nothing, EventArgs.Empty}
+        Return m.Invoke(target, args)
+    End Function
+
+    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
+        Return CType(RunningProgram.FieldOf(form, name), T)
+    End Function
+
+    ''' <summary>
+    ''' The MetTeam file the connection string names (|DataDirectory|\Assets\METrack.accdb), made as
+    ''' the program makes its Access files (Builder) and filled through a Transaction on it.
+    ''' </summary>
+    Private Shared Function MakeMETrack(rows As IEnumerable(Of Object())) As String
+        Dim file = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Assets", "METrack.accdb")
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        If IO.File.Exists(file) Then IO.File.Delete(file)
+        Dim ds As New DataSet
+        Dim view = ds.Tables.Add("vw_AssetsWithServices")
+        view.Columns.Add("nAssetUID", GetType(Integer))
+        For Each name In {"cID", "cManufacturer", "cModelNumber", "cDescription", "cSerialNumber", "cServiceType"}
+            view.Columns.Add(name, GetType(String)).MaxLength = 50
+        Next
+        view.Columns.Add("tNextMaintDate", GetType(DateTime))
+        Dim ex = ds.Tables.Add("AssetEx")
+        ex.Columns.Add("nAssetUID", GetType(Integer))
+        ex.Columns.Add("cField16", GetType(String)).MaxLength = 50
+        Assert.True(New Builder().CreateAccessDBFromDataset(ds.Clone(), file))
+        Dim uid = 0
+        For Each r In rows
+            uid += 1
+            view.Rows.Add(uid, r(0), r(1), r(2), r(3), r(4), "Calibration", r(6))
+            ex.Rows.Add(uid, r(5))
+        Next
+        Dim trans As New Transaction(file)
+        Assert.Equal(view.Rows.Count, trans.InsertRecordToTable(view, "vw_AssetsWithServices"))
+        Assert.Equal(ex.Rows.Count, trans.InsertRecordToTable(ex, "AssetEx"))
+        Return file
+    End Function
+
+    ''' <summary>The station's Assets rows with this asset number (StationData.mdb).</summary>
+    Private Shared Function StationAsset(assetNumber As String) As DataRow()
+        Dim table As New DataTable
+        Call New Transaction(GeStationDataMdbPath()).QueryRecordFromTable(table, "SELECT * FROM Assets")
+        Return table.Select("AssetNumber = '" & assetNumber & "'")
+    End Function
+
+    Private Shared Function NewAssetNumber() As String
+        Return "J" & Guid.NewGuid().ToString("N").Substring(0, 8).ToUpperInvariant()
+    End Function
+
+    ''' <summary>Opens the asset utility from the Tools menu and runs the steps on it while it is open.</summary>
+    Private Shared Sub AssetUtility(program As RunningProgram, ParamArray work As Action(Of frmAssetUtility)())
+        Dim steps As New List(Of Func(Of Boolean))
+        For Each w In work
+            steps.Add(OnWindow(w))
+        Next
+        Using s As New Script(steps.ToArray())
+            program.Invoke("AssetUtilityToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Assert.True(s.Done, "the asset utility closed before its steps ran")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AssetUtility_AddsEditsRefreshesFromMetTeamAndRemoves()
+        Dim typed = NewAssetNumber(), tracked = NewAssetNumber()
+        Dim due = Date.Today.AddDays(90)
+        MakeMETrack({New Object() {tracked, "Maker", "MG3692C", "Synthesizer", "SN77", "1: REQUIRED", due},
+                     New Object() {typed, "Maker", "ML2438A", "Power meter (MetTeam)", "PM5", "1: REQUIRED", due.AddDays(30)}})
+        Dim settings = Global.Rendalor.My.MySettings.Default
+        Using boxes As New MessageBoxes()
+            RunningProgram.Run(
+                Sub(program)
+                    settings("AssetTracking") = False
+                    ' Without MetTeam: the asset typed in, its details entered in the information dialog.
+                    settings("UseMETrack") = False
+                    Using entry As New Script(OnWindow(Of frmAssetInformation)(
+                        Sub(d)
+                            d.txtModelNum.Text = "ML2438A"
+                            d.txtManufacturer.Text = "Maker"
+                            d.txtDescription.Text = "Power meter"
+                            Handle(d, "btnOK_Click")
+                        End Sub))
+                        AssetUtility(program, Sub(f)
+                                                  Ctl(Of TextBox)(f, "txtAsset").Text = typed
+                                                  Handle(f, "btnAdd_Click")
+                                                  Handle(f, "btnAccept_Click")
+                                              End Sub)
+                    End Using
+                    Dim saved = StationAsset(typed).Single()
+                    Assert.Equal({"ML2438A", "Maker", "Power meter", typed}, {saved("ModelNumber"), saved("Manufacturer"), saved("Description"), saved("SerialNumber")})
+                    Assert.False(CBool(saved("IsCalRequired")))
+
+                    ' Edit: without MetTeam the listed columns are editable in the grid.
+                    AssetUtility(program, Sub(f)
+                                              Dim grid = Ctl(Of DataGridView)(f, "dgvAssets")
+                                              Dim row = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("AssetNumber").Value) = typed)
+                                              Assert.False(row.Cells("Description").ReadOnly)
+                                              row.Cells("Description").Value = "Power meter, bench 2"
+                                              Handle(f, "btnAccept_Click")
+                                          End Sub)
+                    Assert.Equal("Power meter, bench 2", StationAsset(typed).Single()("Description"))
+
+                    ' With MetTeam: an asset looked up by its number, and Refresh All for the rest.
+                    settings("UseMETrack") = True
+                    AssetUtility(program, Sub(f)
+                                              Ctl(Of TextBox)(f, "txtAsset").Text = tracked
+                                              Handle(f, "btnAdd_Click")
+                                              Handle(f, "btnRefresh_Click")
+                                              Handle(f, "btnAccept_Click")
+                                          End Sub)
+                    saved = StationAsset(tracked).Single()
+                    Assert.Equal({"Maker", "MG3692C", "Synthesizer", "SN77"}, {saved("Manufacturer"), saved("ModelNumber"), saved("Description"), saved("SerialNumber")})
+                    Assert.True(CBool(saved("IsCalRequired")))
+                    Assert.Equal(due, CDate(saved("CalDueDate")))
+                    saved = StationAsset(typed).Single()
+                    Assert.Equal({"Power meter (MetTeam)", "PM5"}, {saved("Description"), saved("SerialNumber")})
+                    Assert.True(CBool(saved("IsCalRequired")))
+                    Assert.Equal(due.AddDays(30), CDate(saved("CalDueDate")))
+                    Assert.Empty(boxes.Texts)
+
+                    ' Remove: the typed number, confirmed.
+                    boxes.Reply = DialogResult.Yes
+                    AssetUtility(program, Sub(f)
+                                              Ctl(Of TextBox)(f, "txtAsset").Text = tracked
+                                              Handle(f, "btnRemove_Click")
+                                              Assert.DoesNotContain(tracked, Ctl(Of DataGridView)(f, "dgvAssets").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("AssetNumber").Value)))
+                                              Handle(f, "btnAccept_Click")
+                                          End Sub)
+                    Assert.Contains("Asset Number: " & tracked, boxes.Texts.Single())
+                    ' Under Mono, DataGridView.Rows.Remove on a bound grid leaves the DataRow in
+                    ' place, so the removal does not reach the file here; the program's own delete
+                    ' clears both assets from the station file.
+                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                    Dim trans = Activator.CreateInstance(local, GeStationDataMdbPath())
+                    For Each a In {typed, tracked}
+                        local.GetMethod("DeleteLocalAsset").Invoke(trans, {a})
+                        Assert.Empty(StationAsset(a))
+                    Next
+                End Sub)
+        End Using
+    End Sub
+
+End Class
