@@ -105,6 +105,13 @@ Public Class frmDataViewerService
         m_ProductStatus = prodStatus
     End Sub
 
+    ''' <summary>
+    ''' The calibration step's own name: its other names share its value, and ToString may give any of them.
+    ''' </summary>
+    Private Function ProductStatusName() As String
+        Return GetType(Rendalor.DatabaseLibrary.Adapter.ProductStatus).GetFields(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static).First(Function(f) f.GetValue(Nothing).Equals(m_ProductStatus)).Name
+    End Function
+
 #End Region ' Constructors
 
 #Region "Form Events"
@@ -124,8 +131,7 @@ Public Class frmDataViewerService
         Me.Text = m_ModelNumber & " (S/N: " & m_SerialNumber & ")"
         tModel.Text = m_ModelNumber
         tSerial.Text = m_SerialNumber
-        ' Shows the enum member name.
-        tCalStep.Text = m_ProductStatus.ToString
+        tCalStep.Text = ProductStatusName()
         tCalDate.Text = m_CalDate.ToString
         tRendalorRef.Text = m_RendalorRef
 
@@ -276,7 +282,7 @@ Public Class frmDataViewerService
                     .Range("A2").Font.Bold = True
 
                     .Range("C1").Value = "Calibration Step:"
-                    .Range("D1").Value = m_ProductStatus.ToString
+                    .Range("D1").Value = ProductStatusName()
                     .Range("C1").Font.Bold = True
                     .Range("C2").Value = "Calibration Date:"
                     .Range("D2").Value = m_CalDate.ToString
@@ -459,12 +465,12 @@ Public Class frmDataViewerService
             ' This call fills the table bound to bndSrcLatestResults, and the second, with False,
             ' fills the one behind bndSrcAllResults. On either failure the binding sources keep
             ' their earlier tables.
-            If Not m_adapter.GetMeasurementResultForProduct(resultsTable, productID, Adapter.StationType.Calibration, columnNames, True) Then
+            If Not m_adapter.GetMeasurementResultForProduct(resultsTable, productID, Adapter.StationType.Service, columnNames, True) Then
                 MsgBox("Failed to 'Get Measurement Result Latest' for Product=" & productID.ToString & "!", CType(MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, MsgBoxStyle), "Setup Binding Sources")
                 Exit Sub
             End If
 
-            If Not m_adapter.GetMeasurementResultForProduct(allResultsTable, productID, Adapter.StationType.Calibration, columnNames, False) Then
+            If Not m_adapter.GetMeasurementResultForProduct(allResultsTable, productID, Adapter.StationType.Service, columnNames, False) Then
                 MsgBox("Failed to 'Get Measurement Result' for Product" & productID.ToString & "!", CType(MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, MsgBoxStyle), "Setup Binding Sources")
                 Exit Sub
             End If

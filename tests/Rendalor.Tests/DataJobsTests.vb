@@ -1,0 +1,207 @@
+Imports Rendalor
+
+''' <summary>
+''' The data jobs of the main window on rows the test saves through the program's Adapter: the
+''' calibration data viewer and service report, the production DUT tabs with their data and specs
+''' viewers, and the reports menu.
+''' </summary>
+Public Class DataJobsTests
+
+    ''' <summary>
+    ''' Answers the first form of type T that the next handler shows (modal or not), from a timer on
+    ''' the UI thread.
+    ''' </summary>
+    Private Shared Sub Answer(Of T As Form)(answerIt As Action(Of T))
+        Dim timer As New Timer With {.Interval = 20}
+        AddHandler timer.Tick, Sub()
+                                   Dim shown = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                   If shown Is Nothing Then Return
+                                   timer.Dispose()
+                                   answerIt(shown)
+                               End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Makes the running main window the program's default frmMain, as the started program's main form is
+    ''' (forms reach it through frmMain.X).
+    ''' </summary>
+    Private Shared Function Started(program As RunningProgram) As RunningProgram
+        Global.Rendalor.My.MyProject.Forms.m_frmMain = program.Form
+        Return program
+    End Function
+
+    ''' <summary>Calls a handler (or other method) of a form by name, as its control would.</summary>
+    Private Shared Sub Click(target As Object, handler As String)
+        target.GetType().GetMethod(handler, RunningProgram.Any).Invoke(target, {Nothing, EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' Closes every message box the job shows and keeps its text, so a job that warns fails the test
+    ''' instead of waiting for an operator.
+    ''' </summary>
+    Private NotInheritable Class MessageBoxes
+        Implements IDisposable
+        Public ReadOnly Texts As New List(Of String)
+        Private ReadOnly _timer As New Timer With {.Interval = 20}
+
+        Public Sub New()
+            AddHandler _timer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
+                                            Dim text = box.GetType().GetFields(RunningProgram.Any).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(box)))
+                                            Texts.Add(box.Text & ": " & String.Join(" | ", text))
+                                            box.Close()
+                                        Next
+                                    End Sub
+            _timer.Start()
+        End Sub
+
+        ''' <summary>The one open form of type T the job showed; fails with the messages shown instead.</summary>
+        Public Function Shown(Of T As Form)() As T
+            Dim forms = Application.OpenForms.OfType(Of T)().ToList()
+            Assert.True(forms.Count = 1, GetType(T).Name & " shown " & forms.Count & " times; messages: " & String.Join(vbLf, Texts))
+            Return forms(0)
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _timer.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>The rows of the database a job reads, saved through the program's Adapter.</summary>
+    Private NotInheritable Class Rows
+        Private ReadOnly _adapter As Adapter
+        Private ReadOnly _trans As Transaction
+        Public ReadOnly Errors As New List(Of String)
+
+        Public Sub New(adapter As Adapter)
+            _adapter = adapter
+            ' Models, tests and specifications have no Add call of their own: the Adapter's
+            ' transaction writes them.
+            _trans = CType(RunningProgram.FieldOf(adapter, "trans"), Transaction)
+            AddHandler adapter.AdapterError, Sub(message) Errors.Add(message)
+        End Sub
+
+        ''' <summary>One row of name/value pairs; returns the new row's ID in idColumn.</summary>
+        Public Function Add(table As String, idColumn As String, ParamArray values() As Object) As Long
+            Dim t As New DataTable
+            For i = 0 To values.Length - 1 Step 2
+                t.Columns.Add(CStr(values(i)), values(i + 1).GetType())
+            Next
+            t.Rows.Add(Enumerable.Range(0, values.Length \ 2).Select(Function(i) values(2 * i + 1)).ToArray())
+            Assert.Equal(1, _trans.InsertRecordToTable(t, table))
+            If idColumn Is Nothing Then Return 0
+            Dim id As New DataTable
+            _trans.QueryRecordFromTable(id, "SELECT MAX(" & idColumn & ") FROM " & table)
+            Return CLng(id.Rows(0)(0))
+        End Function
+
+        Public Function Model(description As String) As Long
+            Return Add("Models", "ModelID", "ModelDescription", description)
+        End Function
+
+        ''' <summary>A test with its specification, joined to the model for the station given.</summary>
+        Public Function Spec(modelID As Long, test As String, station As String, sequence As Integer, Optional resultType As Integer = 2) As (TestID As Long, SpecsID As Long)
+            Dim groupID = Add("TestGroup", "GroupID", "GroupDescription", "RF")
+            Dim serviceGroupID = Add("ServiceTestGroup", "ServiceGroupID", "ServiceGroupDescription", "RF Service")
+            Dim testID = Add("Tests", "TestID", "Test", test, "Measurement", "S11", "TestDescription", test, "MeasurementDescription", "S11",
+                             "GroupID", groupID, "ServiceGroupID", serviceGroupID, "TestListModID", 1, "TestFlowID", 1, "ResultTypeID", resultType,
+                             "TestType", Adapter.ServiceTestType.PreCalOnly)
+            Dim specsID = Add("Specifications", "SpecsID", "TestID", testID, "TestSpecUpperLimit", -10.0, "TestSpecLowerLimit", -40.0,
+                              "SalesSpecUpperLimit", -12.0, "SalesSpecLowerLimit", -38.0, "SpecUnits", "dB")
+            Dim filterID = Add("ModelSpecsFilter", "FilterID", "MinSerialNumber", "0", "MaxSerialNumber", "99999999")
+            Add("ModelSpecsJoin", Nothing, "ModelID", modelID, "SpecsID", specsID, "Revision", 1, "FilterID", filterID,
+                station & "Test", True, station & "Sequence", sequence)
+            ' Where the test stands in the external (customer) reports.
+            Dim reportID = Add("ExtReportDetail", "ExtReportID", "GroupTitle", "RF Performance", "TestTitle", test, "ReportSequence", CStr(sequence))
+            Add("TestAttributes", Nothing, "ModelID", modelID, "TestID", testID, "TestKey", "ExtReportID", "TestValue", CStr(reportID))
+            Return (testID, specsID)
+        End Function
+
+        Public Function Product(modelID As Long, serial As String, status As Adapter.ProductStatus) As Long
+            Dim products As New DataTable
+            Assert.True(_adapter.GetTableColumnSchema(products, "Products"))
+            products.Rows.Add(products.NewRow())
+            products.Rows(0)("ModelID") = modelID
+            products.Rows(0)("SerialNumber") = serial
+            products.Rows(0)("Options") = "000"
+            products.Rows(0)("FWVersion") = "1.0.0"
+            products.Rows(0)("ProductStatus") = status
+            Assert.True(_adapter.AddProducts(products), String.Join(vbLf, Errors))
+            Dim productID As Long
+            Assert.True(_adapter.GetProductID(productID, serial, modelID, status))
+            Return productID
+        End Function
+
+        Public Sub Measurement(productID As Long, specsID As Long, result As Double, passed As Boolean, tested As Date)
+            Dim measurements As New DataTable
+            Assert.True(_adapter.GetTableColumnSchema(measurements, "Measurements"))
+            measurements.Rows.Add(measurements.NewRow())
+            With measurements.Rows(0)
+                !ProductID = productID
+                !SpecsID = specsID
+                !DateRevised = tested
+                !Passed = passed
+                !MoreTesting = False
+                !Result = result
+                !TestTime = 2.5
+                !Station = "STATION-1"
+                !LibraryVersion = "1.0"
+                !FirmwareVersion = "1.0.0"
+                !AMSVersion = "2.0"
+            End With
+            Assert.True(_adapter.AddMeasurements(measurements, New DataTable), String.Join(vbLf, Errors))
+        End Sub
+    End Class
+
+    ''' <summary>A calibration of model SVC100 S/N 5001 with one measured result of its Pre-Cal product.</summary>
+    Private Shared Function PreCalibration(rows As Rows, adapter As Adapter) As Long
+        Dim modelID = rows.Model("SVC100")
+        Dim specsID = rows.Spec(modelID, "Return Loss", "Service", 1).SpecsID
+        Dim productID = rows.Product(modelID, "5001", Adapter.ProductStatus.PreCal)
+        Dim calibration As New DataTable
+        Assert.True(adapter.GetTableColumnSchema(calibration, "Calibrations"))
+        calibration.Rows.Add(calibration.NewRow())
+        With calibration.Rows(0)
+            !ModelID = modelID
+            !SerialNumber = "5001"
+            !Customer = "Acme Labs"
+            !RendalorReference = "REF-77"
+            !CalStatus = Adapter.CalibrationStatus.PreCal
+            !CalDate = New Date(2026, 11, 2, 9, 0, 0)
+            !PreCalProductID = productID
+        End With
+        Assert.True(adapter.AddCalibration(calibration), String.Join(vbLf, rows.Errors))
+        rows.Measurement(productID, specsID, -21.5, True, New Date(2026, 11, 2, 10, 0, 0))
+        Return productID
+    End Function
+
+    <Fact>
+    Public Sub ViewCalibrationData_FromTheServiceStrip()
+        RunningProgram.Run(
+            Sub(program)
+                Dim adapter = Started(program).Form.GetAdapter()
+                Dim rows As New Rows(adapter)
+                PreCalibration(rows, adapter)
+
+                Using boxes As New MessageBoxes()
+                    ' View Data: the calibration chosen in the dialog opens in the calibration data viewer.
+                    Answer(Of frmSelectCalibration)(Sub(dialog)
+                                                        dialog.dgvCalInfoGrid.Rows(0).Selected = True
+                                                        Click(dialog, "ViewData_Click")
+                                                    End Sub)
+                    program.Invoke("btnViewReport_Click", Nothing, EventArgs.Empty)
+                    Dim viewer = boxes.Shown(Of frmDataViewerService)()
+                    Application.DoEvents()
+                    Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
+                    Assert.Equal({"Return Loss"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Test").Value)).ToArray())
+                    Assert.Equal(-21.5, CDbl(grid.Rows(0).Cells("Result").Value))
+                    Assert.Equal("SVC100 (S/N: 5001)", viewer.Text)
+                    Assert.Equal("PreCal", CType(RunningProgram.FieldOf(viewer, "tCalStep"), ToolStripItem).Text)
+                    viewer.Close()
+                End Using
+                Assert.Empty(rows.Errors)
+            End Sub)
+    End Sub
+
+End Class
