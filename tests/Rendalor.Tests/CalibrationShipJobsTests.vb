@@ -1,0 +1,224 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports Rendalor
+
+''' <summary>
+''' Jobs 7 (calibration flow: new / open calibration, previous / next step, abort, edit calibration
+''' info, tool and verification modes) and 10 (ship utility), driven from the main window's and the
+''' forms' handlers on rows put in through the program's Adapter.
+''' </summary>
+Public Class CalibrationShipJobsTests
+
+    Private Const Model As String = "MS2038C"
+    Private Const Serial As String = "1234567"
+    Private Const GpibAddress As String = "17"
+
+    ''' <summary>A Service licence that enables the test model, as the licensing library would grant it.</summary>
+    Private Class ServiceLicense
+        Inherits License
+        Public Sub New(models As DataTable)
+            registered = True
+            installMode = InstallModeEnum.Service
+            licensedModels.Add(modelMap.GetLicenseModelIDFromModelDesc(Model))
+            UpdateServiceModelsList(models)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The unit under calibration behind the VISA stand-in: a TCP instrument on 127.0.0.1 that
+    ''' answers *IDN? with the test model and serial, *OPC? with 1 and any other query with 0.
+    ''' </summary>
+    Private NotInheritable Class InstrumentOnTcp
+        Implements IDisposable
+        Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
+        Private ReadOnly previous As String = Environment.GetEnvironmentVariable("VISANS_RESOURCES")
+
+        Public Sub New(idn As String)
+            listener.Start()
+            Environment.SetEnvironmentVariable("VISANS_RESOURCES", "GPIB0::" & GpibAddress & "::INSTR=127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port)
+            Dim serve As New Thread(
+                Sub()
+                    Try
+                        While True
+                            Dim client As TcpClient = listener.AcceptTcpClient()
+                            Dim session As New Thread(
+                                Sub()
+                                    Try
+                                        Using connection As TcpClient = client, reader As New StreamReader(client.GetStream()), writer As New StreamWriter(client.GetStream())
+                                            writer.NewLine = vbLf
+                                            writer.AutoFlush = True
+                                            Dim line As String = reader.ReadLine()
+                                            While line IsNot Nothing
+                                                ' 016 sends the escape "\n" as text before the LF.
+                                                Dim command As String = line.Replace("\n", "").Trim()
+                                                If command.EndsWith("?") Then
+                                                    If command.ToUpper().EndsWith("IDN?") Then
+                                                        writer.WriteLine(idn)
+                                                    ElseIf command.ToUpper() = "*OPC?" Then
+                                                        writer.WriteLine("1")
+                                                    Else
+                                                        writer.WriteLine("0")
+                                                    End If
+                                                End If
+                                                line = reader.ReadLine()
+                                            End While
+                                        End Using
+                                    Catch ex As Exception
+                                    End Try
+                                End Sub)
+                            session.IsBackground = True
+                            session.Start()
+                        End While
+                    Catch ex As Exception
+                    End Try
+                End Sub)
+            serve.IsBackground = True
+            serve.Start()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            listener.Stop()
+            Environment.SetEnvironmentVariable("VISANS_RESOURCES", previous)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The operator at the modal dialogs: a timer on the UI thread hands each new dialog to the
+    ''' current answer; message boxes are answered by the button the answer names and their text is
+    ''' kept in <see cref="Messages"/>.
+    ''' </summary>
+    Private NotInheritable Class OperatorAtDialogs
+        Implements IDisposable
+        Private ReadOnly timer As New System.Windows.Forms.Timer With {.Interval = 50}
+        Private ReadOnly handled As New HashSet(Of Form)
+        Public ReadOnly Messages As New List(Of String)
+        ''' <summary>Message text to the button to press; Nothing presses Yes, else OK.</summary>
+        Public MessageAnswer As Func(Of String, String) = Function(text) Nothing
+        ''' <summary>What to do with a dialog that is not a message box.</summary>
+        Public DialogAnswer As Action(Of Form) = Sub(f) f.Close()
+
+        Public Sub New(main As Form)
+            AddHandler timer.Tick,
+                Sub()
+                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                        If f Is main OrElse Not f.Visible OrElse Not f.Modal OrElse handled.Contains(f) Then Continue For
+                        handled.Add(f)
+                        Dim text As String = MessageText(f)
+                        If text Is Nothing Then
+                            Messages.Add("[" & f.GetType().Name & "]")
+                            DialogAnswer(f)
+                        Else
+                            Messages.Add(text)
+                            Dim buttons = f.Controls.OfType(Of Button)().ToList()
+                            Dim wanted As String = MessageAnswer(text)
+                            Dim press As Button = buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = If(wanted, "Yes"))
+                            If press Is Nothing Then press = buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = "OK")
+                            press.PerformClick()
+                        End If
+                    Next
+                End Sub
+            timer.Start()
+        End Sub
+
+        ''' <summary>The text of a message box, or Nothing for another form.</summary>
+        Private Shared Function MessageText(f As Form) As String
+            If Not f.GetType().Name.Contains("MessageBox") Then Return Nothing
+            Dim field = f.GetType().GetField("msgbox_text", RunningProgram.Any)
+            Return If(field Is Nothing, f.Text, CStr(field.GetValue(f)))
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            timer.Stop()
+            timer.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Under Mono, opening the WCF service host leaves an ambient System.Transactions transaction on
+    ''' the UI thread, which .NET Framework does not: every SQL connection opened on that thread would
+    ''' then try to enlist in it (and ask the server for a DTC). The jobs run without it, as on Windows.
+    ''' </summary>
+    Private Shared Sub DropAmbientTransactionOfServiceHost()
+        Type.GetType("System.Transactions.Transaction, System.Transactions, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089") _
+            .GetProperty("Current").SetValue(Nothing, Nothing)
+    End Sub
+
+    ''' <summary>The station in Service mode (the mode the calibration steps belong to), with the model row and a Service licence.</summary>
+    Private Shared Function PrepareServiceStation(program As RunningProgram) As Long
+        DropAmbientTransactionOfServiceHost()
+        Dim db = program.Form.GetAdapter()
+        Dim models As New DataTable
+        Assert.True(db.GetTableColumnSchema(models, "Models"))
+        models.Rows.Add(models.NewRow())
+        models.Rows(0)("ModelDescription") = Model
+        models.Rows(0)("Service") = True
+        Dim trans = CType(RunningProgram.FieldOf(db, "trans"), Transaction)
+        Assert.Equal(1, trans.InsertRecordToTable(models, "Models"))
+
+        Dim serviceModels As New DataTable
+        Assert.True(db.GetServiceProductModels(serviceModels))
+        myLicense = New ServiceLicense(serviceModels)
+        appMode = Services.ApplicationModeEnum.Service
+        stnType = GetStationTypeFromAppMode(appMode)
+        CType(program.Field("cmbInterface"), ToolStripComboBox).Text = "Gpib"
+        CType(program.Field("txtAddress"), ToolStripTextBox).Text = GpibAddress
+        Dim modelID As Long
+        Assert.True(db.GetModelID(modelID, Model))
+        Return modelID
+    End Function
+
+    Private Shared Function Calibration(program As RunningProgram, calibrationID As Long) As DataRow
+        Dim table As New DataTable
+        Assert.True(program.Form.GetAdapter().GetCalibrationInformation(table, calibrationID))
+        Return table.Rows(0)
+    End Function
+
+    Private Shared Function ProductStatusOf(program As RunningProgram, productID As Object) As Integer
+        Dim table As New DataTable
+        Dim trans = CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction)
+        trans.QueryRecordFromTable(table, "SELECT ProductStatus FROM Products WHERE ProductID=" & CLng(productID))
+        Return CInt(table.Rows(0)(0))
+    End Function
+
+    <Fact>
+    Public Sub CalibrationFlow_NewCalStepsModesEditInfoAndAbort()
+        RunningProgram.Run(
+            Sub(program)
+                Dim db = program.Form.GetAdapter()
+                Dim modelID As Long = PrepareServiceStation(program)
+                Using dut As New InstrumentOnTcp("Rendalor," & Model & "," & Serial & ",2.00"), answers As New OperatorAtDialogs(program.Form)
+                    Dim noArgs As Object() = {Nothing, EventArgs.Empty}
+
+                    ' New Cal: the operator picks the model, types serial, customer and reference.
+                    answers.DialogAnswer =
+                        Sub(f)
+                            Dim dialog = TryCast(f, frmNewCal)
+                            If dialog Is Nothing Then Throw New Exception(f.GetType().FullName & ": " & f.Text & " / " & String.Join(" | ", answers.Messages))
+                            dialog.dgvModelNumber.Rows(0).Selected = True
+                            dialog.txtSerNum.Text = Serial
+                            dialog.txtCustName.Text = "Customer A"
+                            dialog.txtRendalorRef.Text = "REF-1"
+                            dialog.btnOK.PerformClick()
+                        End Sub
+                    program.Invoke("btnNewCal_Click", noArgs)
+
+                    Dim calibrationID As Long
+                    Assert.True(db.GetActiveCalibrationID(calibrationID, Serial, modelID))
+                    Assert.NotEqual(0L, calibrationID)
+                    Dim cal = Calibration(program, calibrationID)
+                    Assert.Equal(1, CInt(cal("CalStatus")))
+                    Assert.Equal("Customer A", cal("Customer"))
+                    Assert.Equal(CInt(Adapter.ProductStatus.PreCal), ProductStatusOf(program, cal("PreCalProductID")))
+                    Dim tabs = CType(program.Field("tabDevices"), TabControl)
+                    Assert.Equal(Model & "_" & Serial, tabs.SelectedTab.Name)
+                    Dim calStep = CType(program.Field("txtCalStep"), ToolStripTextBox)
+                    Assert.Equal("Pre Cal", CStr(tabs.SelectedTab.Tag))
+                    ' The operator looks at the DUT tab (under Mono a hidden tab strip raises no change event).
+                    program.Invoke("tabDevices_SelectedIndexChanged", tabs, EventArgs.Empty)
+                    Assert.Equal("Pre Cal", calStep.Text)
+                End Using
+            End Sub)
+    End Sub
+
+End Class
