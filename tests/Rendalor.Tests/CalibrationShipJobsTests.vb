@@ -217,6 +217,63 @@ Public Class CalibrationShipJobsTests
                     ' The operator looks at the DUT tab (under Mono a hidden tab strip raises no change event).
                     program.Invoke("tabDevices_SelectedIndexChanged", tabs, EventArgs.Empty)
                     Assert.Equal("Pre Cal", calStep.Text)
+
+                    ' Next step: Pre Cal to Repair and Adjustment (not closing the calibration at once), then Post Cal.
+                    answers.MessageAnswer = Function(text) If(text.StartsWith("All tests passed"), "No", "Yes")
+                    program.Invoke("btnNextCalStep_Click", noArgs)
+                    Assert.Equal("Repair and Adjustment", calStep.Text)
+                    cal = Calibration(program, calibrationID)
+                    Assert.Equal(2, CInt(cal("CalStatus")))
+                    Assert.Equal(CInt(Adapter.ProductStatus.MidCal), ProductStatusOf(program, cal("MidCalProductID")))
+                    program.Invoke("btnNextCalStep_Click", noArgs)
+                    Assert.Equal("Post Cal", calStep.Text)
+                    cal = Calibration(program, calibrationID)
+                    Assert.Equal(3, CInt(cal("CalStatus")))
+                    Dim postCalProduct = cal("PostCalProductID")
+                    Assert.Equal(CInt(Adapter.ProductStatus.PostCal), ProductStatusOf(program, postCalProduct))
+
+                    ' Previous step: back to Repair and Adjustment, the Post Cal product abandoned and unlinked.
+                    program.Invoke("btnPrevCalStep_Click", noArgs)
+                    Assert.Equal("Repair and Adjustment", calStep.Text)
+                    cal = Calibration(program, calibrationID)
+                    Assert.Equal(2, CInt(cal("CalStatus")))
+                    Assert.True(cal.IsNull("PostCalProductID"))
+                    Assert.Equal(CInt(Adapter.ProductStatus.Abandoned), ProductStatusOf(program, postCalProduct))
+
+                    ' Tool and verification modes: the DUT's worker switches its Repair and Adjustment test list.
+                    Dim worker = Function() workerLookup(Model & "_" & Serial)
+                    program.Invoke("btnVerifMode_Click", noArgs)
+                    Assert.True(worker().MidCalVerificationMode)
+                    Assert.True(CType(program.Field("btnVerifMode"), ToolStripButton).Checked)
+                    program.Invoke("btnToolMode_Click", noArgs)
+                    Assert.False(worker().MidCalVerificationMode)
+                    Assert.True(CType(program.Field("btnToolMode"), ToolStripButton).Checked)
+
+                    ' Edit calibration info: the dialog shows the active calibration and saves what the operator changes.
+                    Dim shown As String = Nothing
+                    answers.DialogAnswer =
+                        Sub(f)
+                            Dim dialog = CType(f, frmEditCalInfo)
+                            shown = dialog.txtCustName.Text & "/" & dialog.txtRendalorRef.Text
+                            dialog.txtCustName.Text = "Customer B"
+                            dialog.txtNotes.Text = "Cable replaced"
+                            dialog.btnOK.PerformClick()
+                        End Sub
+                    program.Invoke("btnEditCalInfo_Click", noArgs)
+                    Assert.Equal("Customer A/REF-1", shown)
+                    cal = Calibration(program, calibrationID)
+                    Assert.Equal("Customer B", cal("Customer"))
+                    Assert.Equal("Cable replaced", cal("Notes"))
+
+                    ' Abort: every product of the calibration abandoned, the calibration aborted, the DUT tab closed.
+                    answers.MessageAnswer = Function(text) "Yes"
+                    program.Invoke("btnAbortCal_Click", noArgs)
+                    cal = Calibration(program, calibrationID)
+                    Assert.Equal(5, CInt(cal("CalStatus")))
+                    Assert.Equal(CInt(Adapter.ProductStatus.Abandoned), ProductStatusOf(program, cal("PreCalProductID")))
+                    Assert.Equal(CInt(Adapter.ProductStatus.Abandoned), ProductStatusOf(program, cal("MidCalProductID")))
+                    Assert.Equal(0, workerLookup.Count)
+                    Assert.NotEqual(Model & "_" & Serial, tabs.SelectedTab.Name)
                 End Using
             End Sub)
     End Sub
