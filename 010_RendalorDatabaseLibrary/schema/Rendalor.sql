@@ -114,7 +114,7 @@ GO
 
 CREATE TABLE [dbo].[TestFlow] (
     [TestFlowID] int NOT NULL,
-    [TestFlowDescription] varchar(50) NULL,
+    [FlowDescription] varchar(50) NULL,
     [Aggregate] bit NULL,
     CONSTRAINT [PK_TestFlow] PRIMARY KEY CLUSTERED ([TestFlowID])
 )
@@ -122,7 +122,7 @@ GO
 
 CREATE TABLE [dbo].[TestResultType] (
     [ResultTypeID] int NOT NULL,
-    [ResultType] varchar(50) NULL,
+    [ResultTypeDescription] varchar(50) NULL,
     CONSTRAINT [PK_TestResultType] PRIMARY KEY CLUSTERED ([ResultTypeID])
 )
 GO
@@ -467,9 +467,9 @@ GO
 -- TestResultType, ProductStatus)
 INSERT INTO [dbo].[TestListModifiers] ([TestListModID], [TestListModifier]) VALUES (1, 'Normal'), (2, 'RunAlways'), (3, 'GroupDependent'), (4, 'Initialization'), (5, 'OptionalTest')
 GO
-INSERT INTO [dbo].[TestFlow] ([TestFlowID], [TestFlowDescription], [Aggregate]) VALUES (1, 'Model1', 0), (2, 'Model2', 1)
+INSERT INTO [dbo].[TestFlow] ([TestFlowID], [FlowDescription], [Aggregate]) VALUES (1, 'Model1', 0), (2, 'Model2', 1)
 GO
 INSERT INTO [dbo].[ProductStatus] ([StatusID], [StatusDescription]) VALUES (1, 'Uninitialized'), (2, 'Production'), (4, 'Shipped'), (8, 'PreCal'), (16, 'MidCal'), (32, 'PostCal'), (64, 'CalCompleted'), (128, 'Abandoned'), (258, 'Hold'), (512, 'Engineering'), (1024, 'Demo'), (2048, 'Dummy'), (4096, 'Quarantine'), (8192, 'Evaluation'), (16384, 'Trade_In')
 GO
-INSERT INTO [dbo].[TestResultType] ([ResultTypeID], [ResultType]) VALUES (1, 'PassFail'), (2, 'WorstCase'), (3, 'MeasurementFile'), (4, 'TestPoints'), (5, 'MeasurementFileOther'), (6, 'MeasurementFileMultiCols'), (7, 'MeasurementFileAggregate'), (8, 'Alignment'), (9, 'Calibration'), (10, 'Manufacturing'), (11, 'Operational')
+INSERT INTO [dbo].[TestResultType] ([ResultTypeID], [ResultTypeDescription]) VALUES (1, 'PassFail'), (2, 'WorstCase'), (3, 'MeasurementFile'), (4, 'TestPoints'), (5, 'MeasurementFileOther'), (6, 'MeasurementFileMultiCols'), (7, 'MeasurementFileAggregate'), (8, 'Alignment'), (9, 'Calibration'), (10, 'Manufacturing'), (11, 'Operational')
 GO

@@ -598,9 +598,10 @@ Partial Public Class frmMain
         Dim pageName As String = tabDevices.SelectedTab.Name
 
         ' AndAlso keeps workerLookup from being indexed for the placeholder page. Only a page with
-        ' a DUT opens the viewer filtered to its model, serial number and mode.
+        ' a DUT opens the viewer filtered to its model, serial number and the product status its
+        ' results are saved under (Engineering in Engineering mode, otherwise Production).
         If pageName <> DEFAULT_TAB_PAGE_NAME AndAlso workerLookup(pageName).DUT IsNot Nothing Then
-            dbView = New frmDataViewer(dbAdapter, workerLookup(pageName).DUT.ModelNumber, workerLookup(pageName).DUT.SerialNumber, appMode.ToString)
+            dbView = New frmDataViewer(dbAdapter, workerLookup(pageName).DUT.ModelNumber, workerLookup(pageName).DUT.SerialNumber, If(appMode = ApplicationModeEnum.Engineering, "Engineering", "Production"))
         Else
             dbView = New frmDataViewer(dbAdapter)
         End If

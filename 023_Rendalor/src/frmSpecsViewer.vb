@@ -225,7 +225,7 @@ Public Class frmSpecsViewer
             If Me.IsANonHeaderLinkCell(e) Then
                 ' Only rows of the TestPoints result type open the points window. A link click on
                 ' any other row logs its ResultTypeID and stops.
-                If DataGridViewer(RESULT_TYPE_DESC_COL_NAME, e.RowIndex).Value = DatabaseLibrary.Adapter.TestResultType.TestPoints.ToString Then
+                If CInt(DataGridViewer("ResultTypeID", e.RowIndex).Value) = DatabaseLibrary.Adapter.TestResultType.TestPoints Then
                     Dim ID As Long = CLng(DataGridViewer(TEST_ID_COL_NAME, e.RowIndex).Value)
                     Dim test As String = CStr(DataGridViewer(TEST_DESC_COL_NAME, e.RowIndex).Value)
                     Dim meas As String = CStr(DataGridViewer(MEAS_DESC_COL_NAME, e.RowIndex).Value)

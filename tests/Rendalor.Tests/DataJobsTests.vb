@@ -8,14 +8,14 @@ Imports Rendalor
 Public Class DataJobsTests
 
     ''' <summary>
-    ''' Answers the first form of type T that the next handler shows (modal or not), from a timer on
-    ''' the UI thread.
+    ''' Answers the first form of type T that the next handler shows, from a timer on the UI thread, once
+    ''' the form's own message loop runs it (not while a Load or a DoEvents pumps messages).
     ''' </summary>
     Private Shared Sub Answer(Of T As Form)(answerIt As Action(Of T))
         Dim timer As New Timer With {.Interval = 20}
         AddHandler timer.Tick, Sub()
                                    Dim shown = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
-                                   If shown Is Nothing Then Return
+                                   If shown Is Nothing OrElse New Diagnostics.StackTrace().GetFrames().Any(Function(f) f.GetMethod().Name = "DoEvents" OrElse f.GetMethod().Name = "OnLoad") Then Return
                                    timer.Dispose()
                                    answerIt(shown)
                                End Sub
@@ -43,6 +43,8 @@ Public Class DataJobsTests
     Private NotInheritable Class MessageBoxes
         Implements IDisposable
         Public ReadOnly Texts As New List(Of String)
+        ''' <summary>The button the operator presses on a question (none: the box is closed).</summary>
+        Public Reply As DialogResult = DialogResult.None
         Private ReadOnly _timer As New Timer With {.Interval = 20}
 
         Public Sub New()
@@ -50,6 +52,7 @@ Public Class DataJobsTests
                                         For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
                                             Dim text = box.GetType().GetFields(RunningProgram.Any).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(box)))
                                             Texts.Add(box.Text & ": " & String.Join(" | ", text))
+                                            box.DialogResult = Reply
                                             box.Close()
                                         Next
                                     End Sub
@@ -199,6 +202,65 @@ Public Class DataJobsTests
                     Assert.Equal("SVC100 (S/N: 5001)", viewer.Text)
                     Assert.Equal("PreCal", CType(RunningProgram.FieldOf(viewer, "tCalStep"), ToolStripItem).Text)
                     viewer.Close()
+                End Using
+                Assert.Empty(rows.Errors)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Production_AddDutViewDataAndSpecsReloadAndRemove()
+        RunningProgram.Run(
+            Sub(program)
+                Dim adapter = Started(program).Form.GetAdapter()
+                Dim rows As New Rows(adapter)
+                Dim modelID = rows.Model("PRD200")
+                Dim specsID = rows.Spec(modelID, "Insertion Loss", "Production", 1).SpecsID
+                Dim productID = rows.Product(modelID, "7001", Adapter.ProductStatus.Production)
+                rows.Measurement(productID, specsID, -0.75, True, New Date(2026, 12, 1, 8, 0, 0))
+                Dim tabs = CType(program.Field("tabDevices"), TabControl)
+
+                Using boxes As New MessageBoxes()
+                    ' Add DUT (Test > Production): model, serial number, interface and address chosen in the dialog.
+                    Answer(Of frmAddDUT)(Sub(dialog)
+                                             dialog.dgvModelNumber.Rows(0).Selected = True
+                                             dialog.cmbSN.Text = "7001"
+                                             dialog.cmbInterface.Text = "Tcpip"
+                                             dialog.txtAddress.Text = "127.0.0.1"
+                                             Click(dialog, "btnOK_Click")
+                                         End Sub)
+                    program.Invoke("ProductionToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal("PRD200_7001", tabs.SelectedTab.Name)
+                    Assert.Equal("PRD200 (S/N: 7001)", tabs.SelectedTab.Text)
+                    Dim tree = CType(RunningProgram.FieldOf(tabs.SelectedTab.Controls("PRD200_7001"), "tvTestStatus"), Rendalor.Forms.TreeView)
+                    Assert.Equal("Insertion Loss", tree.Nodes("RF").Nodes("Insertion Loss").Text)
+
+                    ' View Data: the DUT's latest results.
+                    Dim results As String() = Nothing
+                    Answer(Of frmDataViewer)(Sub(viewer)
+                                                 Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
+                                                 results = grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Format("{0}={1}", r.Cells("Test").Value, r.Cells("Result").Value)).ToArray()
+                                                 viewer.Close()
+                                             End Sub)
+                    program.Invoke("btnViewData_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal({"Insertion Loss=-0.75"}, results)
+
+                    ' View Specs: the model's specifications.
+                    Dim specs As String() = Nothing
+                    Answer(Of frmSpecsViewer)(Sub(viewer)
+                                                  Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
+                                                  specs = grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Format("{0} {1}..{2}", r.Cells("Test").Value, r.Cells("Lower Spec").Value, r.Cells("Upper Spec").Value)).ToArray()
+                                                  viewer.Close()
+                                              End Sub)
+                    program.Invoke("btnViewSpecs_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal({"Insertion Loss -40..-10"}, specs)
+
+                    ' Reload the test list, then remove the DUT (confirmed).
+                    program.Invoke("btnReload_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal(1, tree.Nodes("RF").Nodes.Count)
+                    boxes.Reply = DialogResult.Yes
+                    program.Invoke("btnRemoveDUT_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal("TabPage1", tabs.SelectedTab.Name)
+                    Assert.Empty(workerLookup)
                 End Using
                 Assert.Empty(rows.Errors)
             End Sub)
