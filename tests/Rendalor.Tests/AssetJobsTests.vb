@@ -258,4 +258,143 @@ Public Class AssetJobsTests
         End Using
     End Sub
 
+    ''' <summary>Inserts one row through the given Transaction (DataTable insert); gives back the last key of keyColumn.</summary>
+    Private Shared Function AddRow(trans As Transaction, table As String, keyColumn As String, ParamArray pairs As Object()) As Long
+        Dim t As New DataTable(table)
+        For i = 0 To pairs.Length - 1 Step 2
+            t.Columns.Add(CStr(pairs(i)), pairs(i + 1).GetType())
+        Next
+        t.Rows.Add(Enumerable.Range(0, pairs.Length \ 2).Select(Function(i) pairs(2 * i + 1)).ToArray())
+        Assert.Equal(1, trans.InsertRecordToTable(t, table))
+        If keyColumn Is Nothing Then Return 0
+        Dim key As New DataTable
+        trans.QueryRecordFromTable(key, "SELECT MAX(" & keyColumn & ") AS k FROM " & table)
+        Return CLng(key.Rows(0)("k"))
+    End Function
+
+    ''' <summary>A step that fills the open file dialog (any thread) with the file and opens it.</summary>
+    Private Shared Function ChooseFile(file As String) As Func(Of Boolean)
+        Return Function()
+                   Dim d = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm" AndAlso f.Visible)
+                   If d Is Nothing Then Return False
+                   d.Invoke(Sub()
+                                Dim all As New List(Of Control)
+                                Dim walk As Action(Of Control) = Sub(c)
+                                                                     all.Add(c)
+                                                                     For Each k As Control In c.Controls
+                                                                         walk(k)
+                                                                     Next
+                                                                 End Sub
+                                walk(d)
+                                Dim name = all.OfType(Of ComboBox)().First(Function(c) c.Parent Is d AndAlso c.GetType() Is GetType(ComboBox) AndAlso c.Text = "")
+                                name.Text = file
+                                all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                            End Sub)
+                   Return True
+               End Function
+    End Function
+
+    <Fact>
+    Public Sub CharacterizationUtility_CharacterizesThroughTheTestLibraryShowsDataAndSynchronizes()
+        Dim asset = NewAssetNumber(), model = "PS-" & asset
+        Using boxes As New MessageBoxes()
+            RunningProgram.Run(
+                Sub(program)
+                    ' The station's characterized asset, and the network characterization file.
+                    Dim station As New Transaction(GeStationDataMdbPath())
+                    Dim assetID = AddRow(station, "Assets", "AssetID", "AssetNumber", asset, "ModelNumber", model, "Manufacturer", "Maker",
+                                         "Description", "Power sensor", "SerialNumber", "S1", "IsCalRequired", False, "IsCharacterized", True,
+                                         "RemoteInterfaceType", "None", "CertificateType", CertNameNone())
+                    Dim network As New DataSet
+                    Dim info = network.Tables.Add("CharDataInfo")
+                    info.Columns.Add("InfoID", GetType(Integer)).AutoIncrement = True
+                    info.Columns("InfoID").Unique = True
+                    info.Columns.Add("AssetNumber", GetType(String)).MaxLength = 16
+                    info.Columns.Add("ModelNumber", GetType(String)).MaxLength = 20
+                    info.Columns.Add("DateCharacterized", GetType(DateTime))
+                    ' CharData has the station file's columns.
+                    Dim data As New DataTable
+                    station.QueryRecordFromTable(data, "SELECT * FROM CharData WHERE NULL=NULL", CommandBehavior.KeyInfo)
+                    data.TableName = "CharData"
+                    network.Tables.Add(data)
+                    Dim networkFile = Path.Combine(GetDirAllAssetsFromSettings(), "Characterization.mdb")
+                    Directory.CreateDirectory(GetDirAllAssetsFromSettings())
+                    Assert.True(New Builder().CreateAccessDBFromDataset(network, networkFile))
+
+                    ' The DESIGN test named after the model: 017's Characterization, importing a
+                    ' sensor cal-factor file.
+                    Dim db = CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction)
+                    Dim modelID = AddRow(db, "Models", "ModelID", "ModelDescription", "DESIGN")
+                    Dim groupID = AddRow(db, "TestGroup", "GroupID", "GroupDescription", "Characterization")
+                    Dim testID = AddRow(db, "Tests", "TestID", "Test", model, "Measurement", "Cal factor", "GroupID", CInt(groupID),
+                                        "TestListModID", 1, "TestFlowID", 1, "ResultTypeID", 1,
+                                        "LibraryName", "Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.dll",
+                                        "ClassName", "Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.Characterization",
+                                        "MethodName", "ImportSensorCharacterizationFile_HP")
+                    Dim specsID = AddRow(db, "Specifications", "SpecsID", "TestID", CInt(testID))
+                    AddRow(db, "ModelSpecsJoin", Nothing, "ModelID", CInt(modelID), "SpecsID", CInt(specsID), "ProductionTest", True, "ProductionSequence", 1)
+                    Dim setupID = AddRow(db, "TestSetup", "SetupID", "SetupDescription", "Sensor on the bench", "Equipment", "")
+                    AddRow(db, "TestSetupJoin", Nothing, "TestID", CInt(testID), "SetupID", CInt(setupID), "SetupSequence", 1)
+
+                    Dim csv = Path.Combine(GetDirAllAssetsFromSettings(), asset & ".csv")
+                    IO.File.WriteAllText(csv, "GHz,CF" & vbLf & "1,98.5" & vbLf & "2,97.25" & vbLf & "3,96.0" & vbLf)
+
+                    Dim shown As DataTable = Nothing
+                    Using s As New Script(
+                        OnWindow(Of frmCharacterizationUtility)(
+                            Sub(f)
+                                Dim list = Ctl(Of ListBox)(f, "lstAssets")
+                                list.SelectedItem = asset
+                                Assert.Equal("Date Characterized:  --/--/----", Ctl(Of Label)(f, "Label3").Text)
+                                Handle(f, "btnCharacterize_Click")
+                            End Sub),
+                        ChooseFile(csv),
+                        OnWindow(Of frmCharacterizationUtility)(
+                            Sub(f)
+                                ' The run ends when Characterize shows again; then View Data.
+                                Dim wait = Stopwatch.StartNew()
+                                While Not Ctl(Of Button)(f, "btnCharacterize").Visible AndAlso wait.Elapsed.TotalSeconds < 60
+                                    Application.DoEvents()
+                                    Threading.Thread.Sleep(20)
+                                End While
+                                Using viewer As New Script(Function()
+                                                               Dim v = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Text = "Characterization: " & asset)
+                                                               If v Is Nothing OrElse Not v.Visible Then Return False
+                                                               shown = CType(v.Controls.OfType(Of DataGridView)().Single().DataSource, DataTable)
+                                                               v.Close()
+                                                               Return True
+                                                           End Function)
+                                    Handle(f, "btnViewData_Click")
+                                End Using
+                                f.Close()
+                            End Sub))
+                        program.Invoke("CharUtilityToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                    End Using
+                    Assert.Contains("Completed characterizing '" & asset & "'", String.Join(vbLf, boxes.Texts))
+
+                    ' The local data the test library wrote, as View Data showed it.
+                    Assert.Equal({1000000000.0, 2000000000.0, 3000000000.0}, shown.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("Frequency"))).OrderBy(Function(x) x).ToArray())
+                    ' Synchronized after the dialog: the network file now holds the asset's info and data.
+                    Dim remote As New Transaction(networkFile)
+                    Dim remoteInfo As New DataTable, remoteData As New DataTable
+                    remote.QueryRecordFromTable(remoteInfo, "SELECT * FROM CharDataInfo")
+                    remote.QueryRecordFromTable(remoteData, "SELECT * FROM CharData")
+                    Dim uploaded = remoteInfo.Select("AssetNumber = '" & asset & "'").Single()
+                    Assert.Equal(model, uploaded("ModelNumber"))
+                    Assert.Equal(3, remoteData.Select("InfoID = " & uploaded("InfoID").ToString()).Length)
+
+                    ' The station file as it was: the program's own deletes.
+                    Dim localInfo As New DataTable
+                    station.QueryRecordFromTable(localInfo, "SELECT * FROM CharDataInfo")
+                    Dim charTrans = GetType(frmCharacterizationUtility).GetNestedType("CharacterizationTransaction", RunningProgram.Any)
+                    Dim charLocal = Activator.CreateInstance(charTrans, GeStationDataMdbPath())
+                    For Each r In localInfo.Select("AssetID = " & assetID)
+                        charTrans.GetMethod("DeleteDataAndInfo").Invoke(charLocal, {CLng(r("InfoID"))})
+                    Next
+                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                End Sub)
+        End Using
+    End Sub
+
 End Class
