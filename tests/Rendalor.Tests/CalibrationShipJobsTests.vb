@@ -95,8 +95,11 @@ Public Class CalibrationShipJobsTests
         Public ReadOnly Messages As New List(Of String)
         ''' <summary>Message text to the button to press; Nothing presses Yes, else OK.</summary>
         Public MessageAnswer As Func(Of String, String) = Function(text) Nothing
-        ''' <summary>What to do with a dialog that is not a message box.</summary>
-        Public DialogAnswer As Action(Of Form) = Sub(f) f.Close()
+        ''' <summary>What to do with a dialog that is not a message box; False: not ready yet, ask again.</summary>
+        Public DialogAnswer As Func(Of Form, Boolean) = Function(f)
+                                                             f.Close()
+                                                             Return True
+                                                         End Function
 
         Public Sub New(main As Form)
             AddHandler timer.Tick,
@@ -106,8 +109,7 @@ Public Class CalibrationShipJobsTests
                         handled.Add(f)
                         Dim text As String = MessageText(f)
                         If text Is Nothing Then
-                            Messages.Add("[" & f.GetType().Name & "]")
-                            DialogAnswer(f)
+                            If DialogAnswer(f) Then Messages.Add("[" & f.GetType().Name & "]") Else handled.Remove(f)
                         Else
                             Messages.Add(text)
                             Dim buttons = f.Controls.OfType(Of Button)().ToList()
@@ -181,6 +183,38 @@ Public Class CalibrationShipJobsTests
         Return CInt(table.Rows(0)(0))
     End Function
 
+    ''' <summary>A calibration left open at Pre Cal by an earlier session, with its Pre Cal product.</summary>
+    Private Shared Function OpenCalibration(program As RunningProgram, modelID As Long) As Long
+        Dim db = program.Form.GetAdapter()
+        Dim cal As New DataTable
+        Assert.True(db.GetTableColumnSchema(cal, "Calibrations"))
+        Dim row = cal.NewRow()
+        row("ModelID") = modelID
+        row("SerialNumber") = Serial
+        row("Customer") = "Customer A"
+        row("RendalorReference") = "REF-1"
+        row("CalStatus") = 1
+        row("CalDate") = Date.Now
+        cal.Rows.Add(row)
+        Assert.True(db.AddCalibration(cal))
+        Dim products As New DataTable
+        Assert.True(db.GetTableColumnSchema(products, "Products"))
+        Dim product = products.NewRow()
+        product("ModelID") = modelID
+        product("SerialNumber") = Serial
+        product("Options") = ""
+        product("FWVersion") = "2.00"
+        product("FirstPassYield") = True
+        product("ProductStatus") = Adapter.ProductStatus.PreCal
+        products.Rows.Add(product)
+        Assert.True(db.AddProducts(products))
+        Dim productID, calibrationID As Long
+        Assert.True(db.GetProductID(productID, Serial, modelID, Adapter.ProductStatus.PreCal))
+        Assert.True(db.GetActiveCalibrationID(calibrationID, Serial, modelID))
+        Assert.True(db.SetCalibrationField(calibrationID, "PreCalProductID", productID))
+        Return calibrationID
+    End Function
+
     <Fact>
     Public Sub CalibrationFlow_NewCalStepsModesEditInfoAndAbort()
         RunningProgram.Run(
@@ -192,15 +226,16 @@ Public Class CalibrationShipJobsTests
 
                     ' New Cal: the operator picks the model, types serial, customer and reference.
                     answers.DialogAnswer =
-                        Sub(f)
-                            Dim dialog = TryCast(f, frmNewCal)
-                            If dialog Is Nothing Then Throw New Exception(f.GetType().FullName & ": " & f.Text & " / " & String.Join(" | ", answers.Messages))
+                        Function(f)
+                            Dim dialog = CType(f, frmNewCal)
+                            If dialog.dgvModelNumber.Rows.Count = 0 Then Return False
                             dialog.dgvModelNumber.Rows(0).Selected = True
                             dialog.txtSerNum.Text = Serial
                             dialog.txtCustName.Text = "Customer A"
                             dialog.txtRendalorRef.Text = "REF-1"
                             dialog.btnOK.PerformClick()
-                        End Sub
+                            Return True
+                        End Function
                     program.Invoke("btnNewCal_Click", noArgs)
 
                     Dim calibrationID As Long
@@ -252,13 +287,14 @@ Public Class CalibrationShipJobsTests
                     ' Edit calibration info: the dialog shows the active calibration and saves what the operator changes.
                     Dim shown As String = Nothing
                     answers.DialogAnswer =
-                        Sub(f)
+                        Function(f)
                             Dim dialog = CType(f, frmEditCalInfo)
                             shown = dialog.txtCustName.Text & "/" & dialog.txtRendalorRef.Text
                             dialog.txtCustName.Text = "Customer B"
                             dialog.txtNotes.Text = "Cable replaced"
                             dialog.btnOK.PerformClick()
-                        End Sub
+                            Return True
+                        End Function
                     program.Invoke("btnEditCalInfo_Click", noArgs)
                     Assert.Equal("Customer A/REF-1", shown)
                     cal = Calibration(program, calibrationID)
@@ -274,6 +310,53 @@ Public Class CalibrationShipJobsTests
                     Assert.Equal(CInt(Adapter.ProductStatus.Abandoned), ProductStatusOf(program, cal("MidCalProductID")))
                     Assert.Equal(0, workerLookup.Count)
                     Assert.NotEqual(Model & "_" & Serial, tabs.SelectedTab.Name)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OpenCal_ContinuesTheOpenCalibration_NewCalRefusesASecond()
+        RunningProgram.Run(
+            Sub(program)
+                Dim modelID As Long = PrepareServiceStation(program)
+                Dim calibrationID As Long = OpenCalibration(program, modelID)
+                Using dut As New InstrumentOnTcp("Rendalor," & Model & "," & Serial & ",2.00"), answers As New OperatorAtDialogs(program.Form)
+                    Dim noArgs As Object() = {Nothing, EventArgs.Empty}
+
+                    ' New Cal on a unit whose calibration is open: refused, nothing written, no DUT tab.
+                    answers.DialogAnswer =
+                        Function(f)
+                            Dim dialog = CType(f, frmNewCal)
+                            If dialog.dgvModelNumber.Rows.Count = 0 Then Return False
+                            dialog.dgvModelNumber.Rows(0).Selected = True
+                            dialog.txtSerNum.Text = Serial
+                            dialog.btnOK.PerformClick()
+                            Return True
+                        End Function
+                    program.Invoke("btnNewCal_Click", noArgs)
+                    Assert.Contains(answers.Messages, Function(m) m.StartsWith("There is already a calibration open for this unit."))
+                    Assert.Equal(0, workerLookup.Count)
+
+                    ' Open Cal: the operator picks the open calibration; the DUT tab opens at its step.
+                    Dim offered As Integer
+                    answers.DialogAnswer =
+                        Function(f)
+                            Dim dialog = CType(f, frmOpenCal)
+                            If dialog.dgvCalibrationsGrid.Rows.Count = 0 Then Return False
+                            offered = dialog.dgvCalibrationsGrid.Rows.Count
+                            dialog.dgvCalibrationsGrid.Rows(0).Selected = True
+                            dialog.btnOK.PerformClick()
+                            Return True
+                        End Function
+                    program.Invoke("btnOpenCal_Click", noArgs)
+                    Assert.Equal(1, offered)
+                    Dim tabs = CType(program.Field("tabDevices"), TabControl)
+                    Assert.Equal(Model & "_" & Serial, tabs.SelectedTab.Name)
+                    Assert.Equal("Pre Cal", CStr(tabs.SelectedTab.Tag))
+                    Assert.True(CType(program.Field("CalibrationControlToolStrip"), ToolStrip).Enabled)
+                    Dim active As Long
+                    Assert.True(program.Form.GetAdapter().GetActiveCalibrationID(active, Serial, modelID))
+                    Assert.Equal(calibrationID, active)
                 End Using
             End Sub)
     End Sub
