@@ -397,4 +397,50 @@ Public Class AssetJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SelectEquipment_AsksWhichAssetWhenMoreAreFreeThanTheSetupNeeds()
+        Dim first = NewAssetNumber(), second = NewAssetNumber(), model = "SG-" & first
+        Using boxes As New MessageBoxes()
+            RunningProgram.Run(
+                Sub(program)
+                    ' Load's last step after the user interface: the USB busy light (its stand-in).
+                    program.SetField("busylight", Activator.CreateInstance(GetType(frmMain).GetField("busylight", RunningProgram.Any).FieldType))
+                    Dim station As New Transaction(GeStationDataMdbPath())
+                    For Each a In {first, second}
+                        AddRow(station, "Assets", Nothing, "AssetNumber", a, "ModelNumber", model, "Manufacturer", "Maker", "Description", "Signal generator",
+                               "SerialNumber", a, "IsCalRequired", False, "IsCharacterized", False, "RemoteInterfaceType", "None", "CertificateType", CertNameNone())
+                    Next
+                    Try
+                        Dim manager = CType(program.Field("stationMgr"), StationManager)
+                        Dim allocated As Dictionary(Of Long, List(Of List(Of Object))) = Nothing
+                        Dim reason As String = ""
+                        Dim listed As String() = Nothing
+                        Using s As New Script(OnWindow(Of frmSelectEquipment)(
+                            Sub(d)
+                                Dim choices = CType(Ctl(Of GroupBox)(d, "grpExtraAssets").Controls(model), CheckedListBox)
+                                listed = choices.Items.Cast(Of String).ToArray()
+                                ' None ticked: the count rule keeps the dialog open.
+                                Handle(d, "btnAccept_Click")
+                                Assert.True(d.Visible)
+                                choices.SetItemChecked(Array.IndexOf(listed, second), True)
+                                Handle(d, "btnAccept_Click")
+                            End Sub))
+                            Assert.True(manager.AllocateAssets(New Dictionary(Of Long, String) From {{7, model}}, allocated, reason), reason)
+                        End Using
+                        Assert.Equal({first, second}, listed.OrderBy(Function(a) a <> first).ToArray())
+                        Assert.Contains("Select 1 asset numbers from equipment model '" & model & "'", boxes.Texts.Single())
+                        Assert.Equal(second, allocated(7).Single()(3))
+                        Assert.True(manager.IsAssetInUse(second))
+                        Assert.False(manager.IsAssetInUse(first))
+                        manager.ReleaseAssets()
+                    Finally
+                        Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                        For Each a In {first, second}
+                            local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
+                        Next
+                    End Try
+                End Sub)
+        End Using
+    End Sub
+
 End Class
