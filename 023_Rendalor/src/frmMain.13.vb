@@ -190,9 +190,9 @@ Partial Public Class frmMain
             SQLWhere = Mid(SQLWhere, 1, SQLWhere.Length - 4) ' Remove the last " OR " from the string
             SQLWhere &= ")"
 
-            ' Get the start date and end date
-            dateFrom = (frmTestTime.dateFrom.Text)
-            dateTo = (frmTestTime.dateTo.Text)
+            ' The start and end dates as the pickers show them (short format); a closed dialog's picker Text is empty under Mono
+            dateFrom = frmTestTime.dateFrom.Value.ToShortDateString()
+            dateTo = frmTestTime.dateTo.Value.ToShortDateString()
             SQLWhere += " AND ShippedDate >= '" & dateFrom.Replace("'", "''") & "' AND ShippedDate <= '" & dateTo.Replace("'", "''") & "'"
             ' Checked items and date texts are copied before Dispose, so the form is not needed
             ' afterwards.

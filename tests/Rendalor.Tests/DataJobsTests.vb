@@ -266,4 +266,63 @@ Public Class DataJobsTests
             End Sub)
     End Sub
 
+    ''' <summary>Chooses the model and serial number in the report dialog and presses OK.</summary>
+    Private Shared Sub ChooseUnit(model As String, serial As String)
+        Answer(Of frmSelectModelSerialNumber)(Sub(dialog)
+                                                  dialog.cmbModel.SelectedItem = model
+                                                  dialog.cmbSN.SelectedItem = serial
+                                                  Click(dialog, "OK_Button_Click")
+                                              End Sub)
+    End Sub
+
+    ''' <summary>The title of the report viewer the job showed and the rows of the report's data; closes it.</summary>
+    Private Shared Function ReportShown(boxes As MessageBoxes) As String
+        Dim viewer = boxes.Shown(Of frmReportViewer)()
+        Dim report = RunningProgram.FieldOf(RunningProgram.FieldOf(viewer, "CrystalReportViewer1"), "ReportSource")
+        ReportShown = viewer.Text & ": " & CType(RunningProgram.FieldOf(report, "DataSource"), DataTable).Rows.Count
+        viewer.Close()
+    End Function
+
+    <Fact>
+    Public Sub Reports_ManufacturingTestTimeAndOption99And97()
+        RunningProgram.Run(
+            Sub(program)
+                Dim adapter = Started(program).Form.GetAdapter()
+                Dim rows As New Rows(adapter)
+                Dim modelID = rows.Add("Models", "ModelID", "ModelDescription", "OPT300", "ExtProductDescription", "Vector network analyser")
+                Dim specsID = rows.Spec(modelID, "Return Loss", "Production", 1).SpecsID
+                ' A unit shipped a few days ago, with its latest result, and the completed product record
+                ' the customer reports read.
+                Dim shipped = rows.Product(modelID, "9001", Adapter.ProductStatus.Shipped)
+                rows.Measurement(shipped, specsID, -22.0, True, Date.Today.AddDays(-4))
+                Assert.True(adapter.SetManufacturingField(shipped, "ShippedDate", Date.Today.AddDays(-3).ToString()))
+                rows.Product(modelID, "9001", Adapter.ProductStatus.Complete)
+
+                Using boxes As New MessageBoxes()
+                    ' Reports > Shipped Test Report: the unit's latest results.
+                    ChooseUnit("OPT300", "9001")
+                    program.Invoke("ShippedTestReportToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal("Manufacturing Test Report (OPT300 S/N: 9001): 1", ReportShown(boxes))
+
+                    ' Reports > Test Time Report: the shipped units of the models checked, over the last month.
+                    Answer(Of frmSelectTestTimeReportParam)(Sub(dialog)
+                                                                dialog.chkListModel.SetItemChecked(dialog.chkListModel.Items.IndexOf("OPT300"), True)
+                                                                dialog.btnOK.PerformClick()
+                                                            End Sub)
+                    program.Invoke("TestTimeReportToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal("Test Time Report: 1", ReportShown(boxes))
+
+                    ' Reports > Option 99 and Option 97: the customer reports of the unit.
+                    ChooseUnit("OPT300", "9001")
+                    program.Invoke("CustomerTestReportOption99ToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal("Option 99 Report (OPT300 S/N: 9001): 1", ReportShown(boxes))
+                    ChooseUnit("OPT300", "9001")
+                    program.Invoke("AccreditedCalTestReportOption97ToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                    Assert.Equal("Option 97 Report (OPT300 S/N: 9001): 1", ReportShown(boxes))
+                    Assert.Empty(boxes.Texts)
+                End Using
+                Assert.Empty(rows.Errors)
+            End Sub)
+    End Sub
+
 End Class
