@@ -234,7 +234,8 @@ Public Class DataJobsTests
                     Dim tree = CType(RunningProgram.FieldOf(tabs.SelectedTab.Controls("PRD200_7001"), "tvTestStatus"), Rendalor.Forms.TreeView)
                     Assert.Equal("Insertion Loss", tree.Nodes("RF").Nodes("Insertion Loss").Text)
 
-                    ' View Data: the DUT's latest results.
+                    ' View Data, as on a production station (Normal mode): the DUT's latest production results.
+                    appMode = Services.ApplicationModeEnum.Normal
                     Dim results As String() = Nothing
                     Answer(Of frmDataViewer)(Sub(viewer)
                                                  Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
@@ -242,6 +243,7 @@ Public Class DataJobsTests
                                                  viewer.Close()
                                              End Sub)
                     program.Invoke("btnViewData_Click", Nothing, EventArgs.Empty)
+                    appMode = Services.ApplicationModeEnum.Simulation
                     Assert.Equal({"Insertion Loss=-0.75"}, results)
 
                     ' View Specs: the model's specifications.
