@@ -2,8 +2,8 @@ Imports Rendalor
 
 ''' <summary>
 ''' The data jobs of the main window on rows the test saves through the program's Adapter: the
-''' calibration data viewer and service report, the production DUT tabs with their data and specs
-''' viewers, and the reports menu.
+''' calibration data viewer (the service report beside it needs a default printer to choose its paper),
+''' the production DUT tabs with their data and specs viewers, and the reports menu.
 ''' </summary>
 Public Class DataJobsTests
 
@@ -188,7 +188,7 @@ Public Class DataJobsTests
                 PreCalibration(rows, adapter)
 
                 Using boxes As New MessageBoxes()
-                    ' View Data: the calibration chosen in the dialog opens in the calibration data viewer.
+                    ' View Data/Report, View Data: the calibration chosen in the dialog opens in the data viewer.
                     Answer(Of frmSelectCalibration)(Sub(dialog)
                                                         dialog.dgvCalInfoGrid.Rows(0).Selected = True
                                                         Click(dialog, "ViewData_Click")
