@@ -443,4 +443,50 @@ Public Class AssetJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AssetUtility_ImportsVerificationKitDataOnce()
+        Dim sn = NewAssetNumber()
+        Dim ini = Path.Combine(Path.GetTempPath(), "hjE-" & sn, "VerKitInfo.ini")
+        Directory.CreateDirectory(Path.GetDirectoryName(ini))
+        IO.File.WriteAllLines(ini, {"[Kit]", "KitSerNO=" & sn, "connectorType=N", "kitModel=3663",
+                                    "20dBOffsetModel=42N50-20", "20dBOffsetSerNo=" & sn & "A",
+                                    "AirlineModelNumber=SC7", "AirlineSerNO=" & sn & "B"})
+        Dim settings = Global.Rendalor.My.MySettings.Default
+        Using boxes As New MessageBoxes()
+            RunningProgram.Run(
+                Sub(program)
+                    settings("AssetTracking") = False
+                    settings("UseMETrack") = False
+                    Dim import As Action(Of frmAssetUtility) =
+                        Sub(f)
+                            Using kitDialog As New Script(OnWindow(Of frmVNAKitData)(
+                                Sub(d)
+                                    Using browse As New Script(ChooseFile(ini))
+                                        Handle(d, "btnBrowse_Click")
+                                    End Using
+                                    d.btnOK.PerformClick()
+                                End Sub))
+                                Handle(f, "btnImportKit_Click")
+                            End Using
+                        End Sub
+                    ' Imported twice: the second time every kit item is already listed.
+                    AssetUtility(program, Sub(f)
+                                              import(f)
+                                              import(f)
+                                              Handle(f, "btnAccept_Click")
+                                          End Sub)
+                    Dim kit = StationAsset(sn).Single(), offset = StationAsset(sn & "A").Single(), airline = StationAsset(sn & "B").Single()
+                    Assert.Equal({"3663", "N Verification Kit", "Rendalor"}, {kit("ModelNumber"), kit("Description"), kit("Manufacturer")})
+                    Assert.Equal({"42N50-20", "20 dB Offset"}, {offset("ModelNumber"), offset("Description")})
+                    Assert.Equal({"SC7", "Airline", sn & "B"}, {airline("ModelNumber"), airline("Description"), airline("SerialNumber")})
+                    Assert.Equal({"Verification kit assets import is complete.", "Verification kit assets import is complete."}, boxes.Texts.Select(Function(t) t.Substring(t.IndexOf("Verification kit"), 43)))
+
+                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                    For Each a In {sn, sn & "A", sn & "B"}
+                        local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
+                    Next
+                End Sub)
+        End Using
+    End Sub
+
 End Class
