@@ -489,4 +489,53 @@ Public Class AssetJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StartChecks_ReportExpiredAndExpiringCalibrationsAndCharacterizations()
+        Dim tag = NewAssetNumber()
+        Dim names = {"E", "W", "F", "N", "C0", "C175", "C10"}.Select(Function(n) tag & n).ToArray()
+        RunningProgram.Run(
+            Sub(program)
+                Dim station As New Transaction(GeStationDataMdbPath())
+                Dim ids As New Dictionary(Of String, Long)
+                ' Calibration: expired yesterday, due in 3 days, due in 10 days, past but not required.
+                For Each a In {New Object() {names(0), True, -1}, New Object() {names(1), True, 3}, New Object() {names(2), True, 10}, New Object() {names(3), False, -30},
+                               New Object() {names(4), False, 30}, New Object() {names(5), False, 30}, New Object() {names(6), False, 30}}
+                    ids(CStr(a(0))) = AddRow(station, "Assets", "AssetID", "AssetNumber", a(0), "ModelNumber", "M" & a(0), "Manufacturer", "Maker", "SerialNumber", "1",
+                                             "IsCalRequired", a(1), "IsCharacterized", CStr(a(0)).Contains(tag & "C"), "CalDueDate", Date.Today.AddDays(CInt(a(2))),
+                                             "RemoteInterfaceType", "None", "CertificateType", CertNameNone())
+                Next
+                ' Characterization: never, 175 days ago, 10 days ago.
+                AddRow(station, "CharDataInfo", Nothing, "AssetID", CInt(ids(names(5))), "DateCharacterized", Date.Now.AddDays(-175))
+                AddRow(station, "CharDataInfo", Nothing, "AssetID", CInt(ids(names(6))), "DateCharacterized", Date.Now.AddDays(-10))
+                Try
+                    program.Invoke("VerifyAssetInformation")
+                    Dim log = CType(RunningProgram.FieldOf(program.Field("DeviceStatus1"), "rtbActivityLog"), RichTextBox).Text
+                    ' Each listed asset under the heading that last precedes it.
+                    Dim found As New Dictionary(Of String, String), heading = ""
+                    For Each line In log.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                        If Not line.StartsWith(vbTab) Then heading = line : Continue For
+                        For Each n In names.Where(Function(x) line.Contains(x & ":"))
+                            found(n) = heading
+                        Next
+                    Next
+                    Assert.Equal({names(0), names(1), names(4), names(5)}, found.Keys.OrderBy(Function(n) Array.IndexOf(names, n)).ToArray())
+                    Assert.EndsWith("The following assets' calibrations have expired:", found(names(0)))
+                    Assert.EndsWith("The following assets' calibrations will expire this week:", found(names(1)))
+                    Assert.Contains("missing or have expired", found(names(4)))
+                    Assert.Contains("characterization tables for the following assets will expire this week", found(names(5)))
+                Finally
+                    Dim infos As New DataTable
+                    station.QueryRecordFromTable(infos, "SELECT * FROM CharDataInfo")
+                    Dim charTrans = GetType(frmCharacterizationUtility).GetNestedType("CharacterizationTransaction", RunningProgram.Any)
+                    For Each r In infos.Rows.Cast(Of DataRow).Where(Function(x) ids.ContainsValue(CLng(x("AssetID"))))
+                        charTrans.GetMethod("DeleteDataAndInfo").Invoke(Activator.CreateInstance(charTrans, GeStationDataMdbPath()), {CLng(r("InfoID"))})
+                    Next
+                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                    For Each a In names
+                        local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
+                    Next
+                End Try
+            End Sub)
+    End Sub
+
 End Class
