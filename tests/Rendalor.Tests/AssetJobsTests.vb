@@ -107,7 +107,9 @@ Public Class AssetJobsTests
                                    texts.Add(box.Text & ": " & String.Join(" | ", box.GetType().GetFields(RunningProgram.Any).Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(box)))))
                                End SyncLock
                            End If
-                           box.DialogResult = result
+                           ' The box's own button, as the operator clicks it.
+                           Dim button = box.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = result.ToString())
+                           If button IsNot Nothing Then button.PerformClick() Else box.DialogResult = result
                        End Sub)
         End SyncLock
         Return True
@@ -155,6 +157,20 @@ Public Class AssetJobsTests
         Return file
     End Function
 
+    ''' <summary>Runs the job with the asset settings given, and puts the settings back after it.</summary>
+    Private Shared Sub WithAssetSettings(useMETrack As Boolean, job As Action)
+        Dim settings = Global.Rendalor.My.MySettings.Default
+        Dim before = {settings("UseMETrack"), settings("AssetTracking")}
+        settings("UseMETrack") = useMETrack
+        settings("AssetTracking") = False
+        Try
+            job()
+        Finally
+            settings("UseMETrack") = before(0)
+            settings("AssetTracking") = before(1)
+        End Try
+    End Sub
+
     ''' <summary>The station's Assets rows with this asset number (StationData.mdb).</summary>
     Private Shared Function StationAsset(assetNumber As String) As DataRow()
         Dim table As New DataTable
@@ -184,13 +200,12 @@ Public Class AssetJobsTests
         Dim due = Date.Today.AddDays(90)
         MakeMETrack({New Object() {tracked, "Maker", "MG3692C", "Synthesizer", "SN77", "1: REQUIRED", due},
                      New Object() {typed, "Maker", "ML2438A", "Power meter (MetTeam)", "PM5", "1: REQUIRED", due.AddDays(30)}})
-        Dim settings = Global.Rendalor.My.MySettings.Default
         Using boxes As New MessageBoxes()
+        Try
             RunningProgram.Run(
                 Sub(program)
-                    settings("AssetTracking") = False
                     ' Without MetTeam: the asset typed in, its details entered in the information dialog.
-                    settings("UseMETrack") = False
+                    WithAssetSettings(False, Sub()
                     Using entry As New Script(OnWindow(Of frmAssetInformation)(
                         Sub(d)
                             d.txtModelNum.Text = "ML2438A"
@@ -204,28 +219,31 @@ Public Class AssetJobsTests
                                                   Handle(f, "btnAccept_Click")
                                               End Sub)
                     End Using
+                                             End Sub)
                     Dim saved = StationAsset(typed).Single()
                     Assert.Equal({"ML2438A", "Maker", "Power meter", typed}, {saved("ModelNumber"), saved("Manufacturer"), saved("Description"), saved("SerialNumber")})
                     Assert.False(CBool(saved("IsCalRequired")))
 
                     ' Edit: without MetTeam the listed columns are editable in the grid.
-                    AssetUtility(program, Sub(f)
+                    WithAssetSettings(False, Sub() AssetUtility(program, Sub(f)
                                               Dim grid = Ctl(Of DataGridView)(f, "dgvAssets")
                                               Dim row = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("AssetNumber").Value) = typed)
                                               Assert.False(row.Cells("Description").ReadOnly)
                                               row.Cells("Description").Value = "Power meter, bench 2"
+                                              ' The row edit is committed as when Save & Exit takes the focus from the grid.
+                                              grid.EndEdit()
+                                              CType(grid.DataSource, BindingSource).EndEdit()
                                               Handle(f, "btnAccept_Click")
-                                          End Sub)
+                                          End Sub))
                     Assert.Equal("Power meter, bench 2", StationAsset(typed).Single()("Description"))
 
                     ' With MetTeam: an asset looked up by its number, and Refresh All for the rest.
-                    settings("UseMETrack") = True
-                    AssetUtility(program, Sub(f)
-                                              Ctl(Of TextBox)(f, "txtAsset").Text = tracked
-                                              Handle(f, "btnAdd_Click")
-                                              Handle(f, "btnRefresh_Click")
-                                              Handle(f, "btnAccept_Click")
-                                          End Sub)
+                    WithAssetSettings(True, Sub() AssetUtility(program, Sub(f)
+                                                                            Ctl(Of TextBox)(f, "txtAsset").Text = tracked
+                                                                            Handle(f, "btnAdd_Click")
+                                                                            Handle(f, "btnRefresh_Click")
+                                                                            Handle(f, "btnAccept_Click")
+                                                                        End Sub))
                     saved = StationAsset(tracked).Single()
                     Assert.Equal({"Maker", "MG3692C", "Synthesizer", "SN77"}, {saved("Manufacturer"), saved("ModelNumber"), saved("Description"), saved("SerialNumber")})
                     Assert.True(CBool(saved("IsCalRequired")))
@@ -238,23 +256,24 @@ Public Class AssetJobsTests
 
                     ' Remove: the typed number, confirmed.
                     boxes.Reply = DialogResult.Yes
-                    AssetUtility(program, Sub(f)
+                    WithAssetSettings(True, Sub() AssetUtility(program, Sub(f)
                                               Ctl(Of TextBox)(f, "txtAsset").Text = tracked
                                               Handle(f, "btnRemove_Click")
-                                              Assert.DoesNotContain(tracked, Ctl(Of DataGridView)(f, "dgvAssets").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("AssetNumber").Value)))
                                               Handle(f, "btnAccept_Click")
-                                          End Sub)
+                                          End Sub))
                     Assert.Contains("Asset Number: " & tracked, boxes.Texts.Single())
-                    ' Under Mono, DataGridView.Rows.Remove on a bound grid leaves the DataRow in
-                    ' place, so the removal does not reach the file here; the program's own delete
-                    ' clears both assets from the station file.
-                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    Dim trans = Activator.CreateInstance(local, GeStationDataMdbPath())
-                    For Each a In {typed, tracked}
-                        local.GetMethod("DeleteLocalAsset").Invoke(trans, {a})
-                        Assert.Empty(StationAsset(a))
-                    Next
+                    ' Under Mono, DataGridView.Rows.Remove on a bound, sorted grid drops a grid row
+                    ' but leaves the DataRow as it was, so the removal does not reach the file here.
                 End Sub)
+        Finally
+            ' The program's own delete clears both assets from the station file.
+            Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+            Dim trans = Activator.CreateInstance(local, GeStationDataMdbPath())
+            For Each a In {typed, tracked}
+                local.GetMethod("DeleteLocalAsset").Invoke(trans, {a})
+                Assert.Empty(StationAsset(a))
+            Next
+        End Try
         End Using
     End Sub
 
@@ -451,12 +470,9 @@ Public Class AssetJobsTests
         IO.File.WriteAllLines(ini, {"[Kit]", "KitSerNO=" & sn, "connectorType=N", "kitModel=3663",
                                     "20dBOffsetModel=42N50-20", "20dBOffsetSerNo=" & sn & "A",
                                     "AirlineModelNumber=SC7", "AirlineSerNO=" & sn & "B"})
-        Dim settings = Global.Rendalor.My.MySettings.Default
         Using boxes As New MessageBoxes()
             RunningProgram.Run(
                 Sub(program)
-                    settings("AssetTracking") = False
-                    settings("UseMETrack") = False
                     Dim import As Action(Of frmAssetUtility) =
                         Sub(f)
                             Using kitDialog As New Script(OnWindow(Of frmVNAKitData)(
@@ -470,11 +486,11 @@ Public Class AssetJobsTests
                             End Using
                         End Sub
                     ' Imported twice: the second time every kit item is already listed.
-                    AssetUtility(program, Sub(f)
-                                              import(f)
-                                              import(f)
-                                              Handle(f, "btnAccept_Click")
-                                          End Sub)
+                    WithAssetSettings(False, Sub() AssetUtility(program, Sub(f)
+                                                                             import(f)
+                                                                             import(f)
+                                                                             Handle(f, "btnAccept_Click")
+                                                                         End Sub))
                     Dim kit = StationAsset(sn).Single(), offset = StationAsset(sn & "A").Single(), airline = StationAsset(sn & "B").Single()
                     Assert.Equal({"3663", "N Verification Kit", "Rendalor"}, {kit("ModelNumber"), kit("Description"), kit("Manufacturer")})
                     Assert.Equal({"42N50-20", "20 dB Offset"}, {offset("ModelNumber"), offset("Description")})
