@@ -158,11 +158,11 @@ Public Class AssetJobsTests
     End Function
 
     ''' <summary>Runs the job with the asset settings given, and puts the settings back after it.</summary>
-    Private Shared Sub WithAssetSettings(useMETrack As Boolean, job As Action)
+    Private Shared Sub WithAssetSettings(useMETrack As Boolean, job As Action, Optional assetTracking As Boolean = False)
         Dim settings = Global.Rendalor.My.MySettings.Default
         Dim before = {settings("UseMETrack"), settings("AssetTracking")}
         settings("UseMETrack") = useMETrack
-        settings("AssetTracking") = False
+        settings("AssetTracking") = assetTracking
         Try
             job()
         Finally
@@ -552,6 +552,56 @@ Public Class AssetJobsTests
                     Next
                 End Try
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AssetUtility_WithAssetTrackingSavesTheNewAssetAtThisStationInTheNetworkFile()
+        Dim asset = NewAssetNumber()
+        MakeMETrack({New Object() {asset, "Maker", "MG3692C", "Synthesizer", "SN9", "1: REQUIRED", Date.Today.AddDays(60)}})
+        Using boxes As New MessageBoxes()
+            Try
+                RunningProgram.Run(
+                    Sub(program)
+                        ' The network asset file: Assets as on the station, where each asset is, and the groups.
+                        Dim network As New DataSet
+                        Dim assets As New DataTable
+                        Call New Transaction(GeStationDataMdbPath()).QueryRecordFromTable(assets, "SELECT * FROM Assets WHERE NULL=NULL", CommandBehavior.KeyInfo)
+                        assets.TableName = "Assets"
+                        network.Tables.Add(assets)
+                        Dim locations = network.Tables.Add("Locations")
+                        locations.Columns.Add("LocationID", GetType(Integer)).AutoIncrement = True
+                        locations.Columns("LocationID").Unique = True
+                        locations.Columns.Add("LocationDescription", GetType(String)).MaxLength = 50
+                        Dim links = network.Tables.Add("AssetLocation")
+                        For Each c In {"AssetID", "Location", "PrevLocation"}
+                            links.Columns.Add(c, GetType(Integer))
+                        Next
+                        network.Tables.Add("Groups").Columns.Add("GroupName", GetType(String)).MaxLength = 20
+                        Directory.CreateDirectory(GetDirAllAssetsFromSettings())
+                        Assert.True(New Builder().CreateAccessDBFromDataset(network, GetAllAssetsMdbPath()))
+                        Dim allAssets As New Transaction(GetAllAssetsMdbPath())
+                        AddRow(allAssets, "Groups", Nothing, "GroupName", "Sources")
+
+                        Dim groups As String() = Nothing
+                        WithAssetSettings(True, Sub() AssetUtility(program, Sub(f)
+                                                                                groups = CType(Ctl(Of DataGridView)(f, "dgvAssets").Columns("Group"), DataGridViewComboBoxColumn).Items.Cast(Of String).ToArray()
+                                                                                Ctl(Of TextBox)(f, "txtAsset").Text = asset
+                                                                                Handle(f, "btnAdd_Click")
+                                                                                Handle(f, "btnAccept_Click")
+                                                                            End Sub), assetTracking:=True)
+                        Assert.Empty(boxes.Texts)
+                        Assert.Equal({" ", "Sources"}, groups)
+                        Dim found As New DataTable
+                        allAssets.QueryRecordFromTable(found, "SELECT Assets.AssetNumber AS AssetNumber, Locations.LocationDescription AS Station, AssetLocation.PrevLocation AS Prev FROM (Assets INNER JOIN AssetLocation ON Assets.AssetID = AssetLocation.AssetID) INNER JOIN Locations ON Locations.LocationID = AssetLocation.Location")
+                        Dim link = found.Rows.Cast(Of DataRow).Single()
+                        Assert.Equal({asset, "STATION-1", "0"}, {link("AssetNumber"), link("Station"), link("Prev").ToString()})
+                        Assert.Single(StationAsset(asset))
+                    End Sub)
+            Finally
+                Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+            End Try
+        End Using
     End Sub
 
 End Class
