@@ -109,7 +109,13 @@ Public Class CalibrationShipJobsTests
                         handled.Add(f)
                         Dim text As String = MessageText(f)
                         If text Is Nothing Then
-                            If DialogAnswer(f) Then Messages.Add("[" & f.GetType().Name & "]") Else handled.Remove(f)
+                            ' Answered from the dialog's own message loop, so the timer keeps ticking for the
+                            ' dialogs this answer opens in turn.
+                            Dim dialog As Form = f
+                            dialog.BeginInvoke(New MethodInvoker(
+                                Sub()
+                                    If DialogAnswer(dialog) Then Messages.Add("[" & dialog.GetType().Name & "]") Else handled.Remove(dialog)
+                                End Sub))
                         Else
                             Messages.Add(text)
                             Dim buttons = f.Controls.OfType(Of Button)().ToList()
@@ -358,6 +364,115 @@ Public Class CalibrationShipJobsTests
                     Assert.True(program.Form.GetAdapter().GetActiveCalibrationID(active, Serial, modelID))
                     Assert.Equal(calibrationID, active)
                 End Using
+            End Sub)
+    End Sub
+
+    ''' <summary>One row put in through the Adapter's own transaction; returns the table's newest identity.</summary>
+    Private Shared Function Insert(program As RunningProgram, table As String, identity As String, ParamArray values As Object()) As Long
+        Dim trans = CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction)
+        Dim row As New DataTable
+        For i As Integer = 0 To values.Length - 1 Step 2
+            row.Columns.Add(CStr(values(i)), values(i + 1).GetType())
+        Next
+        row.Rows.Add(Enumerable.Range(0, values.Length \ 2).Select(Function(i) values(2 * i + 1)).ToArray())
+        Assert.Equal(1, trans.InsertRecordToTable(row, table))
+        If identity Is Nothing Then Return 0
+        Dim id As New DataTable
+        trans.QueryRecordFromTable(id, "SELECT MAX(" & identity & ") FROM " & table)
+        Return CLng(id.Rows(0)(0))
+    End Function
+
+    ''' <summary>
+    ''' A production model with two required pass/fail tests (result type, flow and modifier 1, which the schema holds), and two of its units on the shelf, tested
+    ''' (status Production): 1001 passed both tests, 1002 failed the second.
+    ''' </summary>
+    Private Shared Function TestedUnits(program As RunningProgram) As Long
+        Dim db = program.Form.GetAdapter()
+        Dim modelID As Long = Insert(program, "Models", "ModelID", "ModelDescription", Model, "Service", False)
+        Dim groupID As Long = Insert(program, "TestGroup", "GroupID", "GroupDescription", "RF")
+        Dim specs As New List(Of Long)
+        For Each test In {"Return Loss", "Insertion Loss"}
+            Dim testID As Long = Insert(program, "Tests", "TestID", "Test", test, "Measurement", "Port 1", "TestDescription", test & " test",
+                                        "MeasurementDescription", "Port 1 sweep", "GroupID", groupID, "TestListModID", 1, "TestFlowID", 1, "ResultTypeID", 1)
+            Dim specsID As Long = Insert(program, "Specifications", "SpecsID", "TestID", testID)
+            Insert(program, "ModelSpecsJoin", Nothing, "ModelID", modelID, "SpecsID", specsID, "ProductionTest", True, "ProductionSequence", specs.Count + 1)
+            specs.Add(specsID)
+        Next
+        For Each unit In {"1001", "1002"}
+            Dim products As New DataTable
+            Assert.True(db.GetTableColumnSchema(products, "Products"))
+            Dim product = products.NewRow()
+            product("ModelID") = modelID
+            product("SerialNumber") = unit
+            product("Options") = ""
+            product("FWVersion") = "2.00"
+            product("FirstPassYield") = True
+            product("ProductStatus") = Adapter.ProductStatus.Production
+            products.Rows.Add(product)
+            Assert.True(db.AddProducts(products))
+            Dim productID As Long
+            Assert.True(db.GetProductID(productID, unit, modelID, Adapter.ProductStatus.Production))
+            For i As Integer = 0 To specs.Count - 1
+                Insert(program, "Measurements", Nothing, "ProductID", productID, "SpecsID", specs(i), "DateRevised", Date.Now,
+                       "Passed", unit = "1001" OrElse i = 0, "MoreTesting", False)
+            Next
+        Next
+        Return modelID
+    End Function
+
+    <Fact>
+    Public Sub ShipUtility_SearchesTestedUnitsShowsTheirTestStatusAndShipsAPassedOne()
+        RunningProgram.Run(
+            Sub(program)
+                DropAmbientTransactionOfServiceHost()
+                Dim modelID As Long = TestedUnits(program)
+                Dim db = program.Form.GetAdapter()
+                Dim found As New Dictionary(Of String, String)
+                Dim statusShown As New List(Of String)
+                Using answers As New OperatorAtDialogs(program.Form)
+                    answers.DialogAnswer =
+                        Function(f)
+                            If TypeOf f Is frmTestStatusViewer Then
+                                ' The test status viewer of the unit whose status button was clicked.
+                                Dim viewer = CType(f, frmTestStatusViewer)
+                                statusShown.Add(viewer.lblModelSerialNumber.Text)
+                                For Each item As ListViewItem In viewer.lvResults.Items
+                                    statusShown.Add(item.SubItems(1).Text & "=" & item.SubItems(3).Text)
+                                Next
+                                viewer.btnClose.PerformClick()
+                                Return True
+                            End If
+                            Dim ship = CType(f, frmShipUtility)
+                            If ship.cmbModel.Items.Count = 0 Then Return False
+                            ' Search all fully tested units of the model.
+                            ship.cmbModel.SelectedItem = Model
+                            ship.btnStart.PerformClick()
+                            For Each row As DataGridViewRow In ship.DataGridViewer.Rows
+                                found(CStr(row.Cells("SerialNumber").Value)) = CStr(row.Cells("Status").Value)
+                            Next
+                            ' The status button of unit 1002.
+                            Dim failed = ship.DataGridViewer.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("SerialNumber").Value) = "1002")
+                            ship.GetType().GetMethod("DataGridViewer_CellClick", RunningProgram.Any).Invoke(ship, {ship.DataGridViewer, New DataGridViewCellEventArgs(3, failed.Index)})
+                            ' Tick the passed unit and ship it.
+                            Dim passed = ship.DataGridViewer.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("SerialNumber").Value) = "1001")
+                            passed.Cells(0).Value = True
+                            ship.btnShip.PerformClick()
+                            ship.btnClose.PerformClick()
+                            Return True
+                        End Function
+                    program.Invoke("ShipUtilityToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                End Using
+
+                Assert.Equal("PASSED", found("1001"))
+                Assert.Equal("MORE", found("1002"))
+                Assert.Equal({Model & " (S/N: 1002)", "Return Loss test=PASS", "Insertion Loss test=FAIL"}, statusShown)
+                Dim shipped As New DataTable
+                Assert.True(db.GetProductInformation(shipped, "1001", Model, Adapter.ProductStatus.Shipped, "ShippedDate"))
+                Assert.Equal(1, shipped.Rows.Count)
+                Assert.False(shipped.Rows(0).IsNull("ShippedDate"))
+                Dim onShelf As New DataTable
+                Assert.True(db.GetProductInformation(onShelf, "1002", Model, Adapter.ProductStatus.Production, "ProductStatus"))
+                Assert.Equal(1, onShelf.Rows.Count)
             End Sub)
     End Sub
 
