@@ -384,7 +384,7 @@ Public Class CalibrationShipJobsTests
 
     ''' <summary>
     ''' A production model with two required pass/fail tests (result type, flow and modifier 1, which the schema holds), and two of its units on the shelf, tested
-    ''' (status Production): 1001 passed both tests, 1002 failed the second.
+    ''' (status Production): 1001 passed both tests, 1002 failed the second; 1003 passed both but is on hold.
     ''' </summary>
     Private Shared Function TestedUnits(program As RunningProgram) As Long
         Dim db = program.Form.GetAdapter()
@@ -398,7 +398,7 @@ Public Class CalibrationShipJobsTests
             Insert(program, "ModelSpecsJoin", Nothing, "ModelID", modelID, "SpecsID", specsID, "ProductionTest", True, "ProductionSequence", specs.Count + 1)
             specs.Add(specsID)
         Next
-        For Each unit In {"1001", "1002"}
+        For Each unit In {"1001", "1002", "1003"}
             Dim products As New DataTable
             Assert.True(db.GetTableColumnSchema(products, "Products"))
             Dim product = products.NewRow()
@@ -407,27 +407,28 @@ Public Class CalibrationShipJobsTests
             product("Options") = ""
             product("FWVersion") = "2.00"
             product("FirstPassYield") = True
-            product("ProductStatus") = Adapter.ProductStatus.Production
+            product("ProductStatus") = If(unit = "1003", Adapter.ProductStatus.Hold, Adapter.ProductStatus.Production)
             products.Rows.Add(product)
             Assert.True(db.AddProducts(products))
             Dim productID As Long
-            Assert.True(db.GetProductID(productID, unit, modelID, Adapter.ProductStatus.Production))
+            Assert.True(db.GetProductID(productID, unit, modelID, CType(product("ProductStatus"), Adapter.ProductStatus)))
             For i As Integer = 0 To specs.Count - 1
                 Insert(program, "Measurements", Nothing, "ProductID", productID, "SpecsID", specs(i), "DateRevised", Date.Now,
-                       "Passed", unit = "1001" OrElse i = 0, "MoreTesting", False)
+                       "Passed", unit <> "1002" OrElse i = 0, "MoreTesting", False)
             Next
         Next
         Return modelID
     End Function
 
     <Fact>
-    Public Sub ShipUtility_SearchesTestedUnitsShowsTheirTestStatusAndShipsAPassedOne()
+    Public Sub ShipUtility_SearchesTestedUnitsShowsTheirTestStatusAndShipsAPassedOne_NotOneOnHold()
         RunningProgram.Run(
             Sub(program)
                 DropAmbientTransactionOfServiceHost()
                 Dim modelID As Long = TestedUnits(program)
                 Dim db = program.Form.GetAdapter()
                 Dim found As New Dictionary(Of String, String)
+                Dim locked As New Dictionary(Of String, Boolean)
                 Dim statusShown As New List(Of String)
                 Using answers As New OperatorAtDialogs(program.Form)
                     answers.DialogAnswer =
@@ -449,6 +450,7 @@ Public Class CalibrationShipJobsTests
                             ship.btnStart.PerformClick()
                             For Each row As DataGridViewRow In ship.DataGridViewer.Rows
                                 found(CStr(row.Cells("SerialNumber").Value)) = CStr(row.Cells("Status").Value)
+                                locked(CStr(row.Cells("SerialNumber").Value)) = row.Cells(0).ReadOnly
                             Next
                             ' The status button of unit 1002.
                             Dim failed = ship.DataGridViewer.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("SerialNumber").Value) = "1002")
@@ -465,6 +467,11 @@ Public Class CalibrationShipJobsTests
 
                 Assert.Equal("PASSED", found("1001"))
                 Assert.Equal("MORE", found("1002"))
+                Assert.Equal("HOLD", found("1003"))
+                ' Only a passed unit can be ticked for shipping.
+                Assert.False(locked("1001"))
+                Assert.True(locked("1002"))
+                Assert.True(locked("1003"))
                 Assert.Equal({Model & " (S/N: 1002)", "Return Loss test=PASS", "Insertion Loss test=FAIL"}, statusShown)
                 Dim shipped As New DataTable
                 Assert.True(db.GetProductInformation(shipped, "1001", Model, Adapter.ProductStatus.Shipped, "ShippedDate"))
