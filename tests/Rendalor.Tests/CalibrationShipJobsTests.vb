@@ -143,9 +143,9 @@ Public Class CalibrationShipJobsTests
     End Class
 
     ''' <summary>
-    ''' Under Mono, opening the WCF service host leaves an ambient System.Transactions transaction on
-    ''' the UI thread, which .NET Framework does not: every SQL connection opened on that thread would
-    ''' then try to enlist in it (and ask the server for a DTC). The jobs run without it, as on Windows.
+    ''' Under Mono, opening the WCF service host (StartWCF) leaves an ambient System.Transactions
+    ''' transaction on the UI thread: every SQL connection opened on that thread then tries to enlist
+    ''' in it and asks the server for a DTC address. The jobs run without it.
     ''' </summary>
     Private Shared Sub DropAmbientTransactionOfServiceHost()
         Type.GetType("System.Transactions.Transaction, System.Transactions, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089") _
@@ -156,13 +156,7 @@ Public Class CalibrationShipJobsTests
     Private Shared Function PrepareServiceStation(program As RunningProgram) As Long
         DropAmbientTransactionOfServiceHost()
         Dim db = program.Form.GetAdapter()
-        Dim models As New DataTable
-        Assert.True(db.GetTableColumnSchema(models, "Models"))
-        models.Rows.Add(models.NewRow())
-        models.Rows(0)("ModelDescription") = Model
-        models.Rows(0)("Service") = True
-        Dim trans = CType(RunningProgram.FieldOf(db, "trans"), Transaction)
-        Assert.Equal(1, trans.InsertRecordToTable(models, "Models"))
+        Dim modelID As Long = Insert(program, "Models", "ModelID", "ModelDescription", Model, "Service", True)
 
         Dim serviceModels As New DataTable
         Assert.True(db.GetServiceProductModels(serviceModels))
@@ -171,8 +165,6 @@ Public Class CalibrationShipJobsTests
         stnType = GetStationTypeFromAppMode(appMode)
         CType(program.Field("cmbInterface"), ToolStripComboBox).Text = "Gpib"
         CType(program.Field("txtAddress"), ToolStripTextBox).Text = GpibAddress
-        Dim modelID As Long
-        Assert.True(db.GetModelID(modelID, Model))
         Return modelID
     End Function
 
