@@ -465,7 +465,7 @@ Public Class AssetJobsTests
     <Fact>
     Public Sub AssetUtility_ImportsVerificationKitDataOnce()
         Dim sn = NewAssetNumber()
-        Dim ini = Path.Combine(Path.GetTempPath(), "hjE-" & sn, "VerKitInfo.ini")
+        Dim ini = Path.Combine(Path.GetTempPath(), "VerKit-" & sn, "VerKitInfo.ini")
         Directory.CreateDirectory(Path.GetDirectoryName(ini))
         IO.File.WriteAllLines(ini, {"[Kit]", "KitSerNO=" & sn, "connectorType=N", "kitModel=3663",
                                     "20dBOffsetModel=42N50-20", "20dBOffsetSerNo=" & sn & "A",
@@ -501,6 +501,7 @@ Public Class AssetJobsTests
                     For Each a In {sn, sn & "A", sn & "B"}
                         local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
                     Next
+                    Directory.Delete(Path.GetDirectoryName(ini), True)
                 End Sub)
         End Using
     End Sub
