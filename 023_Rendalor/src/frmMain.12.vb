@@ -279,6 +279,12 @@ Partial Public Class frmMain
 
     End Sub
 
+    ''' <summary>The adapter's errors go to the log and, in red, to the activity pane.</summary>
+    Private Sub dbAdapter_AdapterError(message As String) Handles dbAdapter.AdapterError
+        WriteLog("Adapter Error: " & vbCrLf & "Description: " & message, TraceEventType.Error)
+        ReportError(message)
+    End Sub
+
 #End Region
 
 

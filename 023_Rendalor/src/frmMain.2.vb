@@ -55,6 +55,8 @@ Partial Public Class frmMain
 
         ' This call is required by the designer.
         Me.InitializeComponent()
+        ' A test library picked from the status strip's drop-down becomes the test-library folder.
+        AddHandler StatusLabelTestLibrary.DropDownItemClicked, Sub(s, e) ToolStripTestLibraryClick(e.ClickedItem, e)
         ' DoEvents lets the splash screen paint before Load's long startup work. Load closes it on
         ' success or in its catch.
         SplashScreen.Show()
