@@ -1,6 +1,10 @@
 Imports System.ServiceModel
 Imports Rendalor
 
+' The program keeps its state in shared fields (modGlobal) and its window text goes through one
+' native text layout, so its jobs run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The program started as frmMain_Load starts it behind the licence check: database adapter (SQL
 ''' Server stand-in), station manager, WCF service and the main window's user interface. Jobs run on
