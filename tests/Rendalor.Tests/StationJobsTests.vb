@@ -126,28 +126,44 @@ Public Class StationJobsTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' An instrument on the VISA stand-in's bus: <paramref name="resource"/> maps to a TCP responder on
+    ''' 127.0.0.1 that answers *IDN?; the responder stops on Dispose.
+    ''' </summary>
+    Private NotInheritable Class VisaInstrument
+        Implements IDisposable
+        Private ReadOnly responder As New TcpListener(IPAddress.Loopback, 0)
+
+        Public Sub New(resource As String, idn As String)
+            responder.Start()
+            Threading.Tasks.Task.Run(
+                Sub()
+                    Try
+                        While True
+                            Using client = responder.AcceptTcpClient(), stream = client.GetStream(), reader As New StreamReader(stream), writer As New StreamWriter(stream)
+                                writer.AutoFlush = True
+                                Dim line As String = reader.ReadLine()
+                                While line IsNot Nothing
+                                    If line.Trim().ToUpper() = "*IDN?" Then writer.Write(idn & vbLf)
+                                    line = reader.ReadLine()
+                                End While
+                            End Using
+                        End While
+                    Catch ex As Exception
+                    End Try
+                End Sub)
+            Environment.SetEnvironmentVariable("VISANS_RESOURCES", resource & "=127.0.0.1:" & CType(responder.LocalEndpoint, IPEndPoint).Port)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Environment.SetEnvironmentVariable("VISANS_RESOURCES", Nothing)
+            responder.Stop()
+        End Sub
+    End Class
+
     <Fact>
     Public Sub ScanGPIBBus_ReportsTheInstrumentsOnTheVisaBus()
-        Dim responder As New TcpListener(IPAddress.Loopback, 0)
-        responder.Start()
-        Dim answering As Threading.Tasks.Task = Threading.Tasks.Task.Run(
-            Sub()
-                Try
-                    While True
-                        Using client = responder.AcceptTcpClient(), stream = client.GetStream(), reader As New StreamReader(stream), writer As New StreamWriter(stream)
-                            writer.AutoFlush = True
-                            Dim line As String = reader.ReadLine()
-                            While line IsNot Nothing
-                                If line.Trim().ToUpper() = "*IDN?" Then writer.Write("Rendalor,MS4647B,1234567,1.0" & vbLf)
-                                line = reader.ReadLine()
-                            End While
-                        End Using
-                    End While
-                Catch ex As Exception
-                End Try
-            End Sub)
-        Environment.SetEnvironmentVariable("VISANS_RESOURCES", "GPIB0::7::INSTR=127.0.0.1:" & CType(responder.LocalEndpoint, IPEndPoint).Port)
-        Try
+        Using New VisaInstrument("GPIB0::7::INSTR", "Rendalor,MS4647B,1234567,1.0")
             RunningProgram.Run(
                 Sub(program)
                     appMode = Services.ApplicationModeEnum.Normal
@@ -156,10 +172,25 @@ Public Class StationJobsTests
                     Assert.Contains("Found 1 GPIB device(s)", log)
                     Assert.Contains("Rendalor MS4647B (S/N: 1234567) at GPIB Address 7", log)
                 End Sub)
-        Finally
-            Environment.SetEnvironmentVariable("VISANS_RESOURCES", Nothing)
-            responder.Stop()
-        End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScanUSBBus_ListsTheInstrumentOnTheVisaBus()
+        Using New VisaInstrument("USB0::0x0B5B::0xFFF9::7654321::INSTR", "Rendalor,MS46122B,7654321,1.0")
+            RunningProgram.Run(
+                Sub(program)
+                    appMode = Services.ApplicationModeEnum.Normal
+                    CType(program.Field("cmbInterface"), ToolStripComboBox).Text = "Usb"
+                    program.Invoke("btnScanUSB_Click", Nothing, EventArgs.Empty)
+                    Dim log As String = ActivityLog(program)
+                    Assert.Contains("Found 1 USB device(s)", log)
+                    Assert.Contains("Rendalor MS46122B (S/N: 7654321)", log)
+                    Dim devices = CType(program.Field("cmbUSBDevice"), ToolStripComboBox)
+                    Assert.Equal("USB0::0x0B5B::0xFFF9::7654321::INSTR", CType(devices.Items(0), USBDevice).Address)
+                    Assert.Equal("MS46122B (S/N: 7654321)", devices.Text)
+                End Sub)
+        End Using
     End Sub
 
     <Fact>
@@ -218,6 +249,70 @@ Public Class StationJobsTests
                 Assert.Equal("99.0.0.0", updater.LatestVersion)
                 Assert.True(updater.UpdateAvailable)
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TestLibraryDropDown_PickedLibraryIsSavedAndReloaded()
+        RunningProgram.Run(
+            Sub(program)
+                Using config As New ProgramConfig()
+                    Dim folder As String = Path.Combine(Path.GetTempPath(), "hjF-library") & Path.DirectorySeparatorChar
+                    Dim libraries = CType(program.Field("StatusLabelTestLibrary"), ToolStripDropDownButton)
+                    Dim picked As New ToolStripMenuItem("Other library") With {.ToolTipText = folder}
+                    libraries.DropDownItems.Add(picked)
+
+                    picked.PerformClick()
+
+                    Assert.Equal(folder, config.Value("DirTestLibrary"))
+                    Assert.False(libraries.Visible)
+                End Using
+            End Sub)
+    End Sub
+
+    ''' <summary>A plug-in as a site's global settings name it; Run notes the adapter it was handed.</summary>
+    Public Class StationPlugIn
+        Implements IATEPlugIn
+        Public Property DatabaseAdapter As Adapter Implements IATEPlugIn.DatabaseAdapter
+        Public Sub Run() Implements IATEPlugIn.Run
+            AppDomain.CurrentDomain.SetData("StationPlugIn.Run", DatabaseAdapter)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub PlugInMenuItem_FromTheGlobalSettings_RunsThePlugIn()
+        ' The program looks for DirTestLibrary & "Plugins\" & file; where "\" is no separator (Mono on
+        ' Linux), that names a file in DirTestLibrary itself.
+        Dim plugin As String = AppDomain.CurrentDomain.BaseDirectory & "Plugins\Rendalor.Tests.dll"
+        Directory.CreateDirectory(Path.GetDirectoryName(plugin))
+        IO.File.Copy(GetType(StationPlugIn).Assembly.Location, plugin, True)
+        Dim folder As String = Path.GetTempPath()
+        Dim globalXml As String = Path.Combine(folder, "hjF-global-" & Guid.NewGuid().ToString("N") & ".xml")
+        IO.File.WriteAllText(globalXml,
+            "<DATABASE><LOCATION NETWORK_ASSET_DB_DIRECTORY=""" & folder & """ FIRMWARE_PACKAGE_DB_DIRECTORY=""" & folder & """ REPORT_TEMPLATE_DIRECTORY=""" & folder &
+            """ INSTALLER_DIRECTORY=""" & folder & """ LICENSE_DIRECTORY=""" & folder & """ />" &
+            "<APP_UPDATER ATE_VERSIONINFO="""" TL_VERSIONINFO="""" APP_UPDATE_CHECK_FREQ=""0"" />" &
+            "<PLUGIN><MENUITEM NAME=""mnuPlugIns"" TEXT=""Plug-ins""><ITEM TEXT=""Station check"" ASSEMBLY_FILE=""Rendalor.Tests.dll"" /></MENUITEM></PLUGIN></DATABASE>")
+        Try
+            RunningProgram.Run(
+                Sub(program)
+                    Global.Rendalor.My.MySettings.Default("GlobalXML") = globalXml
+                    Using config As New ProgramConfig(), dialogs As New Dialogs()
+                        program.Invoke("ReadGlobalSettings")
+                        ' Under Mono, My.Settings.Reload gives the settings' defaults (the config read at
+                        ' start is cached), so the folder the plug-ins live under is set again here.
+                        Global.Rendalor.My.MySettings.Default("DirTestLibrary") = AppDomain.CurrentDomain.BaseDirectory
+                        Dim menu = CType(CType(program.Field("MenuStrip"), MenuStrip).Items("mnuPlugIns"), ToolStripMenuItem)
+                        menu.DropDownItems("Station check").PerformClick()
+
+                        Assert.DoesNotContain("Station check", dialogs.Titles)
+                        Assert.DoesNotContain("Load Plug-In Failed", dialogs.Titles)
+                        Assert.Same(program.Form.GetAdapter(), AppDomain.CurrentDomain.GetData("StationPlugIn.Run"))
+                    End Using
+                End Sub)
+        Finally
+            IO.File.Delete(globalXml)
+            IO.File.Delete(plugin)
+        End Try
     End Sub
 
 End Class
