@@ -1,4 +1,4 @@
-Imports Rendalor
+﻿Imports Rendalor
 
 ''' <summary>
 ''' Jobs 8 and 9: the station asset utility (list, add, remove, edit, MetTeam refresh, verification-kit
@@ -57,12 +57,21 @@ Public Class AssetJobsTests
         Public ReadOnly Texts As New List(Of String)
         Public Reply As DialogResult = DialogResult.OK
         Private ReadOnly poll As Threading.Timer
+        Private disposed As Boolean
 
         Public Sub New()
-            poll = New Threading.Timer(Sub() Answer(Reply, Texts), Nothing, 200, 200)
+            ' A tick still queued when the test ends must not answer the next test's boxes.
+            poll = New Threading.Timer(Sub()
+                                           SyncLock GetType(MessageBoxes)
+                                               If Not disposed Then Answer(Reply, Texts)
+                                           End SyncLock
+                                       End Sub, Nothing, 200, 200)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
+            SyncLock GetType(MessageBoxes)
+                disposed = True
+            End SyncLock
             poll.Dispose()
         End Sub
     End Class
