@@ -1,4 +1,4 @@
-Imports System.Net
+﻿Imports System.Net
 Imports System.Net.Sockets
 Imports System.Xml
 Imports Rendalor
@@ -207,6 +207,28 @@ Public Class StationJobsTests
                     Assert.Equal("Normal", config.Value("StationMode"))
                     Assert.Equal("Mode:  Normal", modes.Text)
                 End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StationName_TypedAtTheLabelIsSavedAndShown_CancelKeepsIt()
+        RunningProgram.Run(
+            Sub(program)
+                Dim file = Path.Combine(Path.GetTempPath(), "StationName-" & Guid.NewGuid().ToString("N") & ".txt")
+                program.SetField("stationNameFile", file)
+                Dim label = CType(program.Field("StatusLabelStation"), ToolStripStatusLabel)
+                For Each answer In {"BENCH-7", Nothing}
+                    Using dialogs As New Dialogs(Sub(f)
+                                                     Dim box = f.Controls.OfType(Of TextBox)().Single()
+                                                     If answer IsNot Nothing Then box.Text = answer
+                                                     f.Controls.OfType(Of Button)().Single(Function(b) b.Text = If(answer Is Nothing, "Cancel", "OK")).PerformClick()
+                                                 End Sub)
+                        program.Invoke("StatusLabelStation_DoubleClick", label, EventArgs.Empty)
+                    End Using
+                    Assert.Equal("Station: BENCH-7", label.Text)
+                    Assert.Equal("BENCH-7", IO.File.ReadAllText(file).Trim())
+                Next
+                IO.File.Delete(file)
             End Sub)
     End Sub
 
