@@ -1,4 +1,4 @@
-Imports Rendalor
+﻿Imports Rendalor
 
 ''' <summary>
 ''' The data jobs of the main window on rows the test saves through the program's Adapter: the
@@ -202,6 +202,18 @@ Public Class DataJobsTests
                     Assert.Equal("SVC100 (S/N: 5001)", viewer.Text)
                     Assert.Equal("PreCal", CType(RunningProgram.FieldOf(viewer, "tCalStep"), ToolStripItem).Text)
                     viewer.Close()
+
+                    ' View Report: the chosen calibration's service report (needs a default printer, whose paper picks the layout).
+                    Answer(Of frmSelectCalibration)(Sub(dialog)
+                                                        dialog.dgvCalInfoGrid.Rows(0).Selected = True
+                                                        Click(dialog, "OK_Button_Click")
+                                                    End Sub)
+                    program.Invoke("btnViewReport_Click", Nothing, EventArgs.Empty)
+                    Dim report = boxes.Shown(Of frmReportViewer)()
+                    Dim data = CType(RunningProgram.FieldOf(RunningProgram.FieldOf(RunningProgram.FieldOf(report, "CrystalReportViewer1"), "ReportSource"), "DataSource"), DataSet)
+                    Assert.Equal("Test Report (SVC100 S/N: 5001)", report.Text)
+                    Assert.Equal(-21.5, CDbl(data.Tables("Measurements").Rows.Cast(Of DataRow)().Single()("Result")))
+                    report.Close()
                 End Using
                 Assert.Empty(rows.Errors)
             End Sub)
