@@ -3,17 +3,18 @@ Imports System.Net.Sockets
 Imports System.Threading
 
 ''' <summary>
-''' A tiny text instrument on 127.0.0.1 for the tests: answers *IDN?, *OPC? and FREQ? line by line
-''' (parts split on ";" answered together) and keeps what it was sent.
+''' A tiny text instrument on 127.0.0.1 for the tests: answers *IDN? with the given identity, *OPC?
+''' and FREQ? line by line (parts split on ";" answered together) and keeps what it was sent.
 ''' </summary>
 Friend NotInheritable Class FakeInstrument
     Implements IDisposable
 
-    Public Const Idn As String = "Maker,MODEL9/B,SN123,1.0"
+    Private ReadOnly _idn As String
     Private ReadOnly _listener As New TcpListener(IPAddress.Loopback, 0)
     Public ReadOnly Received As New Concurrent.ConcurrentQueue(Of String)
 
-    Public Sub New()
+    Public Sub New(Optional idn As String = "Maker,MODEL9/B,SN123,1.0")
+        _idn = idn
         _listener.Start()
         Dim t As New Thread(AddressOf AcceptLoop) With {.IsBackground = True}
         t.Start()
@@ -51,7 +52,7 @@ Friend NotInheritable Class FakeInstrument
                     Dim answers As New List(Of String)
                     For Each part As String In line.Split(";"c)
                         Select Case part.Trim().ToUpperInvariant()
-                            Case "*IDN?" : answers.Add(Idn)
+                            Case "*IDN?" : answers.Add(_idn)
                             Case "*OPC?" : answers.Add("1")
                             Case "FREQ?" : answers.Add("12345")
                         End Select

@@ -32,14 +32,14 @@ Public Class SignalGeneratorFactoryTests
     Public Sub HandheldWithFirmwareBefore178GetsItsOwnDriver()
         Using device As New FakeInstrument("Rendalor,MT8221B,SN1,V1.77")
             Dim factory As IInstrumentFactory = New SignalGeneratorFactory()
-            Assert.IsType(Of Rendalor_Handheld_MT822xB_Pre1_78)(factory.CreateIInstrument("MT8221B", InstrumentObject.HWInterfaceType.TcpipSocket, device.Address))
+            Assert.IsType(Of Rendalor_Handheld_MT822xB_Pre1_78)(factory.CreateIInstrument("MT8221B", InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port))
         End Using
     End Sub
 
     <Fact>
     Public Sub DigitalModulationStateGoesOutAsOnOrOff()
         Using device As New FakeInstrument("Rendalor,MG3700A,SN1,V1.00")
-            Dim generator = VectorSignalGeneratorFactory.Create(VectorSignalGeneratorFactory.ModelNumber.Rendalor_MG3700x, InstrumentObject.HWInterfaceType.TcpipSocket, device.Address)
+            Dim generator = VectorSignalGeneratorFactory.Create(VectorSignalGeneratorFactory.ModelNumber.Rendalor_MG3700x, InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port)
             generator.OpenSession(2000)
             Try
                 generator.SetDigitalModState(InstrumentObject.State._ON)
