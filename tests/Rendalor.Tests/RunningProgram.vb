@@ -24,7 +24,7 @@ Public NotInheritable Class RunningProgram
         End Sub
     End Class
 
-    Public ReadOnly Sql As New SqlStandIn()
+    Public ReadOnly Sql As New StandInServer()
     Public ReadOnly Form As frmMain
 
     ''' <summary>Runs a job on its own STA thread named MAIN and rethrows what it throws.</summary>
@@ -51,8 +51,8 @@ Public NotInheritable Class RunningProgram
         settings("UseNetwork") = True
         settings("IsSQLAdapter") = True
         settings("SQLServerName") = Sql.Source
-        settings("DatabaseName") = SqlStandIn.Database
-        settings("PIPE_NAME") = "net.tcp://127.0.0.1:" & SqlStandIn.FreePort() & "/RendalorTests"
+        settings("DatabaseName") = StandInServer.Database
+        settings("PIPE_NAME") = "net.tcp://127.0.0.1:" & StandInServer.FreePort() & "/RendalorTests"
         settings("DirAllAssets") = Path.Combine(Path.GetTempPath(), "RendalorAssets-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         settings("DirTestLibrary") = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & Path.DirectorySeparatorChar
 

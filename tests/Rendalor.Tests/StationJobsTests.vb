@@ -106,7 +106,7 @@ Public Class StationJobsTests
             Sub(program)
                 Using dialogs As New Dialogs(Sub(f)
                                                  Dim configure = CType(f, frmConfigAppSettings)
-                                                 configure.txtServer.Text = "127.0.0.1," & SqlStandIn.FreePort()
+                                                 configure.txtServer.Text = "127.0.0.1," & StandInServer.FreePort()
                                                  configure.btnTestConn.PerformClick()
                                                  configure.btnCancel.PerformClick()
                                              End Sub)

@@ -14,16 +14,18 @@ Public NotInheritable Class StandInServer
     Public Const User As String = "Test_AppRW"
     Public Const Password As String = "<TEST_DB_PASSWORD>"
 
-    Public ReadOnly Port As Integer
+    Public ReadOnly Port As Integer = FreePort()
     Private ReadOnly _process As Process
     Private ReadOnly _dataFolder As String = Path.Combine(Path.GetTempPath(), "sqlstandin-" & Guid.NewGuid().ToString("N"))
 
-    Public Sub New()
+    Public Shared Function FreePort() As Integer
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
-        Port = CType(probe.LocalEndpoint, IPEndPoint).Port
+        FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
+    End Function
 
+    Public Sub New()
         Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
         Dim args As String = String.Format("--port {0} --data ""{1}"" --schema ""{2}"" --login {3}:{4}",
                                            Port, _dataFolder, Path.Combine(dir, "Schema", "Rendalor.sql"), User, Password)
