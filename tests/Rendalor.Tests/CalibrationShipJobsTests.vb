@@ -181,6 +181,24 @@ Public Class CalibrationShipJobsTests
         Return CInt(table.Rows(0)(0))
     End Function
 
+    ''' <summary>A product record (firmware 2.00, first pass) through the Adapter; returns its ID.</summary>
+    Private Shared Function AddProduct(db As Adapter, modelID As Long, serial As String, status As Adapter.ProductStatus) As Long
+        Dim products As New DataTable
+        Assert.True(db.GetTableColumnSchema(products, "Products"))
+        Dim product = products.NewRow()
+        product("ModelID") = modelID
+        product("SerialNumber") = serial
+        product("Options") = ""
+        product("FWVersion") = "2.00"
+        product("FirstPassYield") = True
+        product("ProductStatus") = status
+        products.Rows.Add(product)
+        Assert.True(db.AddProducts(products))
+        Dim productID As Long
+        Assert.True(db.GetProductID(productID, serial, modelID, status))
+        Return productID
+    End Function
+
     ''' <summary>A calibration left open at Pre Cal by an earlier session, with its Pre Cal product.</summary>
     Private Shared Function OpenCalibration(program As RunningProgram, modelID As Long) As Long
         Dim db = program.Form.GetAdapter()
@@ -195,19 +213,8 @@ Public Class CalibrationShipJobsTests
         row("CalDate") = Date.Now
         cal.Rows.Add(row)
         Assert.True(db.AddCalibration(cal))
-        Dim products As New DataTable
-        Assert.True(db.GetTableColumnSchema(products, "Products"))
-        Dim product = products.NewRow()
-        product("ModelID") = modelID
-        product("SerialNumber") = Serial
-        product("Options") = ""
-        product("FWVersion") = "2.00"
-        product("FirstPassYield") = True
-        product("ProductStatus") = Adapter.ProductStatus.PreCal
-        products.Rows.Add(product)
-        Assert.True(db.AddProducts(products))
-        Dim productID, calibrationID As Long
-        Assert.True(db.GetProductID(productID, Serial, modelID, Adapter.ProductStatus.PreCal))
+        Dim productID As Long = AddProduct(db, modelID, Serial, Adapter.ProductStatus.PreCal)
+        Dim calibrationID As Long
         Assert.True(db.GetActiveCalibrationID(calibrationID, Serial, modelID))
         Assert.True(db.SetCalibrationField(calibrationID, "PreCalProductID", productID))
         Return calibrationID
@@ -361,17 +368,7 @@ Public Class CalibrationShipJobsTests
 
     ''' <summary>One row put in through the Adapter's own transaction; returns the table's newest identity.</summary>
     Private Shared Function Insert(program As RunningProgram, table As String, identity As String, ParamArray values As Object()) As Long
-        Dim trans = CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction)
-        Dim row As New DataTable
-        For i As Integer = 0 To values.Length - 1 Step 2
-            row.Columns.Add(CStr(values(i)), values(i + 1).GetType())
-        Next
-        row.Rows.Add(Enumerable.Range(0, values.Length \ 2).Select(Function(i) values(2 * i + 1)).ToArray())
-        Assert.Equal(1, trans.InsertRecordToTable(row, table))
-        If identity Is Nothing Then Return 0
-        Dim id As New DataTable
-        trans.QueryRecordFromTable(id, "SELECT MAX(" & identity & ") FROM " & table)
-        Return CLng(id.Rows(0)(0))
+        Return AddRow(CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction), table, identity, values)
     End Function
 
     ''' <summary>
@@ -391,19 +388,7 @@ Public Class CalibrationShipJobsTests
             specs.Add(specsID)
         Next
         For Each unit In {"1001", "1002", "1003"}
-            Dim products As New DataTable
-            Assert.True(db.GetTableColumnSchema(products, "Products"))
-            Dim product = products.NewRow()
-            product("ModelID") = modelID
-            product("SerialNumber") = unit
-            product("Options") = ""
-            product("FWVersion") = "2.00"
-            product("FirstPassYield") = True
-            product("ProductStatus") = If(unit = "1003", Adapter.ProductStatus.Hold, Adapter.ProductStatus.Production)
-            products.Rows.Add(product)
-            Assert.True(db.AddProducts(products))
-            Dim productID As Long
-            Assert.True(db.GetProductID(productID, unit, modelID, CType(product("ProductStatus"), Adapter.ProductStatus)))
+            Dim productID As Long = AddProduct(db, modelID, unit, If(unit = "1003", Adapter.ProductStatus.Hold, Adapter.ProductStatus.Production))
             For i As Integer = 0 To specs.Count - 1
                 Insert(program, "Measurements", Nothing, "ProductID", productID, "SpecsID", specs(i), "DateRevised", Date.Now,
                        "Passed", unit <> "1002" OrElse i = 0, "MoreTesting", False)

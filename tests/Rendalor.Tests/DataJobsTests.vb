@@ -87,16 +87,7 @@ Public Class DataJobsTests
 
         ''' <summary>One row of name/value pairs; returns the new row's ID in idColumn.</summary>
         Public Function Add(table As String, idColumn As String, ParamArray values() As Object) As Long
-            Dim t As New DataTable
-            For i = 0 To values.Length - 1 Step 2
-                t.Columns.Add(CStr(values(i)), values(i + 1).GetType())
-            Next
-            t.Rows.Add(Enumerable.Range(0, values.Length \ 2).Select(Function(i) values(2 * i + 1)).ToArray())
-            Assert.Equal(1, _trans.InsertRecordToTable(t, table))
-            If idColumn Is Nothing Then Return 0
-            Dim id As New DataTable
-            _trans.QueryRecordFromTable(id, "SELECT MAX(" & idColumn & ") FROM " & table)
-            Return CLng(id.Rows(0)(0))
+            Return AddRow(_trans, table, idColumn, values)
         End Function
 
         Public Function Model(description As String) As Long
