@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Threading
 Imports Rendalor
 
 ''' <summary>
@@ -22,64 +19,6 @@ Public Class CalibrationShipJobsTests
             installMode = InstallModeEnum.Service
             licensedModels.Add(modelMap.GetLicenseModelIDFromModelDesc(Model))
             UpdateServiceModelsList(models)
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' The unit under calibration behind the VISA stand-in: a TCP instrument on 127.0.0.1 that
-    ''' answers *IDN? with the test model and serial, *OPC? with 1 and any other query with 0.
-    ''' </summary>
-    Private NotInheritable Class InstrumentOnTcp
-        Implements IDisposable
-        Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
-        Private ReadOnly previous As String = Environment.GetEnvironmentVariable("VISANS_RESOURCES")
-
-        Public Sub New(idn As String)
-            listener.Start()
-            Environment.SetEnvironmentVariable("VISANS_RESOURCES", "GPIB0::" & GpibAddress & "::INSTR=127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port)
-            Dim serve As New Thread(
-                Sub()
-                    Try
-                        While True
-                            Dim client As TcpClient = listener.AcceptTcpClient()
-                            Dim session As New Thread(
-                                Sub()
-                                    Try
-                                        Using connection As TcpClient = client, reader As New StreamReader(client.GetStream()), writer As New StreamWriter(client.GetStream())
-                                            writer.NewLine = vbLf
-                                            writer.AutoFlush = True
-                                            Dim line As String = reader.ReadLine()
-                                            While line IsNot Nothing
-                                                ' 016 sends the escape "\n" as text before the LF.
-                                                Dim command As String = line.Replace("\n", "").Trim()
-                                                If command.EndsWith("?") Then
-                                                    If command.ToUpper().EndsWith("IDN?") Then
-                                                        writer.WriteLine(idn)
-                                                    ElseIf command.ToUpper() = "*OPC?" Then
-                                                        writer.WriteLine("1")
-                                                    Else
-                                                        writer.WriteLine("0")
-                                                    End If
-                                                End If
-                                                line = reader.ReadLine()
-                                            End While
-                                        End Using
-                                    Catch ex As Exception
-                                    End Try
-                                End Sub)
-                            session.IsBackground = True
-                            session.Start()
-                        End While
-                    Catch ex As Exception
-                    End Try
-                End Sub)
-            serve.IsBackground = True
-            serve.Start()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            listener.Stop()
-            Environment.SetEnvironmentVariable("VISANS_RESOURCES", previous)
         End Sub
     End Class
 
@@ -226,7 +165,7 @@ Public Class CalibrationShipJobsTests
             Sub(program)
                 Dim db = program.Form.GetAdapter()
                 Dim modelID As Long = PrepareServiceStation(program)
-                Using dut As New InstrumentOnTcp("Rendalor," & Model & "," & Serial & ",2.00"), answers As New OperatorAtDialogs(program.Form)
+                Using dut As New FakeDut(New Dictionary(Of String, String) From {{"*IDN?", "Rendalor," & Model & "," & Serial & ",2.00"}}, "GPIB0::" & GpibAddress & "::INSTR", "0"), answers As New OperatorAtDialogs(program.Form)
                     Dim noArgs As Object() = {Nothing, EventArgs.Empty}
 
                     ' New Cal: the operator picks the model, types serial, customer and reference.
@@ -325,7 +264,7 @@ Public Class CalibrationShipJobsTests
             Sub(program)
                 Dim modelID As Long = PrepareServiceStation(program)
                 Dim calibrationID As Long = OpenCalibration(program, modelID)
-                Using dut As New InstrumentOnTcp("Rendalor," & Model & "," & Serial & ",2.00"), answers As New OperatorAtDialogs(program.Form)
+                Using dut As New FakeDut(New Dictionary(Of String, String) From {{"*IDN?", "Rendalor," & Model & "," & Serial & ",2.00"}}, "GPIB0::" & GpibAddress & "::INSTR", "0"), answers As New OperatorAtDialogs(program.Form)
                     Dim noArgs As Object() = {Nothing, EventArgs.Empty}
 
                     ' New Cal on a unit whose calibration is open: refused, nothing written, no DUT tab.

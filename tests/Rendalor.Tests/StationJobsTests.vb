@@ -1,6 +1,4 @@
-﻿Imports System.Net
-Imports System.Net.Sockets
-Imports System.Xml
+﻿Imports System.Xml
 Imports Rendalor
 
 ''' <summary>
@@ -126,44 +124,9 @@ Public Class StationJobsTests
             End Sub)
     End Sub
 
-    ''' <summary>
-    ''' An instrument on the VISA stand-in's bus: <paramref name="resource"/> maps to a TCP responder on
-    ''' 127.0.0.1 that answers *IDN?; the responder stops on Dispose.
-    ''' </summary>
-    Private NotInheritable Class VisaInstrument
-        Implements IDisposable
-        Private ReadOnly responder As New TcpListener(IPAddress.Loopback, 0)
-
-        Public Sub New(resource As String, idn As String)
-            responder.Start()
-            Threading.Tasks.Task.Run(
-                Sub()
-                    Try
-                        While True
-                            Using client = responder.AcceptTcpClient(), stream = client.GetStream(), reader As New StreamReader(stream), writer As New StreamWriter(stream)
-                                writer.AutoFlush = True
-                                Dim line As String = reader.ReadLine()
-                                While line IsNot Nothing
-                                    If line.Trim().ToUpper() = "*IDN?" Then writer.Write(idn & vbLf)
-                                    line = reader.ReadLine()
-                                End While
-                            End Using
-                        End While
-                    Catch ex As Exception
-                    End Try
-                End Sub)
-            Environment.SetEnvironmentVariable("VISANS_RESOURCES", resource & "=127.0.0.1:" & CType(responder.LocalEndpoint, IPEndPoint).Port)
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Environment.SetEnvironmentVariable("VISANS_RESOURCES", Nothing)
-            responder.Stop()
-        End Sub
-    End Class
-
     <Fact>
     Public Sub ScanGPIBBus_ReportsTheInstrumentsOnTheVisaBus()
-        Using New VisaInstrument("GPIB0::7::INSTR", "Rendalor,MS4647B,1234567,1.0")
+        Using New FakeDut(New Dictionary(Of String, String) From {{"*IDN?", "Rendalor,MS4647B,1234567,1.0"}}, "GPIB0::7::INSTR")
             RunningProgram.Run(
                 Sub(program)
                     appMode = Services.ApplicationModeEnum.Normal
@@ -177,7 +140,7 @@ Public Class StationJobsTests
 
     <Fact>
     Public Sub ScanUSBBus_ListsTheInstrumentOnTheVisaBus()
-        Using New VisaInstrument("USB0::0x0B5B::0xFFF9::7654321::INSTR", "Rendalor,MS46122B,7654321,1.0")
+        Using New FakeDut(New Dictionary(Of String, String) From {{"*IDN?", "Rendalor,MS46122B,7654321,1.0"}}, "USB0::0x0B5B::0xFFF9::7654321::INSTR")
             RunningProgram.Run(
                 Sub(program)
                     appMode = Services.ApplicationModeEnum.Normal

@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Threading
 Imports Rendalor
 Imports Rendalor.Services
@@ -15,78 +13,6 @@ Public Class TestingJobsTests
     Private Const Serial As String = "1234"
     Private Const DutKey As String = Model & "_" & Serial
     Private Const CommonLibrary As String = "Rendalor.TestLibrary.BenchtopVNACommonTestLibrary"
-
-    ''' <summary>
-    ''' A DUT on 127.0.0.1 as the NI-VISA stand-in reaches it (a socket resource named in
-    ''' VISANS_RESOURCES): answers the queries it is given line by line (parts split on ";" answered together) and keeps what it was sent.
-    ''' </summary>
-    Private NotInheritable Class FakeDut
-        Implements IDisposable
-        Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
-        Private ReadOnly answers As Dictionary(Of String, String)
-        Public ReadOnly Received As New Concurrent.ConcurrentQueue(Of String)
-
-        Public Sub New(queries As Dictionary(Of String, String))
-            answers = New Dictionary(Of String, String)(queries, StringComparer.OrdinalIgnoreCase)
-            answers("*OPC?") = "1"
-            listener.Start()
-            Dim accept As New Thread(AddressOf AcceptLoop)
-            accept.IsBackground = True
-            accept.Start()
-            Environment.SetEnvironmentVariable("VISANS_RESOURCES", "TCPIP0::127.0.0.1::" & Port & "::SOCKET=127.0.0.1:" & Port)
-        End Sub
-
-        Public ReadOnly Property Port As Integer
-            Get
-                Return CType(listener.LocalEndpoint, IPEndPoint).Port
-            End Get
-        End Property
-
-        Private Sub AcceptLoop()
-            Try
-                Do
-                    Dim client As TcpClient = listener.AcceptTcpClient()
-                    Dim server As New Thread(AddressOf Serve)
-                    server.IsBackground = True
-                    server.Start(client)
-                Loop
-            Catch ex As SocketException
-            Catch ex As ObjectDisposedException
-            End Try
-        End Sub
-
-        Private Sub Serve(connection As Object)
-            Dim client = CType(connection, TcpClient)
-            Try
-                Using client
-                    Dim reader As New StreamReader(client.GetStream(), Text.Encoding.ASCII)
-                    Dim writer As New StreamWriter(client.GetStream(), Text.Encoding.ASCII) With {.AutoFlush = True, .NewLine = vbLf}
-                    Dim line As String = reader.ReadLine()
-                    While line IsNot Nothing
-                        If line.Trim() <> "" Then
-                            Received.Enqueue(line.Trim())
-                            ' Commands joined with ";" are answered together.
-                            Dim replies As New List(Of String)
-                            For Each part As String In line.Split(";"c)
-                                Dim command As String = part.Trim()
-                                If command.EndsWith("\n") Then command = command.Substring(0, command.Length - 2)
-                                Dim reply As String = Nothing
-                                If answers.TryGetValue(command, reply) Then replies.Add(reply)
-                            Next
-                            If replies.Count > 0 Then writer.WriteLine(String.Join(";", replies))
-                        End If
-                        line = reader.ReadLine()
-                    End While
-                End Using
-            Catch ex As IOException
-            Catch ex As ObjectDisposedException
-            End Try
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            listener.Stop()
-        End Sub
-    End Class
 
     ''' <summary>
     ''' Answers the modal message boxes a handler shows on the UI thread (OK/Yes, or No when a
