@@ -147,15 +147,22 @@ namespace NationalInstruments.VisaNS
 
         public void Dispose()
         {
-            StopServiceRequest();
-            _client.Close();
+            lock (_lock)
+            {
+                StopServiceRequest();
+                _client.Close();
+            }
         }
 
+        /// <summary>Under the lock, so a tick already queued sees no timer and leaves the socket alone.</summary>
         private void StopServiceRequest()
         {
-            _srqTimer?.Dispose();
-            _srqTimer = null;
-            _srqRaised = false;
+            lock (_lock)
+            {
+                _srqTimer?.Dispose();
+                _srqTimer = null;
+                _srqRaised = false;
+            }
         }
 
         /// <summary>Raises ServiceRequest once for each reply that starts to wait.</summary>
