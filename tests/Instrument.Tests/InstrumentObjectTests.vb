@@ -1,6 +1,10 @@
 Imports Rendalor.Instrument
 Imports HW = Rendalor.Instrument.InstrumentObject.HWInterfaceType
 
+' The GPIB wait pumps Mono's WinForms (Application.DoEvents) and the tree nodes set WinForms colours:
+' one test at a time, as in the other WinForms test assemblies.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class InstrumentObjectTests
 
     <Fact>
