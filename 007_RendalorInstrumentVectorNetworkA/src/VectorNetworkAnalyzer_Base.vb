@@ -228,6 +228,7 @@
         Dim activeChannelString As String = String.Empty
 
         Query("CHX?", activeChannelString)
+        activeChannel = Integer.Parse(activeChannelString.Trim().Substring(2))
 
         Return activeChannel
 

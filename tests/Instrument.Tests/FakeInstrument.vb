@@ -4,7 +4,8 @@ Imports System.Threading
 
 ''' <summary>
 ''' A tiny text instrument on 127.0.0.1 for the tests: answers *IDN? with the given identity, *OPC?
-''' and FREQ? line by line (parts split on ";" answered together) and keeps what it was sent.
+''' and FREQ? line by line (parts split on ";" answered together), other queries from Replies, and
+''' keeps what it was sent.
 ''' </summary>
 Friend NotInheritable Class FakeInstrument
     Implements IDisposable
@@ -12,6 +13,7 @@ Friend NotInheritable Class FakeInstrument
     Private ReadOnly _idn As String
     Private ReadOnly _listener As New TcpListener(IPAddress.Loopback, 0)
     Public ReadOnly Received As New Concurrent.ConcurrentQueue(Of String)
+    Public ReadOnly Replies As New Concurrent.ConcurrentDictionary(Of String, String)
 
     Public Sub New(Optional idn As String = "Maker,MODEL9/B,SN123,1.0")
         _idn = idn
@@ -55,6 +57,7 @@ Friend NotInheritable Class FakeInstrument
                             Case "*IDN?" : answers.Add(_idn)
                             Case "*OPC?" : answers.Add("1")
                             Case "FREQ?" : answers.Add("12345")
+                            Case Else : If Replies.ContainsKey(part.Trim()) Then answers.Add(Replies(part.Trim()))
                         End Select
                     Next
                     If answers.Count > 0 Then writer.WriteLine(String.Join(";", answers))

@@ -31,4 +31,22 @@ Public Class VectorNetworkAnalyzerTests
         Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
         Assert.Throws(Of DllNotFoundException)(Function() factory.CreateIInstrument("MS4642B", InstrumentObject.HWInterfaceType.Tcpip, "127.0.0.1"))
     End Sub
+
+    ' The 37000x answers CHX? with "CH<n>"; the driver returns n.
+    <Fact>
+    Public Sub Factory37000xReturnsTheActiveChannelTheAnalyserReports()
+        Using device As New FakeInstrument("Rendalor,37369C,SN1,1.0")
+            Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
+            Dim vna = Assert.IsType(Of Rendalor_37000x)(factory.CreateIInstrument("37369C", InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port))
+            vna.OpenSession(2000)
+            Try
+                device.Replies("CHX?") = "CH3"
+                Assert.Equal(3, vna.GetActiveChannel())
+                device.Replies("CHX?") = "CH1"
+                Assert.Equal(1, vna.GetActiveChannel())
+            Finally
+                vna.CloseSession()
+            End Try
+        End Using
+    End Sub
 End Class
