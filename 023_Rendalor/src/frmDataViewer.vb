@@ -186,7 +186,7 @@ Public Class frmDataViewer
                 ' bytes. Any other value is logged and reported.
                 Dim resultType As Adapter.TestResultType = DataGridViewer.Item("ResultTypeID", e.RowIndex).Value
                 If resultType = Adapter.TestResultType.MEAS_FILE_DATA_SERIES Then
-                    Dim measurementFile As String = GetMeasurementFile(Me.DataGridViewer.Item("MeasurementFile", e.RowIndex))
+                    Dim measurementFile As String = GetMeasurementFile(Me.DataGridViewer.Rows(e.RowIndex))
                     PlotMeasurementFile(measurementFile, testDescription, measurementDescription)
                 ElseIf resultType = Adapter.TestResultType.TEST_POINT_XY Then
                     Call PlotTestPointResults(DataGridViewer.Item("MeasurementID", e.RowIndex).Value, testDescription, measurementDescription)
@@ -584,9 +584,9 @@ Public Class frmDataViewer
 
             bndSrcLatestResults.DataSource = retDT_Latest
             ' Both views sort by Sequence, then Date Tested, ascending.
-            bndSrcLatestResults.Sort = "Sequence ASC, " & DATE_REVISED_COL_NAME & " ASC"
+            retDT_Latest.DefaultView.Sort = "Sequence ASC, [" & DATE_REVISED_COL_NAME & "] ASC"
             bndSrcAllResults.DataSource = retDT_All
-            bndSrcAllResults.Sort = "Sequence ASC, " & DATE_REVISED_COL_NAME & " ASC"
+            retDT_All.DefaultView.Sort = "Sequence ASC, [" & DATE_REVISED_COL_NAME & "] ASC"
 
         Catch ex As Exception
             Call WriteLog("Exception: " & ex.ToString & vbNewLine & "Message: " & ex.Message, TraceEventType.Error)
@@ -607,13 +607,13 @@ Public Class frmDataViewer
             ' database by MeasurementID. File-based rows get a link only when MeasurementFile
             ' holds data, and other rows keep an empty cell.
             If (resultType = Adapter.TestResultType.TEST_POINT_XY) Or (resultType = Adapter.TestResultType.MEAS_FILE_DATA_SERIES And _
-                Not IsDBNull(dgv.Item("MeasurementFile", i).Value)) Then
+                Not IsDBNull(dgv.Rows(i).DataBoundItem("MeasurementFile"))) Then
                 'Insert View if file has data for x/y test
                 Dim cellView As DataGridViewCell = dgv.Item(CHART_COL_NAME, i)
                 cellView.Value = "View"
             End If
             If ((resultType = Adapter.TestResultType.TEXT_DATA_SERIES Or resultType = Adapter.TestResultType.TEXT) And _
-                Not IsDBNull(dgv.Item("MeasurementFile", i).Value)) Then
+                Not IsDBNull(dgv.Rows(i).DataBoundItem("MeasurementFile"))) Then
                 'Insert Save if file has text data
                 Dim cellSave As DataGridViewCell = dgv.Item(CHART_COL_NAME, i)
                 cellSave.Value = "Save"
@@ -687,12 +687,12 @@ Public Class frmDataViewer
     ''' <param name="measurementFileRow">The data row holding the measurement file data</param>
     ''' <returns>The full path to the temp x/y data file</returns>
     ''' <remarks></remarks>
-    Private Function GetMeasurementFile(ByVal measurementFileRow As DataGridViewCell) As String
+    Private Function GetMeasurementFile(ByVal measurementFileRow As DataGridViewRow) As String
         ' Every plot reuses the same Temp.txt in the ATE data folder and overwrites it. On failure
         ' "" is returned.
         Dim fileName As String = IO.Path.Combine(GetATEDataFolder, "Temp.txt")
         Try
-            Dim data() As Byte = measurementFileRow.Value
+            Dim data() As Byte = measurementFileRow.DataBoundItem("MeasurementFile")
             Dim fs As New FileStream(fileName, FileMode.Create, FileAccess.Write)
             fs.Write(data, 0, data.Length)
             fs.Close()

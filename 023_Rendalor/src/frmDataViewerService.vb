@@ -492,10 +492,10 @@ Public Class frmDataViewerService
 
             bndSrcLatestResults.DataSource = resultsTable
             ' Sorts by sequence, then by test date within a sequence.
-            bndSrcLatestResults.Sort = "Sequence ASC, Date Tested ASC"
+            resultsTable.DefaultView.Sort = "Sequence ASC, [Date Tested] ASC"
 
             bndSrcAllResults.DataSource = allResultsTable
-            bndSrcAllResults.Sort = "Sequence ASC, Date Tested ASC"
+            allResultsTable.DefaultView.Sort = "Sequence ASC, [Date Tested] ASC"
 
         Catch ex As Exception
             WriteLog("Exception: " & ex.ToString & vbNewLine & "Message: " & ex.Message, TraceEventType.Error)
@@ -548,10 +548,10 @@ Public Class frmDataViewerService
             Next
 
             bndSrcLatestResults.DataSource = resultsTable
-            bndSrcLatestResults.Sort = "Sequence ASC, Date Tested ASC"
+            resultsTable.DefaultView.Sort = "Sequence ASC, [Date Tested] ASC"
 
             bndSrcAllResults.DataSource = allResultsTable
-            bndSrcAllResults.Sort = "Sequence ASC, Date Tested ASC"
+            allResultsTable.DefaultView.Sort = "Sequence ASC, [Date Tested] ASC"
 
         Catch ex As Exception
             WriteLog("Exception: " & ex.ToString & vbNewLine & "Message: " & ex.Message, TraceEventType.Error)
@@ -570,7 +570,7 @@ Public Class frmDataViewerService
             ' If OneMeasurementManyTestPoints or 'ArbMeasurementFule and Measurement File binary data is NOT null
             If resultType = Adapter.TestResultType.OneMeasurementManyTestPoints _
                         Or (resultType = Adapter.TestResultType.ArbMeasurementFile _
-                            And Not IsDBNull(dgv("MeasurementFile", row).Value)) Then
+                            And Not IsDBNull(CType(dgv.Rows(row).DataBoundItem, DataRowView)("MeasurementFile"))) Then
                 ' View is set for every test point result, since that data is fetched by
                 ' measurement ID, and for arb files only when the blob is not null.
                 Dim cell As DataGridViewCell = dgv(CHART_COL_NAME, row)
@@ -579,7 +579,7 @@ Public Class frmDataViewerService
 
             If (resultType = Adapter.TestResultType.OneTestManyTestPointsFixedMeasurements _
                             Or resultType = Adapter.TestResultType.TestPointTextList) _
-                            And Not IsDBNull(dgv("MeasurementFile", row).Value) Then
+                            And Not IsDBNull(CType(dgv.Rows(row).DataBoundItem, DataRowView)("MeasurementFile")) Then
 
                 ' Save is set for the two text result types only when the blob is present. Other
                 ' rows keep an empty link cell.

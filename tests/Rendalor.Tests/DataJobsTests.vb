@@ -127,7 +127,7 @@ Public Class DataJobsTests
             Return productID
         End Function
 
-        Public Sub Measurement(productID As Long, specsID As Long, result As Double, passed As Boolean, tested As Date)
+        Public Sub Measurement(productID As Long, specsID As Long, result As Double, passed As Boolean, tested As Date, Optional measurementFile As String = Nothing)
             Dim measurements As New DataTable
             Assert.True(_adapter.GetTableColumnSchema(measurements, "Measurements"))
             measurements.Rows.Add(measurements.NewRow())
@@ -143,6 +143,7 @@ Public Class DataJobsTests
                 !LibraryVersion = "1.0"
                 !FirmwareVersion = "1.0.0"
                 !AMSVersion = "2.0"
+                If measurementFile IsNot Nothing Then !MeasurementFile = Text.Encoding.ASCII.GetBytes(measurementFile)
             End With
             Assert.True(_adapter.AddMeasurements(measurements, New DataTable), String.Join(vbLf, Errors))
         End Sub
@@ -187,6 +188,7 @@ Public Class DataJobsTests
                     program.Invoke("btnViewReport_Click", Nothing, EventArgs.Empty)
                     Dim viewer = boxes.Shown(Of frmDataViewerService)()
                     Application.DoEvents()
+                    Assert.Empty(boxes.Texts)
                     Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
                     Assert.Equal({"Return Loss"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Test").Value)).ToArray())
                     Assert.Equal(-21.5, CDbl(grid.Rows(0).Cells("Result").Value))
@@ -217,9 +219,16 @@ Public Class DataJobsTests
                 Dim adapter = Started(program).Form.GetAdapter()
                 Dim rows As New Rows(adapter)
                 Dim modelID = rows.Model("PRD200")
-                Dim specsID = rows.Spec(modelID, "Insertion Loss", "Production", 1).SpecsID
+                ' Three tests saved out of sequence order: Insertion Loss with its trace (a measurement
+                ' file), Supply Voltage (3), Supply Current (2), and an older failed Supply Voltage result.
+                Dim specsID = rows.Spec(modelID, "Insertion Loss", "Production", 1, Adapter.TestResultType.MeasurementFile).SpecsID
+                Dim voltageID = rows.Spec(modelID, "Supply Voltage", "Production", 3).SpecsID
+                Dim currentID = rows.Spec(modelID, "Supply Current", "Production", 2).SpecsID
                 Dim productID = rows.Product(modelID, "7001", Adapter.ProductStatus.Production)
-                rows.Measurement(productID, specsID, -0.75, True, New Date(2026, 12, 1, 8, 0, 0))
+                rows.Measurement(productID, specsID, -0.75, True, New Date(2026, 12, 1, 8, 0, 0), "1000,-0.5" & vbCrLf & "2000,-0.75" & vbCrLf & "3000,-0.6")
+                rows.Measurement(productID, voltageID, -12.5, True, New Date(2026, 12, 1, 9, 0, 0))
+                rows.Measurement(productID, currentID, -20.0, True, New Date(2026, 12, 1, 10, 0, 0))
+                rows.Measurement(productID, voltageID, -45.0, False, New Date(2026, 11, 30, 9, 0, 0))
                 Dim tabs = CType(program.Field("tabDevices"), TabControl)
 
                 Using boxes As New MessageBoxes()
@@ -237,17 +246,35 @@ Public Class DataJobsTests
                     Dim tree = CType(RunningProgram.FieldOf(tabs.SelectedTab.Controls("PRD200_7001"), "tvTestStatus"), Rendalor.Forms.TreeView)
                     Assert.Equal("Insertion Loss", tree.Nodes("RF").Nodes("Insertion Loss").Text)
 
-                    ' View Data, as on a production station (Normal mode): the DUT's latest production results.
+                    ' View Data, as on a production station (Normal mode): the DUT's latest production results
+                    ' by sequence, then all results by sequence and date; the Chart link opens the trace; the
+                    ' text filter narrows the rows.
                     appMode = Services.ApplicationModeEnum.Normal
-                    Dim results As String() = Nothing
+                    Dim results As New List(Of String())
+                    Dim trace As String = Nothing
                     Answer(Of frmDataViewer)(Sub(viewer)
                                                  Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
-                                                 results = grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Format("{0}={1}", r.Cells("Test").Value, r.Cells("Result").Value)).ToArray()
+                                                 Dim shown = Sub() results.Add(grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Format("{0}={1} {2}", r.Cells("Test").Value, r.Cells("Result").Value, r.Cells("Chart").Value)).ToArray())
+                                                 shown()
+                                                 viewer.GetType().GetMethod("DataGridViewer_CellContentClick", RunningProgram.Any).Invoke(viewer, {grid, New DataGridViewCellEventArgs(grid.Columns("Chart").Index, 0)})
+                                                 For Each chart In Application.OpenForms.OfType(Of frmChart)().ToList()
+                                                     trace = chart.Text & ": " & String.Join(" ", chart.chartResult.Series("Y").Points.Select(Function(p) p.XValue & "," & p.YValues(0)))
+                                                     chart.Close()
+                                                 Next
+                                                 CType(RunningProgram.FieldOf(viewer, "ShowAllResultsToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+                                                 shown()
+                                                 CType(RunningProgram.FieldOf(viewer, "ToolStripTextBoxFilter"), ToolStripTextBox).Text = "Supply"
+                                                 CType(RunningProgram.FieldOf(viewer, "ToolStripButtonApply"), ToolStripButton).PerformClick()
+                                                 shown()
                                                  viewer.Close()
                                              End Sub)
                     program.Invoke("btnViewData_Click", Nothing, EventArgs.Empty)
                     appMode = Services.ApplicationModeEnum.Simulation
-                    Assert.Equal({"Insertion Loss=-0.75"}, results)
+                    Assert.Empty(boxes.Texts)
+                    Assert.Equal({"Insertion Loss=-0.75 View", "Supply Current=-20 ", "Supply Voltage=-12.5 "}, results(0))
+                    Assert.Equal("PRD200 S/N: 7001: 1000,-0.5 2000,-0.75 3000,-0.6", trace)
+                    Assert.Equal({"Insertion Loss=-0.75 View", "Supply Current=-20 ", "Supply Voltage=-45 ", "Supply Voltage=-12.5 "}, results(1))
+                    Assert.Equal({"Supply Current=-20 ", "Supply Voltage=-45 ", "Supply Voltage=-12.5 "}, results(2))
 
                     ' View Specs: the model's specifications.
                     Dim specs As String() = Nothing
@@ -257,11 +284,11 @@ Public Class DataJobsTests
                                                   viewer.Close()
                                               End Sub)
                     program.Invoke("btnViewSpecs_Click", Nothing, EventArgs.Empty)
-                    Assert.Equal({"Insertion Loss -40..-10"}, specs)
+                    Assert.Equal({"Insertion Loss -40..-10", "Supply Current -40..-10", "Supply Voltage -40..-10"}, specs)
 
                     ' Reload the test list, then remove the DUT (confirmed).
                     program.Invoke("btnReload_Click", Nothing, EventArgs.Empty)
-                    Assert.Equal(1, tree.Nodes("RF").Nodes.Count)
+                    Assert.Equal(3, tree.Nodes("RF").Nodes.Count)
                     boxes.Reply = DialogResult.Yes
                     program.Invoke("btnRemoveDUT_Click", Nothing, EventArgs.Empty)
                     Assert.Equal("TabPage1", tabs.SelectedTab.Name)
