@@ -705,7 +705,7 @@ Public Class frmAssetUtility
                         ' do nothing
                         Exit Sub
                     Else
-                        dgvAssets.Rows.Remove(row)
+                        CType(row.DataBoundItem, DataRowView).Delete()
                         Exit Sub
                     End If
                 End If
@@ -726,7 +726,7 @@ Public Class frmAssetUtility
                 Exit Sub
             Else
                 For Each row As DataGridViewRow In dgvAssets.SelectedRows
-                    dgvAssets.Rows.Remove(row)
+                    CType(row.DataBoundItem, DataRowView).Delete()
                 Next
             End If
 

@@ -180,11 +180,11 @@ Public Class AssetJobsTests
         End Try
     End Sub
 
-    ''' <summary>The station's Assets rows with this asset number (StationData.mdb).</summary>
-    Private Shared Function StationAsset(assetNumber As String) As DataRow()
+    ''' <summary>The station's Assets rows with this asset number, or all of them (StationData.mdb).</summary>
+    Private Shared Function StationAsset(Optional assetNumber As String = Nothing) As DataRow()
         Dim table As New DataTable
         Call New Transaction(GeStationDataMdbPath()).QueryRecordFromTable(table, "SELECT * FROM Assets")
-        Return table.Select("AssetNumber = '" & assetNumber & "'")
+        Return table.Select(If(assetNumber Is Nothing, "", "AssetNumber = '" & assetNumber & "'"))
     End Function
 
     Private Shared Function NewAssetNumber() As String
@@ -205,10 +205,12 @@ Public Class AssetJobsTests
 
     <Fact>
     Public Sub AssetUtility_AddsEditsRefreshesFromMetTeamAndRemoves()
-        Dim typed = NewAssetNumber(), tracked = NewAssetNumber()
+        Dim typed = NewAssetNumber(), tracked = NewAssetNumber(), picked = {NewAssetNumber(), NewAssetNumber()}
         Dim due = Date.Today.AddDays(90)
         MakeMETrack({New Object() {tracked, "Maker", "MG3692C", "Synthesizer", "SN77", "1: REQUIRED", due},
-                     New Object() {typed, "Maker", "ML2438A", "Power meter (MetTeam)", "PM5", "1: REQUIRED", due.AddDays(30)}})
+                     New Object() {typed, "Maker", "ML2438A", "Power meter (MetTeam)", "PM5", "1: REQUIRED", due.AddDays(30)},
+                     New Object() {picked(0), "Maker", "MS2036C", "Analyzer", "SN81", "1: REQUIRED", due},
+                     New Object() {picked(1), "Maker", "MA2411B", "Pulse sensor", "SN82", "1: REQUIRED", due}})
         Using boxes As New MessageBoxes()
         Try
             RunningProgram.Run(
@@ -246,10 +248,12 @@ Public Class AssetJobsTests
                                           End Sub))
                     Assert.Equal("Power meter, bench 2", StationAsset(typed).Single()("Description"))
 
-                    ' With MetTeam: an asset looked up by its number, and Refresh All for the rest.
+                    ' With MetTeam: assets looked up by their numbers, and Refresh All for the rest.
                     WithAssetSettings(True, Sub() AssetUtility(program, Sub(f)
-                                                                            Ctl(Of TextBox)(f, "txtAsset").Text = tracked
-                                                                            Handle(f, "btnAdd_Click")
+                                                                            For Each a In {tracked}.Concat(picked)
+                                                                                Ctl(Of TextBox)(f, "txtAsset").Text = a
+                                                                                Handle(f, "btnAdd_Click")
+                                                                            Next
                                                                             Handle(f, "btnRefresh_Click")
                                                                             Handle(f, "btnAccept_Click")
                                                                         End Sub))
@@ -263,22 +267,38 @@ Public Class AssetJobsTests
                     Assert.Equal(due.AddDays(30), CDate(saved("CalDueDate")))
                     Assert.Empty(boxes.Texts)
 
-                    ' Remove: the typed number, confirmed.
-                    boxes.Reply = DialogResult.Yes
-                    WithAssetSettings(True, Sub() AssetUtility(program, Sub(f)
-                                              Ctl(Of TextBox)(f, "txtAsset").Text = tracked
-                                              Handle(f, "btnRemove_Click")
-                                              Handle(f, "btnAccept_Click")
-                                          End Sub))
-                    Assert.Contains("Asset Number: " & tracked, boxes.Texts.Single())
-                    ' Under Mono, DataGridView.Rows.Remove on a bound, sorted grid drops a grid row
-                    ' but leaves the DataRow as it was, so the removal does not reach the file here.
+                    ' Remove: the typed number, then two rows selected in the grid. Answered No, every
+                    ' asset stays; confirmed, exactly those three leave the grid and, saved, the file.
+                    Dim before = StationAsset().Select(Function(r) CStr(r("AssetNumber"))).ToArray()
+                    For Each reply In {DialogResult.No, DialogResult.Yes}
+                        boxes.Reply = reply
+                        Dim shown As String() = Nothing
+                        WithAssetSettings(True, Sub() AssetUtility(program, Sub(f)
+                                                  Dim grid = Ctl(Of DataGridView)(f, "dgvAssets")
+                                                  Ctl(Of TextBox)(f, "txtAsset").Text = tracked
+                                                  Handle(f, "btnRemove_Click")
+                                                  For Each r In grid.Rows.Cast(Of DataGridViewRow)().Where(Function(x) picked.Contains(CStr(x.Cells("AssetNumber").Value)))
+                                                      r.Selected = True
+                                                  Next
+                                                  Handle(f, "btnRemove_Click")
+                                                  shown = grid.Rows.Cast(Of DataGridViewRow)().Select(Function(x) CStr(x.Cells("AssetNumber").Value)).ToArray()
+                                                  Handle(f, "btnAccept_Click")
+                                              End Sub))
+                        Dim kept = If(reply = DialogResult.No, before, before.Except({tracked}.Concat(picked))).OrderBy(Function(a) a)
+                        Assert.Equal(kept, shown.OrderBy(Function(a) a))
+                        Assert.Equal(kept, StationAsset().Select(Function(r) CStr(r("AssetNumber"))).OrderBy(Function(a) a))
+                    Next
+                    Assert.Equal(4, boxes.Texts.Count)
+                    For i = 0 To 2 Step 2
+                        Assert.Contains("Asset Number: " & tracked, boxes.Texts(i))
+                        Assert.All(picked, Sub(a) Assert.Contains("Asset Number: " & a, boxes.Texts(i + 1)))
+                    Next
                 End Sub)
         Finally
-            ' The program's own delete clears both assets from the station file.
+            ' The program's own delete clears the test's assets from the station file.
             Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
             Dim trans = Activator.CreateInstance(local, GeStationDataMdbPath())
-            For Each a In {typed, tracked}
+            For Each a In {typed, tracked}.Concat(picked)
                 local.GetMethod("DeleteLocalAsset").Invoke(trans, {a})
                 Assert.Empty(StationAsset(a))
             Next
