@@ -277,6 +277,7 @@ Public Class AssetJobsTests
                                                   Dim grid = Ctl(Of DataGridView)(f, "dgvAssets")
                                                   Ctl(Of TextBox)(f, "txtAsset").Text = tracked
                                                   Handle(f, "btnRemove_Click")
+                                                  grid.ClearSelection() ' as a click on the first picked row
                                                   For Each r In grid.Rows.Cast(Of DataGridViewRow)().Where(Function(x) picked.Contains(CStr(x.Cells("AssetNumber").Value)))
                                                       r.Selected = True
                                                   Next
