@@ -224,6 +224,7 @@ CREATE TABLE [dbo].[TestAttributes] (
     [TestKey] varchar(255) NOT NULL,
     [TestValue] varchar(max) NULL,
     [Strength] int NULL,
+    [ReportOptionCode] varchar(255) NULL,
     CONSTRAINT [PK_TestAttributes] PRIMARY KEY CLUSTERED ([TaID])
 )
 GO
@@ -441,10 +442,12 @@ CREATE TABLE [dbo].[PartHistory] (
 )
 GO
 
+-- one key column, as every table the spec update (Transaction.GetListOfIdentifyingColumns) reads
 CREATE TABLE [dbo].[ModelPartsJoin] (
+    [ModelPartsJoinID] int IDENTITY(1,1) NOT NULL,
     [ModelID] int NOT NULL,
     [PartID] int NOT NULL,
-    CONSTRAINT [PK_ModelPartsJoin] PRIMARY KEY CLUSTERED ([ModelID], [PartID])
+    CONSTRAINT [PK_ModelPartsJoin] PRIMARY KEY CLUSTERED ([ModelPartsJoinID])
 )
 GO
 

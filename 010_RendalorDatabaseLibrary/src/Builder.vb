@@ -479,12 +479,12 @@ Public Class Builder
         Dim destIndexesTbl As DataTable = queryView.ToTable(True, "TableName", "indexName", "type_desc") ' This distincts the values.
 
         Dim srcCountTable As New DataTable
-        If Not GetIndexCountByTable(srcCountTable, srcServer, srcDatabase) Then
+        If Not GetIndexCountByTable(srcCountTable, srcServer, srcDatabase, username, password) Then
             Return False
         End If
 
         Dim destCountTable As New DataTable
-        If Not GetIndexCountByTable(destCountTable, destServer, destDatabase) Then
+        If Not GetIndexCountByTable(destCountTable, destServer, destDatabase, username, password) Then
             Return False
         End If
 

@@ -137,6 +137,7 @@ Partial Public Class Transaction
                 Disconnect(connOleDb)
             End Try
         Next colCount
+        Return True
     End Function
 
     Public Function CleanUpNonTested(ByVal model As String, ByVal logfilename As String) As Boolean
@@ -191,9 +192,9 @@ Partial Public Class Transaction
             command.Connection = connOleDb
             command.CommandText = Nothing
             command.Transaction = myTrans
-            ' statusWindow is used through BeginInvoke from here on; this pause gives the
-            ' thread started above time to run first.
-            System.Threading.Thread.Sleep(100)
+            ' statusWindow is used through BeginInvoke from here on; the thread started above
+            ' must have made the window first.
+            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
 
             statusWindow.BeginInvoke(New Action(AddressOf ExpandWindow))
 

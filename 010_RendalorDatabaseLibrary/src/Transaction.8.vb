@@ -69,9 +69,9 @@ Partial Public Class Transaction
                 If Not threadStarted Then
                     thr = New Threading.Thread(AddressOf TaskStatus)
                     thr.Start()
-                    ' This gives the status thread a moment to start before statusWindow is first
-                    ' invoked.
-                    Thread.Sleep(100)
+                    ' This waits for the status thread to make the window before statusWindow is
+                    ' first invoked.
+                    System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
                     statusWindow.BeginInvoke(New Action(AddressOf ShrinkWindowFinal))
                 End If
 

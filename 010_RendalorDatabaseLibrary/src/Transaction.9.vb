@@ -39,10 +39,13 @@ Partial Public Class Transaction
     'Original code used a single command to update each row.  It should work but the databases can get a bit large.
     Public Function UpdateTables(ByVal command As System.Data.Common.DbCommand, ByVal targetDataSet As DataSet, ByVal tableNames As DataTable, ByVal dataSetIdentifyingColumns As DataSet) As Boolean
 
-        Dim StatusThread As System.Threading.Thread = New System.Threading.Thread(AddressOf TaskStatus)
-        StatusThread.Start()
-        ' This pause gives the thread running TaskStatus time before statusWindow is used below.
-        System.Threading.Thread.Sleep(200)
+        ' RefillSQLTables calls this with its window open, which goes on showing the progress.
+        If statusWindow Is Nothing OrElse Not statusWindow.IsHandleCreated Then
+            Dim StatusThread As System.Threading.Thread = New System.Threading.Thread(AddressOf TaskStatus)
+            StatusThread.Start()
+            ' This waits for the thread running TaskStatus to make the window before statusWindow is used below.
+            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+        End If
 
         For Each SrcTable As DataTable In targetDataSet.Tables
             Dim message As String = SrcTable.TableName & " " & SrcTable.Rows.Count.ToString() & " rows ...." & vbCrLf
@@ -138,7 +141,7 @@ Partial Public Class Transaction
         Try
             Dim StatusThread As System.Threading.Thread = New System.Threading.Thread(AddressOf TaskStatus)
             StatusThread.Start()
-            System.Threading.Thread.Sleep(500)
+            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
 
             If (copyDatabase) Then
                 For Each SrcTable As DataTable In targetDataSet.Tables

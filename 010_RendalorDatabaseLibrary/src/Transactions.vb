@@ -38,9 +38,9 @@ Partial Public Class Transaction
 
             Dim statusThread As New System.Threading.Thread(AddressOf TaskStatus)
             statusThread.Start()
-            ' The short pause comes before statusWindow is first used through BeginInvoke, which
-            ' is done from the status thread.
-            Thread.Sleep(100)
+            ' The status thread must have made the window before statusWindow is first used
+            ' through BeginInvoke.
+            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
             statusWindow.BeginInvoke(New Action(AddressOf ShrinkWindowAgain))
 
             Dim srcProductTable As New DataTable

@@ -92,8 +92,15 @@ namespace SqlServerStandIn
         static readonly Regex rxLen = new Regex(@"\bLEN\s*\(", I);
         static readonly Regex rxNoLock = new Regex(@"\bWITH\s*\(\s*NOLOCK\s*\)", I);
         static readonly Regex rxOutput = new Regex(@"\bOUTPUT\s+(inserted|deleted)\.\*(\s*,\s*(inserted|deleted)\.\*)*", I);
+        static readonly Regex rxDatabase = new Regex(@"(?<![\w\u0002\.])(\w+|\[\u0002+\])\s*\.\s*(dbo|\[\u0002{3}\])\s*\.\s*(?=[\w\[])", I);
+        static readonly Regex rxFkeys = new Regex(@"^\s*EXEC(UTE)?\s+(sys\s*\.\s*)?sp_fkeys\s+([\w\u0002\[\]]+)\s*$", I);
+        static readonly Regex rxNumberWord = new Regex(@"(?<![\w\u0001\u0002\.])\d+(?=(ORDER|AND|OR|GROUP|UNION|EXCEPT|INTERSECT|WHERE|FROM)\b)", I);
+        static readonly Regex rxSelectAt = new Regex(@"\G\s*SELECT\b", I), rxCompoundAt = new Regex(@"\G\s*(UNION|EXCEPT|INTERSECT)\b", I);
+        static readonly Regex rxJoinedDml = new Regex(@"^\s*(UPDATE\s+(?<t>[\w\u0002\[\]]+)\s+SET\s|DELETE\s+(FROM\s+)?(?<t>[\w\u0002\[\]]+)\s+(?<from>FROM)\s)", I);
 
-        public static string Translate(string sql, ICollection<string> bitColumns, out bool catalog)
+        /// <param name="database">The schema name under which another database of the server is
+        /// reached (a three-part name db.dbo.table becomes schema.table); null leaves such names.</param>
+        public static string Translate(string sql, ICollection<string> bitColumns, out bool catalog, Func<string, string> database = null)
         {
             string s = sql;
             s = Rewrite(s, rxN, (m, o) => "");
@@ -102,8 +109,20 @@ namespace SqlServerStandIn
                 string d = Engine.CanonicalDateOrNull(o.Substring(1, o.Length - 2));
                 return d == null ? null : "'" + d + "'";
             });
+            // SQL Server reads "testID=1order by" as 1 followed by ORDER; SQLite's tokenizer does not
+            s = Rewrite(s, rxNumberWord, (m, o) => o + " ");
+            if (database != null)
+                s = Rewrite(s, rxDatabase, (m, o) => Regex.IsMatch(o.Substring(m.Groups[2].Index - m.Index), @"^\[?dbo\]?", I)
+                    ? database(o.Substring(0, m.Groups[1].Length).Trim('[', ']')) + "." : null);
             s = Rewrite(s, rxDbo, (m, o) => Regex.IsMatch(o, @"^\[?dbo\]?\s*\.\s*$", I) ? "" : null);
             bool cat = false;
+            // the foreign keys that point at a table, from the catalog
+            s = Rewrite(s, rxFkeys, (m, o) =>
+            {
+                cat = true;
+                string table = o.Substring(m.Groups[3].Index - m.Index, m.Groups[3].Length).Trim('[', ']');
+                return "SELECT * FROM temp.__sp_fkeys WHERE PKTABLE_NAME = '" + table.Replace("'", "''") + "'";
+            });
             s = Rewrite(s, rxCatalog, (m, o) =>
             {
                 cat = true;
@@ -113,6 +132,8 @@ namespace SqlServerStandIn
             });
             catalog = cat;
             s = TopToLimit(s);
+            s = SelectAliases(s);
+            s = CompoundOperands(s);
             s = Rewrite(s, rxCastText, (m, o) => "AS TEXT");
             s = Rewrite(s, rxIdentity, (m, o) => "last_insert_rowid()");
             if (bitColumns != null)
@@ -133,8 +154,96 @@ namespace SqlServerStandIn
             s = Rewrite(s, rxNoLock, (m, o) => "");
             bool returning = false;
             s = Rewrite(s, rxOutput, (m, o) => { returning = true; return ""; });
+            s = JoinedDml(s);
             if (returning) s = s.TrimEnd() + " RETURNING *";
             return s;
+        }
+
+        /// <summary>Index of the first word at parenthesis depth 0 from start on, or -1.</summary>
+        static int TopLevelWord(string mask, int start, string word)
+        {
+            int depth = 0;
+            for (int i = start; i < mask.Length; i++)
+            {
+                char c = mask[i];
+                if (c == '(') depth++;
+                else if (c == ')') depth--;
+                else if (depth == 0 && string.Compare(mask, i, word, 0, word.Length, StringComparison.OrdinalIgnoreCase) == 0
+                         && (i == 0 || !char.IsLetterOrDigit(mask[i - 1]) && mask[i - 1] != '_')
+                         && (i + word.Length == mask.Length || !char.IsLetterOrDigit(mask[i + word.Length]) && mask[i + word.Length] != '_'))
+                    return i;
+            }
+            return -1;
+        }
+
+        /// <summary>
+        /// T-SQL's "alias = expression" in a statement's select list becomes "expression AS alias", and a
+        /// qualified column "t.name" is named "AS name": T-SQL's ORDER BY finds select-list names first.
+        /// </summary>
+        static string SelectAliases(string s)
+        {
+            string mask = Mask(s);
+            Match head = Regex.Match(mask, @"^\s*SELECT\s+(DISTINCT\s+)?", I);
+            if (!head.Success) return s;
+            int from = TopLevelWord(mask, head.Length, "FROM");
+            int end = from < 0 ? mask.Length : from, depth = 0, itemStart = head.Length;
+            var items = new List<int>();
+            for (int i = head.Length; i <= end; i++)
+            {
+                if (i == end || (mask[i] == ',' && depth == 0)) { items.Add(itemStart); items.Add(i); itemStart = i + 1; }
+                else if (mask[i] == '(') depth++;
+                else if (mask[i] == ')') depth--;
+            }
+            for (int k = items.Count - 2; k >= 0; k -= 2)
+            {
+                string item = s.Substring(items[k], items[k + 1] - items[k]);
+                string itemMask = Mask(item);
+                Match a = Regex.Match(itemMask, @"^(\s*)(\w+)\s*=(?![=<>])\s*(.*?)(\s*)$", I | RegexOptions.Singleline);
+                Match q = Regex.Match(itemMask, @"^\s*([\w\u0002\[\]]+\s*\.\s*)+(?<n>\w+|\[\u0002+\])(?<w>\s*)$", I);
+                string rewritten = a.Success ? a.Groups[1].Value + item.Substring(a.Groups[3].Index, a.Groups[3].Length) + " AS " + a.Groups[2].Value + a.Groups[4].Value
+                                 : q.Success ? item.TrimEnd() + " AS " + item.Substring(q.Groups["n"].Index, q.Groups["n"].Length) + q.Groups["w"].Value : null;
+                if (rewritten != null) s = s.Substring(0, items[k]) + rewritten + s.Substring(items[k + 1]);
+            }
+            return s;
+        }
+
+        /// <summary>
+        /// SQLite takes no parentheses round a member of UNION, EXCEPT or INTERSECT: "( q1 ) EXCEPT ( q2 )"
+        /// becomes "SELECT * FROM ( q1 ) EXCEPT SELECT * FROM ( q2 )".
+        /// </summary>
+        static string CompoundOperands(string s)
+        {
+            string mask = Mask(s);
+            var at = new List<int>();
+            for (int i = 0; i < mask.Length; i++)
+            {
+                if (mask[i] != '(' || !rxSelectAt.IsMatch(mask, i + 1)) continue;
+                int depth = 0, close = -1;
+                for (int j = i; j < mask.Length && close < 0; j++)
+                    if (mask[j] == '(') depth++;
+                    else if (mask[j] == ')' && --depth == 0) close = j;
+                if (Regex.IsMatch(mask.Substring(0, i), @"\b(UNION(\s+ALL)?|EXCEPT|INTERSECT)\s*$", I) ||
+                    close > 0 && rxCompoundAt.IsMatch(mask, close + 1))
+                    at.Add(i);
+            }
+            for (int k = at.Count - 1; k >= 0; k--) s = s.Insert(at[k], "SELECT * FROM ");
+            return s;
+        }
+
+        /// <summary>
+        /// T-SQL's joined UPDATE t SET ... FROM joins WHERE ... and DELETE t FROM joins ... change the rows of t
+        /// the joins select: "... WHERE rowid IN (SELECT t.rowid FROM joins WHERE ...)".
+        /// </summary>
+        static string JoinedDml(string s)
+        {
+            string mask = Mask(s);
+            Match m = rxJoinedDml.Match(mask);
+            if (!m.Success) return s;
+            string target = s.Substring(m.Groups["t"].Index, m.Groups["t"].Length);
+            int from = m.Groups["from"].Success ? m.Groups["from"].Index : TopLevelWord(mask, m.Length, "FROM");
+            if (from < 0) return s;
+            string head = m.Groups["from"].Success ? "DELETE FROM " + target : s.Substring(0, from).TrimEnd();
+            return head + " WHERE rowid IN (SELECT " + target + ".rowid " + s.Substring(from) + ")";
         }
 
         static string TopToLimit(string s)

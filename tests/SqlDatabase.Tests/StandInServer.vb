@@ -59,13 +59,13 @@ Public NotInheritable Class StandInServer
         Return New Adapter(Transaction.TransactionType.SQL, Source, Database, User, Password, String.Empty, False)
     End Function
 
-    Public Function NewTransaction() As Transaction
-        Return New Transaction(Source, Database, User, Password)
+    Public Function NewTransaction(Optional databaseName As String = Database) As Transaction
+        Return New Transaction(Source, databaseName, User, Password)
     End Function
 
     ''' <summary>Inserts one row and returns the identity it was given.</summary>
-    Public Function Insert(table As String, fields As String, values As String, Optional idColumn As String = Nothing) As Long
-        Dim t = NewTransaction()
+    Public Function Insert(table As String, fields As String, values As String, Optional idColumn As String = Nothing, Optional databaseName As String = Database) As Long
+        Dim t = NewTransaction(databaseName)
         Assert.Equal(1, t.InsertRecordToTable(table, fields, values))
         If idColumn Is Nothing Then Return 0
         Dim result As New DataTable
@@ -73,9 +73,9 @@ Public NotInheritable Class StandInServer
         Return CLng(result.Rows(0)(0))
     End Function
 
-    Public Function Query(sql As String) As DataTable
+    Public Function Query(sql As String, Optional databaseName As String = Database) As DataTable
         Dim result As New DataTable
-        NewTransaction().QueryRecordFromTable(result, sql)
+        NewTransaction(databaseName).QueryRecordFromTable(result, sql)
         Return result
     End Function
 
