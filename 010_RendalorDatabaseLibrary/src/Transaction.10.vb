@@ -183,6 +183,11 @@ Partial Public Class Transaction
 
     End Sub
 
+    ''' <summary>Waits until the thread running TaskStatus has made the status window.</summary>
+    Private Sub WaitForStatusWindow()
+        System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+    End Sub
+
 #End Region
 
 End Class

@@ -194,7 +194,7 @@ Partial Public Class Transaction
             command.Transaction = myTrans
             ' statusWindow is used through BeginInvoke from here on; the thread started above
             ' must have made the window first.
-            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+            WaitForStatusWindow()
 
             statusWindow.BeginInvoke(New Action(AddressOf ExpandWindow))
 

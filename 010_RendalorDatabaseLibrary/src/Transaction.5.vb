@@ -33,7 +33,7 @@ Partial Public Class Transaction
         failedTbl.Columns.Add(New DataColumn("PilotTest", GetType(Boolean)))
         Dim t As New Thread(AddressOf TaskStatus)
         t.Start()
-        System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+        WaitForStatusWindow()
         statusWindow.BeginInvoke(New Action(AddressOf ExpandWindowAgain))
         Dim destTable As New DataTable
         QueryRecordFromTable(destTable, "SELECT ModelID from MODELS where ModelDescription = '" & Replace(destModel, "'", "''") & "'", CommandBehavior.Default)

@@ -71,7 +71,7 @@ Partial Public Class Transaction
                     thr.Start()
                     ' This waits for the status thread to make the window before statusWindow is
                     ' first invoked.
-                    System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+                    WaitForStatusWindow()
                     statusWindow.BeginInvoke(New Action(AddressOf ShrinkWindowFinal))
                 End If
 

@@ -44,7 +44,7 @@ Partial Public Class Transaction
             Dim StatusThread As System.Threading.Thread = New System.Threading.Thread(AddressOf TaskStatus)
             StatusThread.Start()
             ' This waits for the thread running TaskStatus to make the window before statusWindow is used below.
-            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+            WaitForStatusWindow()
         End If
 
         For Each SrcTable As DataTable In targetDataSet.Tables
@@ -141,7 +141,7 @@ Partial Public Class Transaction
         Try
             Dim StatusThread As System.Threading.Thread = New System.Threading.Thread(AddressOf TaskStatus)
             StatusThread.Start()
-            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+            WaitForStatusWindow()
 
             If (copyDatabase) Then
                 For Each SrcTable As DataTable In targetDataSet.Tables

@@ -40,7 +40,7 @@ Partial Public Class Transaction
             statusThread.Start()
             ' The status thread must have made the window before statusWindow is first used
             ' through BeginInvoke.
-            System.Threading.SpinWait.SpinUntil(Function() statusWindow IsNot Nothing AndAlso statusWindow.IsHandleCreated)
+            WaitForStatusWindow()
             statusWindow.BeginInvoke(New Action(AddressOf ShrinkWindowAgain))
 
             Dim srcProductTable As New DataTable
