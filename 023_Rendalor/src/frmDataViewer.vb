@@ -201,7 +201,7 @@ Public Class frmDataViewer
                         Dim file As String = fileSaver.FileName
                         ' The MeasurementFile bytes are written unchanged. FileMode.Create
                         ' replaces an existing file.
-                        Dim content() As Byte = DataGridViewer.Item("MeasurementFile", e.RowIndex).Value
+                        Dim content() As Byte = DataGridViewer.Rows(e.RowIndex).DataBoundItem("MeasurementFile")
 
                         Dim fs As New FileStream(file, FileMode.Create, FileAccess.Write)
                         fs.Write(content, 0, content.Length)

@@ -161,7 +161,7 @@ Public Class frmDataViewerService
 
                     ' The blob is written to a file first because the plot reads its data back
                     ' from a file path.
-                    measurementFile = GetMeasurementFile(DataGridViewer("MeasurementFile", e.RowIndex))
+                    measurementFile = GetMeasurementFile(DataGridViewer.Rows(e.RowIndex))
                     PlotMeasurementFile(measurementFile, testDesc, measDesc)
 
 
@@ -184,7 +184,7 @@ Public Class frmDataViewerService
                     If sfd.ShowDialog = Windows.Forms.DialogResult.OK Then
                         Dim measurementFile As String = sfd.FileName
 
-                        bytes = CType(DataGridViewer("MeasurementFile", e.RowIndex).Value, Byte())
+                        bytes = CType(CType(DataGridViewer.Rows(e.RowIndex).DataBoundItem, DataRowView)("MeasurementFile"), Byte())
                         ' FileMode.Create overwrites an existing file of the same name.
                         Dim f As New System.IO.FileStream(measurementFile, IO.FileMode.Create, IO.FileAccess.Write)
                         f.Write(bytes, 0, bytes.Length)
@@ -682,7 +682,7 @@ Public Class frmDataViewerService
     ''' <returns>A string referencing the full path and file name of the temporary file 
     ''' containing the contents of the arb measurement file.</returns>
     ''' <remarks></remarks>
-    Private Function GetMeasurementFile(ByVal measurementFileRow As DataGridViewCell) As String
+    Private Function GetMeasurementFile(ByVal measurementFileRow As DataGridViewRow) As String
         ' Every View writes the same Temp.txt in the ATE data folder, replacing the previous file.
         Dim tempMeasFile As String = System.IO.Path.Combine(GetATEDataFolder(), "Temp.txt")
 
@@ -690,7 +690,7 @@ Public Class frmDataViewerService
             ' Read blob data from Datagrid DataSource and write the binary data to the temp file
             Dim bytes() As Byte
 
-            bytes = CType(measurementFileRow.Value, Byte())
+            bytes = CType(CType(measurementFileRow.DataBoundItem, DataRowView)("MeasurementFile"), Byte())
             Dim f As New System.IO.FileStream(tempMeasFile, IO.FileMode.Create, IO.FileAccess.Write)
             f.Write(bytes, 0, bytes.Length)
             f.Close()

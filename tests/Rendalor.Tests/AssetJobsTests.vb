@@ -307,8 +307,8 @@ Public Class AssetJobsTests
         End Using
     End Sub
 
-    ''' <summary>A step that fills the open file dialog (any thread) with the file and opens it.</summary>
-    Private Shared Function ChooseFile(file As String) As Func(Of Boolean)
+    ''' <summary>A step that fills the open or save file dialog (any thread) with the file and presses Open or Save.</summary>
+    Friend Shared Function ChooseFile(file As String) As Func(Of Boolean)
         Return Function()
                    Dim d = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm" AndAlso f.Visible)
                    If d Is Nothing Then Return False
@@ -323,7 +323,7 @@ Public Class AssetJobsTests
                                 walk(d)
                                 Dim name = all.OfType(Of ComboBox)().First(Function(c) c.Parent Is d AndAlso c.GetType() Is GetType(ComboBox) AndAlso c.Text = "")
                                 name.Text = file
-                                all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                                all.OfType(Of Button)().First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))).PerformClick()
                             End Sub)
                    Return True
                End Function

@@ -31,6 +31,27 @@ Public Class DataJobsTests
         Return program
     End Function
 
+    ''' <summary>Answers the next file dialog with the file, from a timer on the UI thread.</summary>
+    Private Shared Sub SaveAs(file As String)
+        Dim choose = AssetJobsTests.ChooseFile(file)
+        Dim timer As New Timer With {.Interval = 20}
+        AddHandler timer.Tick, Sub() If choose() Then timer.Dispose()
+        timer.Start()
+    End Sub
+
+    ''' <summary>Clicks the Chart link of the grid's row, as the operator would.</summary>
+    Private Shared Sub ClickChart(viewer As Form, row As Integer)
+        Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
+        viewer.GetType().GetMethod("DataGridViewer_CellContentClick", RunningProgram.Any).Invoke(viewer, {grid, New DataGridViewCellEventArgs(grid.Columns("Chart").Index, row)})
+    End Sub
+
+    ''' <summary>The title and points of each chart window the job opened; closes them.</summary>
+    Private Shared Function ChartsShown() As String
+        Dim charts = Application.OpenForms.OfType(Of frmChart)().ToList()
+        ChartsShown = String.Join(vbLf, charts.Select(Function(chart) chart.Text & ": " & String.Join(" ", chart.chartResult.Series("Y").Points.Select(Function(p) p.XValue & "," & p.YValues(0)))))
+        charts.ForEach(Sub(chart) chart.Close())
+    End Function
+
     ''' <summary>Calls a handler (or other method) of a form by name, as its control would.</summary>
     Private Shared Sub Click(target As Object, handler As String)
         target.GetType().GetMethod(handler, RunningProgram.Any).Invoke(target, {Nothing, EventArgs.Empty})
@@ -149,7 +170,10 @@ Public Class DataJobsTests
         End Sub
     End Class
 
-    ''' <summary>A calibration of model SVC100 S/N 5001 with one measured result of its Pre-Cal product.</summary>
+    ''' <summary>The text-list result both data viewers save.</summary>
+    Private Const HarmonicsList As String = "H2,-48" & vbCrLf & "H3,-55"
+
+    ''' <summary>A calibration of model SVC100 S/N 5001 with the measured results of its Pre-Cal product.</summary>
     Private Shared Function PreCalibration(rows As Rows, adapter As Adapter) As Long
         Dim modelID = rows.Model("SVC100")
         Dim specsID = rows.Spec(modelID, "Return Loss", "Service", 1).SpecsID
@@ -168,6 +192,11 @@ Public Class DataJobsTests
         End With
         Assert.True(adapter.AddCalibration(calibration), String.Join(vbLf, rows.Errors))
         rows.Measurement(productID, specsID, -21.5, True, New Date(2026, 11, 2, 10, 0, 0))
+        ' A trace and a text list beside it, which the data viewer plots and saves.
+        Dim traceID = rows.Spec(modelID, "Insertion Loss", "Service", 2, Adapter.TestResultType.ArbMeasurementFile).SpecsID
+        rows.Measurement(productID, traceID, -0.75, True, New Date(2026, 11, 2, 10, 5, 0), "1000,-0.5" & vbCrLf & "2000,-0.75")
+        Dim listID = rows.Spec(modelID, "Harmonics", "Service", 3, Adapter.TestResultType.TestPointTextList).SpecsID
+        rows.Measurement(productID, listID, -48.0, True, New Date(2026, 11, 2, 10, 10, 0), HarmonicsList)
         Return productID
     End Function
 
@@ -190,8 +219,17 @@ Public Class DataJobsTests
                     Application.DoEvents()
                     Assert.Empty(boxes.Texts)
                     Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
-                    Assert.Equal({"Return Loss"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Test").Value)).ToArray())
+                    Assert.Equal({"Return Loss ", "Insertion Loss View", "Harmonics Save"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Test").Value & " " & r.Cells("Chart").Value).ToArray())
                     Assert.Equal(-21.5, CDbl(grid.Rows(0).Cells("Result").Value))
+                    ' View plots the trace; Save writes the text list to the file chosen.
+                    ClickChart(viewer, 1)
+                    Assert.Equal("SVC100 S/N: 5001: 1000,-0.5 2000,-0.75", ChartsShown())
+                    Dim saved = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+                    SaveAs(saved)
+                    ClickChart(viewer, 2)
+                    Assert.Equal(HarmonicsList, IO.File.ReadAllText(saved))
+                    IO.File.Delete(saved)
+                    Assert.Empty(boxes.Texts)
                     Assert.Equal("SVC100 (S/N: 5001)", viewer.Text)
                     Assert.Equal("PreCal", CType(RunningProgram.FieldOf(viewer, "tCalStep"), ToolStripItem).Text)
                     viewer.Close()
@@ -205,7 +243,7 @@ Public Class DataJobsTests
                     Dim report = boxes.Shown(Of frmReportViewer)()
                     Dim data = CType(RunningProgram.FieldOf(RunningProgram.FieldOf(RunningProgram.FieldOf(report, "CrystalReportViewer1"), "ReportSource"), "DataSource"), DataSet)
                     Assert.Equal("Test Report (SVC100 S/N: 5001)", report.Text)
-                    Assert.Equal(-21.5, CDbl(data.Tables("Measurements").Rows.Cast(Of DataRow)().Single()("Result")))
+                    Assert.Equal({-48.0, -21.5, -0.75}, data.Tables("Measurements").Rows.Cast(Of DataRow)().Select(Function(r) CDbl(r("Result"))).OrderBy(Function(v) v).ToArray())
                     report.Close()
                 End Using
                 Assert.Empty(rows.Errors)
@@ -220,15 +258,18 @@ Public Class DataJobsTests
                 Dim rows As New Rows(adapter)
                 Dim modelID = rows.Model("PRD200")
                 ' Three tests saved out of sequence order: Insertion Loss with its trace (a measurement
-                ' file), Supply Voltage (3), Supply Current (2), and an older failed Supply Voltage result.
+                ' file), Supply Voltage (3), Supply Current (2), Harmonics (4, a text list), and an older failed
+                ' Supply Voltage result.
                 Dim specsID = rows.Spec(modelID, "Insertion Loss", "Production", 1, Adapter.TestResultType.MeasurementFile).SpecsID
                 Dim voltageID = rows.Spec(modelID, "Supply Voltage", "Production", 3).SpecsID
                 Dim currentID = rows.Spec(modelID, "Supply Current", "Production", 2).SpecsID
+                Dim harmonicsID = rows.Spec(modelID, "Harmonics", "Production", 4, Adapter.TestResultType.TEXT).SpecsID
                 Dim productID = rows.Product(modelID, "7001", Adapter.ProductStatus.Production)
                 rows.Measurement(productID, specsID, -0.75, True, New Date(2026, 12, 1, 8, 0, 0), "1000,-0.5" & vbCrLf & "2000,-0.75" & vbCrLf & "3000,-0.6")
                 rows.Measurement(productID, voltageID, -12.5, True, New Date(2026, 12, 1, 9, 0, 0))
                 rows.Measurement(productID, currentID, -20.0, True, New Date(2026, 12, 1, 10, 0, 0))
                 rows.Measurement(productID, voltageID, -45.0, False, New Date(2026, 11, 30, 9, 0, 0))
+                rows.Measurement(productID, harmonicsID, -48.0, True, New Date(2026, 12, 1, 11, 0, 0), HarmonicsList)
                 Dim tabs = CType(program.Field("tabDevices"), TabControl)
 
                 Using boxes As New MessageBoxes()
@@ -247,20 +288,20 @@ Public Class DataJobsTests
                     Assert.Equal("Insertion Loss", tree.Nodes("RF").Nodes("Insertion Loss").Text)
 
                     ' View Data, as on a production station (Normal mode): the DUT's latest production results
-                    ' by sequence, then all results by sequence and date; the Chart link opens the trace; the
-                    ' text filter narrows the rows.
+                    ' by sequence, then all results by sequence and date; the Chart link opens the trace or
+                    ' saves the text list; the text filter narrows the rows.
                     appMode = Services.ApplicationModeEnum.Normal
                     Dim results As New List(Of String())
                     Dim trace As String = Nothing
+                    Dim saved = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
                     Answer(Of frmDataViewer)(Sub(viewer)
                                                  Dim grid = CType(RunningProgram.FieldOf(viewer, "DataGridViewer"), DataGridView)
                                                  Dim shown = Sub() results.Add(grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Format("{0}={1} {2}", r.Cells("Test").Value, r.Cells("Result").Value, r.Cells("Chart").Value)).ToArray())
                                                  shown()
-                                                 viewer.GetType().GetMethod("DataGridViewer_CellContentClick", RunningProgram.Any).Invoke(viewer, {grid, New DataGridViewCellEventArgs(grid.Columns("Chart").Index, 0)})
-                                                 For Each chart In Application.OpenForms.OfType(Of frmChart)().ToList()
-                                                     trace = chart.Text & ": " & String.Join(" ", chart.chartResult.Series("Y").Points.Select(Function(p) p.XValue & "," & p.YValues(0)))
-                                                     chart.Close()
-                                                 Next
+                                                 ClickChart(viewer, 0)
+                                                 trace = ChartsShown()
+                                                 SaveAs(saved)
+                                                 ClickChart(viewer, 3)
                                                  CType(RunningProgram.FieldOf(viewer, "ShowAllResultsToolStripMenuItem"), ToolStripMenuItem).PerformClick()
                                                  shown()
                                                  CType(RunningProgram.FieldOf(viewer, "ToolStripTextBoxFilter"), ToolStripTextBox).Text = "Supply"
@@ -271,9 +312,11 @@ Public Class DataJobsTests
                     program.Invoke("btnViewData_Click", Nothing, EventArgs.Empty)
                     appMode = Services.ApplicationModeEnum.Simulation
                     Assert.Empty(boxes.Texts)
-                    Assert.Equal({"Insertion Loss=-0.75 View", "Supply Current=-20 ", "Supply Voltage=-12.5 "}, results(0))
+                    Assert.Equal({"Insertion Loss=-0.75 View", "Supply Current=-20 ", "Supply Voltage=-12.5 ", "Harmonics=-48 Save"}, results(0))
                     Assert.Equal("PRD200 S/N: 7001: 1000,-0.5 2000,-0.75 3000,-0.6", trace)
-                    Assert.Equal({"Insertion Loss=-0.75 View", "Supply Current=-20 ", "Supply Voltage=-45 ", "Supply Voltage=-12.5 "}, results(1))
+                    Assert.Equal(HarmonicsList, IO.File.ReadAllText(saved))
+                    IO.File.Delete(saved)
+                    Assert.Equal({"Insertion Loss=-0.75 View", "Supply Current=-20 ", "Supply Voltage=-45 ", "Supply Voltage=-12.5 ", "Harmonics=-48 Save"}, results(1))
                     Assert.Equal({"Supply Current=-20 ", "Supply Voltage=-45 ", "Supply Voltage=-12.5 "}, results(2))
 
                     ' View Specs: the model's specifications.
@@ -284,11 +327,11 @@ Public Class DataJobsTests
                                                   viewer.Close()
                                               End Sub)
                     program.Invoke("btnViewSpecs_Click", Nothing, EventArgs.Empty)
-                    Assert.Equal({"Insertion Loss -40..-10", "Supply Current -40..-10", "Supply Voltage -40..-10"}, specs)
+                    Assert.Equal({"Insertion Loss -40..-10", "Supply Current -40..-10", "Supply Voltage -40..-10", "Harmonics -40..-10"}, specs)
 
                     ' Reload the test list, then remove the DUT (confirmed).
                     program.Invoke("btnReload_Click", Nothing, EventArgs.Empty)
-                    Assert.Equal(3, tree.Nodes("RF").Nodes.Count)
+                    Assert.Equal(4, tree.Nodes("RF").Nodes.Count)
                     boxes.Reply = DialogResult.Yes
                     program.Invoke("btnRemoveDUT_Click", Nothing, EventArgs.Empty)
                     Assert.Equal("TabPage1", tabs.SelectedTab.Name)
