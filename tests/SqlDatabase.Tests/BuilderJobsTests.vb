@@ -152,6 +152,17 @@ Public Class BuilderJobsTests
             _server.NewTransaction(source).QueryRecordFromTable(t, "SELECT * FROM [" & table & "] WHERE NULL=NULL", CommandBehavior.KeyInfo)
             schema.Tables.Add(t)
         Next
+        ' two tables of the DataSet's own, joined by a relation
+        Dim fixtures = schema.Tables.Add("LbFixtures"), parts = schema.Tables.Add("LbFixtureParts")
+        fixtures.PrimaryKey = {fixtures.Columns.Add("FixtureID", GetType(Integer))}
+        fixtures.Columns.Add("Label", GetType(String)).MaxLength = 50
+        fixtures.Columns.Add("Loss", GetType(Double))
+        fixtures.Columns.Add("Active", GetType(Boolean))
+        fixtures.Columns.Add("Since", GetType(Date))
+        parts.PrimaryKey = {parts.Columns.Add("PartID", GetType(Integer))}
+        parts.Columns.Add("FixtureID", GetType(Integer))
+        parts.Columns.Add("PartName", GetType(String)).MaxLength = 50
+        schema.Relations.Add(fixtures.Columns("FixtureID"), parts.Columns("FixtureID"))
         Dim keys As New DataTable
         Assert.True(_builder.GetDatabaseIndexes(keys, True, _server.Source, source, _user, _password))
         Dim dest = NewName()
@@ -164,8 +175,14 @@ Public Class BuilderJobsTests
         Assert.Equal({"1|" & testID & "|True"}, Rows(dest, "SELECT ModelID, SpecsID, ProductionTest FROM ModelSpecsJoin"))
         Dim indexes As New DataTable
         Assert.True(_builder.GetDatabaseIndexes(indexes, True, _server.Source, dest, _user, _password))
-        Assert.Equal({"ModelSpecsJoin|ModelID", "ModelSpecsJoin|SpecsID", "Tests|TestID", "TestSetup|SetupID"},
+        Assert.Equal({"LbFixtureParts|PartID", "LbFixtures|FixtureID", "ModelSpecsJoin|ModelID", "ModelSpecsJoin|SpecsID", "Tests|TestID", "TestSetup|SetupID"},
                      indexes.Rows.Cast(Of DataRow)().Select(Function(r) r("TableName") & "|" & r("ColumnName")).ToArray())
+        Add(dest, "LbFixtures", "FixtureID,Label,Loss,Active,Since", "1,'Port 1 cable',0.5,'True','2024-05-06'")
+        Add(dest, "LbFixtureParts", "PartID,FixtureID,PartName", "1,1,'Adapter'")
+        Assert.Equal({"Port 1 cable|0.5|True|Adapter"}, Rows(dest, "SELECT Label, Loss, Active, PartName FROM LbFixtures INNER JOIN LbFixtureParts ON LbFixtures.FixtureID=LbFixtureParts.FixtureID"))
+        Assert.Equal({"LbFixtureParts|FixtureID"}, _server.Query("exec sp_fkeys [LbFixtures]", dest).Rows.Cast(Of DataRow)().Select(Function(r) r("FKTABLE_NAME") & "|" & r("FKCOLUMN_NAME")).ToArray())
+        Assert.True(_builder.DropAllUserTablesSQL(_server.Source, dest, _user, _password))
+        Assert.False(_builder.GetNumberOfUserTables(_server.Source, dest, _user, _password))
     End Sub
 
     <Fact>
