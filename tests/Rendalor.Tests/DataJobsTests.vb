@@ -257,7 +257,7 @@ Public Class DataJobsTests
                 Dim adapter = Started(program).Form.GetAdapter()
                 Dim rows As New Rows(adapter)
                 Dim modelID = rows.Model("PRD200")
-                ' Three tests saved out of sequence order: Insertion Loss with its trace (a measurement
+                ' Four tests saved out of sequence order: Insertion Loss with its trace (a measurement
                 ' file), Supply Voltage (3), Supply Current (2), Harmonics (4, a text list), and an older failed
                 ' Supply Voltage result.
                 Dim specsID = rows.Spec(modelID, "Insertion Loss", "Production", 1, Adapter.TestResultType.MeasurementFile).SpecsID
