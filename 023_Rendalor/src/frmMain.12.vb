@@ -17,8 +17,11 @@ Partial Public Class frmMain
     ''' <param name="devStatus"></param>
     ''' <remarks></remarks>
     Friend Sub UpdateDeviceStatusChart(ByVal args As Object, ByRef devStatus As DeviceStatus)
-        ' Chart and list controls are used directly with no InvokeRequired check, so this must run
-        ' on the UI thread.
+        ' A call from another thread is re-run on the thread that owns the chart and list controls.
+        If devStatus.InvokeRequired Then
+            devStatus.Invoke(New ChartUpdateDelegate(AddressOf UpdateDeviceStatusChart), args, devStatus)
+            Exit Sub
+        End If
         Dim chart As Charting
 
         Dim seriesName As String
@@ -120,6 +123,10 @@ Partial Public Class frmMain
     Friend Sub UpdateDeviceStatusChartXValString(ByVal args As Object, ByRef devStatus As DeviceStatus)
         ' Same argument layout as UpdateDeviceStatusChart, but X values are strings, and limit
         ' arrays are plotted against those same labels.
+        If devStatus.InvokeRequired Then
+            devStatus.Invoke(New ChartUpdateDelegate(AddressOf UpdateDeviceStatusChartXValString), args, devStatus)
+            Exit Sub
+        End If
         Dim chart As Charting
 
         Dim seriesName As String

@@ -752,7 +752,7 @@ Partial Public Class frmMain
 
 	End Sub
 
-	Private Function ExecMsgBox(ByVal message As String, ByVal style As MsgBoxStyle, ByVal title As String) As MsgBoxResult
+	Friend Function ExecMsgBox(ByVal message As String, ByVal style As MsgBoxStyle, ByVal title As String) As MsgBoxResult
 		' 
 		'  PURPOSE: Call msgbox
 		'   INPUTS: message string

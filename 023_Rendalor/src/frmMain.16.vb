@@ -24,6 +24,10 @@ Partial Public Class frmMain
     Friend Delegate Sub TreeViewReloadDelegate(ByRef devStatus As DeviceStatus)
     Friend Delegate Sub ActivityUpdateDelegate(ByVal message As String, ByVal insertTimestamp As Boolean, ByVal textColor As Color, ByVal bold As Boolean, ByRef devStatus As DeviceStatus)
     Friend Delegate Sub ProgressBarUpdateDelegate(ByVal value As Integer, ByRef devStatus As DeviceStatus)
+    Friend Delegate Sub ChartUpdateDelegate(ByVal args As Object, ByRef devStatus As DeviceStatus)
+    Friend Delegate Sub ChartAxisLabelsDelegate(ByVal threadName As String, ByVal axisXlabel As String, ByVal axisYlabel As String)
+    Friend Delegate Sub ChartLogarithmicDelegate(ByVal threadName As String, ByVal isLogarithmic As Boolean)
+    Friend Delegate Function ShowDialogDelegate() As DialogResult
     Private Delegate Sub NodeStatusDelegate(ByVal tree As TreeView, ByRef node As TreeNode, ByVal status As TreeNode.StatusType)
     Private Delegate Sub NodeCheckedDelegate(ByVal tree As TreeView, ByRef node As TreeNode, ByVal check As Boolean)
     Private Delegate Sub TreeViewPaintDelegate(ByRef tree As TreeView, ByVal enable As Boolean)

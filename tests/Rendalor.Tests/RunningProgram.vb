@@ -68,6 +68,7 @@ Public NotInheritable Class RunningProgram
         SetField("stationMgr", StationManager.GetInstance)
         workerLookup = New Dictionary(Of String, ExecutiveWorker)
         If Not CBool(Invoke("StartWCF")) Then Throw New InvalidOperationException("The WCF service did not start")
+        Global.Rendalor.My.MyProject.Forms.SplashScreen.Close()
         stationName = "STATION-1"
         Invoke("SetupUserInterface")
     End Sub

@@ -302,6 +302,8 @@ Public Class TestingJobsTests
                     StartSession(program, dut)
                     Dim devStatus = CType(program.Field("tabDevices"), TabControl).SelectedTab.Controls(0)
                     Dim chart = CType(RunningProgram.FieldOf(devStatus, "chartResult"), DataVisualization.Charting.Chart)
+                    ' The window, the DUT tab, its list and chart have their handles, as when the window is shown.
+                    Dim windows = {program.Form.Handle, devStatus.Handle, CType(RunningProgram.FieldOf(devStatus, "lvRawData"), Control).Handle, chart.Handle}
 
                     ' A test library's calls, from a thread named by the DUT's tab as the test thread is.
                     Dim got As New Dictionary(Of String, Object)
@@ -351,8 +353,13 @@ Public Class TestingJobsTests
                         End Sub)
                     caller.Name = DutKey
                     caller.IsBackground = True
-                    ' This (UI) thread serves the calls and answers the prompt.
-                    Dim shown = Answering(Sub()
+                    ' This (UI) thread serves the calls and answers the prompt; a control touched from
+                    ' another thread throws meanwhile.
+                    Dim checked = Control.CheckForIllegalCrossThreadCalls
+                    Control.CheckForIllegalCrossThreadCalls = True
+                    Dim shown As List(Of String)
+                    Try
+                        shown = Answering(Sub()
                                               caller.Start()
                                               Dim deadline As Date = Now.AddSeconds(60)
                                               While caller.IsAlive AndAlso Now < deadline
@@ -360,6 +367,9 @@ Public Class TestingJobsTests
                                                   Thread.Sleep(5)
                                               End While
                                           End Sub)
+                    Finally
+                        Control.CheckForIllegalCrossThreadCalls = checked
+                    End Try
 
                     Assert.True(failure Is Nothing, calling & ": " & If(failure Is Nothing, "", failure.Message))
                     Assert.Equal(Global.Rendalor.My.MySettings.Default("DirTestLibrary"), got("dir"))

@@ -323,7 +323,7 @@ Namespace Services
                         ajApp = New PictureMsgBox(prompt, worker.DUTName, pictBox)
 
                         testExecutive.SetTrafficLightOn(frmMain.TrafficLightColor.Yellow)
-                        DisplayMsgBox = ajApp.ShowDialog() 'show the msg box the result is a button code of type Rendalor.Forms.WindowsApp
+                        DisplayMsgBox = testExecutive.Invoke(New frmMain.ShowDialogDelegate(AddressOf ajApp.ShowDialog)) 'show the msg box the result is a button code of type Rendalor.Forms.WindowsApp
                         testExecutive.SetTrafficLightOff()
 
                         If DisplayMsgBox <> MsgBoxResult.Cancel Then
@@ -339,7 +339,7 @@ Namespace Services
             SyncLock messageBoxLock
                 WriteLog("'messageBoxLock' for Normal Message Box", TraceEventType.Information)
                 testExecutive.SetTrafficLightOn(frmMain.TrafficLightColor.Yellow)
-                DisplayMsgBox = MsgBox(prompt, buttons, worker.DUTName)
+                DisplayMsgBox = testExecutive.ExecMsgBox(prompt, buttons, worker.DUTName)
                 testExecutive.SetTrafficLightOff()
 
                 If DisplayMsgBox <> MsgBoxResult.Cancel Then
@@ -374,7 +374,12 @@ Namespace Services
             SetChartAxisLabels(threadName, axisXlabel, axisYlabel)
         End Sub
         Private Sub SetChartAxisLabels(ByVal threadName As String, ByVal axisXlabel As String, ByVal axisYlabel As String)
-            Dim area As System.Windows.Forms.DataVisualization.Charting.ChartArea = GetDeviceStatusByThreadName(threadName).chartResult.ChartAreas(0)
+            Dim devStatus As DeviceStatus = GetDeviceStatusByThreadName(threadName)
+            If devStatus.InvokeRequired Then
+                devStatus.Invoke(New frmMain.ChartAxisLabelsDelegate(AddressOf SetChartAxisLabels), threadName, axisXlabel, axisYlabel)
+                Exit Sub
+            End If
+            Dim area As System.Windows.Forms.DataVisualization.Charting.ChartArea = devStatus.chartResult.ChartAreas(0)
             area.AxisX.Title = axisXlabel
             area.AxisY.Title = axisYlabel
         End Sub
@@ -382,7 +387,12 @@ Namespace Services
         ''' Switches the X axis (frequency) of the device's chart between logarithmic and linear.
         ''' </summary>
         Public Sub SetChartLogarithmic(ByVal threadName As String, ByVal isLogarithmic As Boolean) Implements IAppInteraction.SetChartLogarithmic
-            GetDeviceStatusByThreadName(threadName).chartResult.ChartAreas(0).AxisX.IsLogarithmic = isLogarithmic
+            Dim devStatus As DeviceStatus = GetDeviceStatusByThreadName(threadName)
+            If devStatus.InvokeRequired Then
+                devStatus.Invoke(New frmMain.ChartLogarithmicDelegate(AddressOf SetChartLogarithmic), threadName, isLogarithmic)
+                Exit Sub
+            End If
+            devStatus.chartResult.ChartAreas(0).AxisX.IsLogarithmic = isLogarithmic
         End Sub
         ''' <summary>
         ''' The DUT object is shared by the worker's copies, so later tests on this device read the
