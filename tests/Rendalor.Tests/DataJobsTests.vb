@@ -22,15 +22,6 @@ Public Class DataJobsTests
         timer.Start()
     End Sub
 
-    ''' <summary>
-    ''' Makes the running main window the program's default frmMain, as the started program's main form is
-    ''' (forms reach it through frmMain.X).
-    ''' </summary>
-    Private Shared Function Started(program As RunningProgram) As RunningProgram
-        Global.Rendalor.My.MyProject.Forms.m_frmMain = program.Form
-        Return program
-    End Function
-
     ''' <summary>Answers the next file dialog with the file, from a timer on the UI thread.</summary>
     Private Shared Sub SaveAs(file As String)
         Dim choose = AssetJobsTests.ChooseFile(file)
@@ -204,7 +195,7 @@ Public Class DataJobsTests
     Public Sub ViewCalibrationData_FromTheServiceStrip()
         RunningProgram.Run(
             Sub(program)
-                Dim adapter = Started(program).Form.GetAdapter()
+                Dim adapter = program.Form.GetAdapter()
                 Dim rows As New Rows(adapter)
                 PreCalibration(rows, adapter)
 
@@ -254,7 +245,7 @@ Public Class DataJobsTests
     Public Sub Production_AddDutViewDataAndSpecsReloadAndRemove()
         RunningProgram.Run(
             Sub(program)
-                Dim adapter = Started(program).Form.GetAdapter()
+                Dim adapter = program.Form.GetAdapter()
                 Dim rows As New Rows(adapter)
                 Dim modelID = rows.Model("PRD200")
                 ' Four tests saved out of sequence order: Insertion Loss with its trace (a measurement
@@ -362,7 +353,7 @@ Public Class DataJobsTests
     Public Sub Reports_ManufacturingTestTimeAndOption99And97()
         RunningProgram.Run(
             Sub(program)
-                Dim adapter = Started(program).Form.GetAdapter()
+                Dim adapter = program.Form.GetAdapter()
                 Dim rows As New Rows(adapter)
                 Dim modelID = rows.Add("Models", "ModelID", "ModelDescription", "OPT300", "ExtProductDescription", "Vector network analyser")
                 Dim specsID = rows.Spec(modelID, "Return Loss", "Production", 1).SpecsID

@@ -56,7 +56,8 @@ Public NotInheritable Class RunningProgram
         settings("DirAllAssets") = Path.Combine(Path.GetTempPath(), "RendalorAssets-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         settings("DirTestLibrary") = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & Path.DirectorySeparatorChar
 
-        Form = New frmMain()
+        ' The application framework's main form is frmMain's default instance; forms reach it through frmMain.X.
+        Form = Global.Rendalor.My.MyProject.Forms.frmMain
         ' Load's steps after the licence check, in its order.
         testExecutive = Form
         myLicense = New ProductionLicense()
