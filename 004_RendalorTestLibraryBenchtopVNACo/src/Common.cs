@@ -67,7 +67,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
             string dirPath = "C:";
             for (int i = 1; i < dirArray.Length - 1; i++)
             {
-                dirPath = Path.Combine(dirPath, dirArray[i]);
+                dirPath = Path.Combine(i == 1 ? dirPath + "\\" : dirPath, dirArray[i]);
             }
 
             string directory = dirArray[dirArray.Length - 1];
