@@ -119,7 +119,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
             // 3 digits becomes 10.0), which changes how many decimals are shown.
             loc_size = Math.Floor(Math.Log10(Math.Abs(roundedData))) + 1;
             var decimalPoints = digits - (int) loc_size;
-            return roundedData.ToString("0.".PadRight(decimalPoints + 2, '0'), locale);
+            return roundedData.ToString("0.".PadRight(Math.Max(0, decimalPoints + 2), '0'), locale);
         }
 
         /// <summary>
@@ -149,7 +149,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
             }
             loc_size = Math.Floor(Math.Log10(Math.Abs(roundedData))) + 1;
             noOfDecimalPlaces = digits - (int)loc_size;
-            return roundedData.ToString("0.".PadRight(noOfDecimalPlaces + 2, '0'), locale);
+            return roundedData.ToString("0.".PadRight(Math.Max(0, noOfDecimalPlaces + 2), '0'), locale);
         }
 
         /// <summary>
