@@ -911,6 +911,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 			{
 				case "S21 MAG":
 				case "S31 MAG":
+				case "S43 MAG":
 					{
 						standardVal = kitData[1];
 						standardUnc = kitData[9];
@@ -918,6 +919,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 					break;
 				case "S21 PHASE":
 				case "S31 PHASE":
+				case "S43 PHASE":
 					{
 						standardVal = kitData[2];
 						standardUnc = kitData[10];
@@ -925,6 +927,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 					break;
 				case "S12 MAG":
 				case "S13 MAG":
+				case "S34 MAG":
 					{
 						standardVal = kitData[3];
 						standardUnc = kitData[11];
@@ -932,6 +935,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 					break;
 				case "S12 PHASE":
 				case "S13 PHASE":
+				case "S34 PHASE":
 					{
 						standardVal = kitData[4];
 						standardUnc = kitData[12];
