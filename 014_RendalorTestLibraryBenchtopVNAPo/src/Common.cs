@@ -57,15 +57,15 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 {
                     // Only the first six characters of the first comma-separated field are
                     // compared, so any suffix after the model prefix is accepted.
-                    if (sensorTypeIndex[0].Substring(0, 6) == "SC7770" ||
-                        sensorTypeIndex[0].Substring(0, 6) == "SC7400" ||
-                        sensorTypeIndex[0].Substring(0, 6) == "SC7413" ||
-                        sensorTypeIndex[0].Substring(0, 6) == "MA2442" ||
-                        sensorTypeIndex[0].Substring(0, 6) == "MA2475")
+                    if (sensorTypeIndex[0].StartsWith("SC7770", StringComparison.Ordinal) ||
+                        sensorTypeIndex[0].StartsWith("SC7400", StringComparison.Ordinal) ||
+                        sensorTypeIndex[0].StartsWith("SC7413", StringComparison.Ordinal) ||
+                        sensorTypeIndex[0].StartsWith("MA2442", StringComparison.Ordinal) ||
+                        sensorTypeIndex[0].StartsWith("MA2475", StringComparison.Ordinal))
                     {
                         return true;
                     }
-                    else if (testTetheredComponents && sensorTypeIndex[0].Substring(0, 7) == "MA2474A")
+                    else if (testTetheredComponents && sensorTypeIndex[0].StartsWith("MA2474A", StringComparison.Ordinal))
                     {
                         return true;
                     }
