@@ -242,6 +242,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                                 if (reconcileHandOff)
                                 {
                                     reconcileHandOff = false;
+                                    synthesizer.SetRFOutputOff();
                                     userResponse = MessageBox.Show(sourceCalSetupMessage, "Source Calibration", MessageBoxButtons.OKCancel, MessageBoxIcon.Asterisk);
                                     if (userResponse == DialogResult.Cancel)
                                     {
@@ -689,7 +690,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                         tempString = myCFTable.GetValue(myXlength, myYlength).ToString();  // read line (cell) from sensor file
                         if (Double.TryParse(tempString, out temp) == true)  // make sure it's a valid value for the cell
                         {
-                            if (myYlength == 0)  // 1 GHz etc...
+                            if (myXlength > 0 && myYlength == 0)  // 1 GHz etc...
                             {
                                 // GHz to Hz. For example, 1.5 becomes 1,500,000,000.
                                 freqInHzList.Add(temp * 1000000000);
@@ -718,7 +719,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                         ReportActivity("Saving file into database...");
                         // The frequencies passed here are in Hz, even though the parameter name
                         // says GHz.
-                        SavePowerSensorCharacterization_HP(assetNum, modelNum, freqInHzList, calFactorList, tempRefCF);
+                        if (!SavePowerSensorCharacterization_HP(assetNum, modelNum, freqInHzList, calFactorList, tempRefCF))
+                            return (int)ReturnCode.EXCEPTION;
                     }
                     else
                     {
@@ -936,7 +938,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                     if (stepAtt.Count == stepAttTrueValue.Count)  // double check that there's a xxx value for each step attenuator value
                     {
                         ReportActivity("Saving file into database...");
-                        SaveStepAttenuatorUNCFile(assetNum, modelNum, stepAtt, stepAttTrueValue, stepAttUNCValue);
+                        if (!SaveStepAttenuatorUNCFile(assetNum, modelNum, stepAtt, stepAttTrueValue, stepAttUNCValue))
+                            return (int)ReturnCode.EXCEPTION;
                     }
                     else
                     {
