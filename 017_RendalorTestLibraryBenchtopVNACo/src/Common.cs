@@ -120,11 +120,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                     try
                     {
                         objreadertxt = File.OpenText(zeroCalFilePath);
-                        lastZeroCalDate = Convert.ToDateTime(objreadertxt.ReadLine());
+                        lastZeroCalDate = Convert.ToDateTime(objreadertxt.ReadLine(), locale);
                         // The cached date only skips the mandatory prompt when it is today. A cal
                         // from a previous day forces a new one.
                         showZeroCalMsg = !(DateTime.Compare(lastZeroCalDate.Date, DateTime.Now.Date) == 0);
-                        dateTimofLastZeroCal = Convert.ToDateTime(objreadertxt.ReadLine());
+                        dateTimofLastZeroCal = Convert.ToDateTime(objreadertxt.ReadLine(), locale);
                         var dbl = (DateTime.Now - dateTimofLastZeroCal).TotalMinutes;
                         fpart = Math.Truncate(dbl);
                         // Once more than 29 whole minutes have passed since the second stamp, the
@@ -973,12 +973,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                 decimal frequenciesWithinRange = new decimal(0);
                 foreach (DataRow specRow in discreteList.Rows)
                 {
-                    GetFrequencyInHertz(ref frequenciesWithinRange, specRow, TABLEKEYFREQUENCY);
-                    // The frequency compared here is the raw table value, not the hertz result, so
-                    // it lines up with stopFrequency / MHZ only when the table is in MHz. Counting
+                    var frequencyWithinRangeHz = GetFrequencyInHertz(ref frequenciesWithinRange, specRow, TABLEKEYFREQUENCY);
+                    // The frequency compared here is the hertz result, so it lines up with
+                    // stopFrequency whatever unit the table uses. Counting
                     // stops at the first point above the stop, so the rows must be in ascending
                     // order. testPointsCount is incremented from the caller's value, not reset.
-                    if (frequenciesWithinRange > (stopFrequency / MHZ))
+                    if (frequencyWithinRangeHz > stopFrequency)
                         break;
                     testPointsCount += 1;
                 }
