@@ -331,8 +331,9 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                     vnaInstrument.UnlockFreqOption();
 
                     ReportActivity("Setting DUT to Freq Option: " + dbOptions + "...");
-                    // Only the two remapped options are written to the instrument here. The
-                    // read-back below decides pass or fail for any value.
+                    // Two options are remapped to a different code, and any other option is
+                    // written with its leading zeros removed. The read-back below decides pass or
+                    // fail for any value.
                     if (dbOptions.Equals("082"))
                     {
                         vnaInstrument.SetFreqOption("90");
@@ -340,6 +341,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                     else if (dbOptions.Equals("083"))
                     {
                         vnaInstrument.SetFreqOption("5MSTD");
+                    }
+                    else
+                    {
+                        vnaInstrument.SetFreqOption(dbOptions.TrimStart('0'));
                     }
                     Thread.Sleep(KHZ);
 
