@@ -107,6 +107,10 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                         // Converts Hz to MHz. For example, 2,500,000,000 Hz is stored as 2500.
                         Frequencies.Add((double)Convert.ToDouble(Result / 1000000));
                     }
+                    else
+                    {
+                        continue;
+                    }
                     // Six decimal places in MHz keeps a resolution of 1 Hz.
                     Frequencies[dataIdx] = Math.Round(Frequencies[dataIdx], 6); //PPM truncation limits
                     actualFreq = Frequencies[dataIdx];
@@ -542,11 +546,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     }
                     else
                     {
-                        if ((double)row["SalesSpecUpperLimit"] != (double)latestRow[0]["SalesSpecUpperLimit"])
+                        if (!row["SalesSpecUpperLimit"].Equals(DBNull.Value) && (double)row["SalesSpecUpperLimit"] != (double)latestRow[0]["SalesSpecUpperLimit"])
                         {
                             ReportError("SalesSpecUpperLimit is source and destination test are different");
                         }
-                        if ((double)row["SalesSpecLowerLimit"] != (double)latestRow[0]["SalesSpecLowerLimit"])
+                        if (!row["SalesSpecLowerLimit"].Equals(DBNull.Value) && (double)row["SalesSpecLowerLimit"] != (double)latestRow[0]["SalesSpecLowerLimit"])
                         {
                             ReportError("SalesSpecLowerLimit is source and destination test are different");
                         }
