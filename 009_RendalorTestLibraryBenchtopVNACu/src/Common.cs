@@ -61,7 +61,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
             // "Target".
             for (int i = 1; i < (tmpStr.Length - 1); i++)
             {
-                FPath = Path.Combine(FPath, tmpStr[i]);
+                FPath = Path.Combine(i == 1 ? FPath + "\\" : FPath, tmpStr[i]);
             }
 
 
