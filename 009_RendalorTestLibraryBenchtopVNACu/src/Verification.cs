@@ -1117,7 +1117,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACustomerVerificationTestLibrary
 			string dutUncertainty = SetSignificantDigitsLogMethod(dutUncertaintyIn, sigFigures, ref RoundingPrecision); //get back expanded uncertainty
 			// "0." padded to 2 + RoundingPrecision characters. For example, precision 3 gives
 			// "0.000", and 0 gives "0.", which formats with no decimals.
-			string FormattingPrecision = "0.".PadRight(2 + RoundingPrecision, '0'); //set up for string format method
+			string FormattingPrecision = "0.".PadRight(Math.Max(0, 2 + RoundingPrecision), '0'); //set up for string format method
 
 			stdDeviceUncertOut = stdDeviceUncertIn.ToString(FormattingPrecision, locale);
 
