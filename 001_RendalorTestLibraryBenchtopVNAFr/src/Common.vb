@@ -57,7 +57,7 @@ Friend Class Common
         Try
             If System.IO.File.Exists(timeStampFile) = True Then
                 readTimeStampStream = System.IO.File.OpenText(timeStampFile)
-                Dim previousTime As DateTime = DateTime.Parse(readTimeStampStream.ReadToEnd())
+                Dim previousTime As DateTime = DateTime.Parse(readTimeStampStream.ReadToEnd(), locale)
                 Dim currentTime As DateTime = System.DateTime.Now
                 Dim timeDifference As TimeSpan = previousTime.Subtract(currentTime)
                 Dim duration = timeDifference.Duration

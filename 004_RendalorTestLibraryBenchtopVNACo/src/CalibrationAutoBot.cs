@@ -2317,7 +2317,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
           dataFile = File.OpenText(dataFileName);
           // The stamp is the text written by SetXtermCalibrationDate. If the file is absent or
           // fails to parse, calNeeded stays true, so the calibration is treated as required.
-          DateTime calDate = Convert.ToDateTime(dataFile.ReadToEnd());
+          DateTime calDate = Convert.ToDateTime(dataFile.ReadToEnd(), locale);
           DateTime currentDateTime = System.DateTime.Now;
           TimeSpan ts = calDate.Subtract(currentDateTime);
           // The absolute difference is used, so a stamp in the future counts as old too. For

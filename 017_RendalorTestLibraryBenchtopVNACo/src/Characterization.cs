@@ -398,7 +398,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                     try
                     {
                         file = File.OpenText(fileName);
-                        lastCalTime = Convert.ToDateTime(file.ReadLine());
+                        lastCalTime = Convert.ToDateTime(file.ReadLine(), locale);
                         // A zero/cal done earlier on the same calendar day is accepted without a
                         // prompt.
                         if (System.DateTime.Compare(lastCalTime.Date, DateTime.Now.Date) == 0)
@@ -406,7 +406,7 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
                         else
                             runCal = true;
 
-                        lastSave = Convert.ToDateTime(file.ReadLine());
+                        lastSave = Convert.ToDateTime(file.ReadLine(), locale);
 
                         minutesPassed = (DateTime.Now - lastSave).TotalMinutes;
                         // The age is truncated to whole minutes before the comparison. For
