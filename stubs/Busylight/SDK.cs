@@ -1,4 +1,4 @@
-// Stand-in for the Busylight SDK (USB status light), written from the calls 023_Rendalor makes.
+// Stand-in for the Busylight SDK (USB status light), written from the calls Rendalor makes.
 // No light is attached: the SDK keeps the colour (and pulse) last set, for anyone to read.
 namespace Busylight
 {

@@ -1,5 +1,5 @@
 // Stand-in for the Crystal Reports runtime (CrystalDecisions.CrystalReports.Engine,
-// CrystalDecisions.Shared, CrystalDecisions.Windows.Forms), written from the calls 023_Rendalor makes.
+// CrystalDecisions.Shared, CrystalDecisions.Windows.Forms), written from the calls Rendalor makes.
 // A ReportDocument loads a report file, takes its data sources, parameter values and formula
 // field texts; subreports are found by name; the viewer shows the data it was given.
 // A report file here is plain text: "Report=<title>" names the report, each line

@@ -1,5 +1,5 @@
 // Stand-in for System.Windows.Forms.DataVisualization.Charting (MSChart), written from the
-// calls 023_Rendalor makes: it holds chart areas, series, points, axes, titles and legends as
+// calls Rendalor makes: it holds chart areas, series, points, axes, titles and legends as
 // the code sets and reads them, and paints them (background, grid, axis labels and titles, each
 // series' points joined as lines, point markers and labels, legend), again whenever one changes.
 // Members nobody calls are absent.

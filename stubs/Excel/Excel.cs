@@ -1,4 +1,4 @@
-// Stand-in for Microsoft.Office.Interop.Excel, written from the calls 023_Rendalor makes: a
+// Stand-in for Microsoft.Office.Interop.Excel, written from the calls Rendalor makes: a
 // workbook of worksheets holding cell values. Where Excel would show the workbook
 // (Application.Visible = True) each sheet is written to a CSV file in the temp folder.
 using System;

@@ -1,5 +1,5 @@
 // Stand-in for the Microsoft Script Control (COM, MSScriptControl.ScriptControl), which is not available here.
-// Holds the members 010_RendalorDatabaseLibrary calls (AdapterNative.vb, CalculateUncertaintyFormula):
+// Holds the members Rendalor.DatabaseLibrary calls (AdapterNative.vb, CalculateUncertaintyFormula):
 // Language, UseSafeSubset, AllowUI and Eval. Eval evaluates a VBScript expression for real: numbers, strings,
 // True/False, ^ - * / \ Mod + - &, comparisons, Not/And/Or/Xor, parentheses and VBScript's numeric functions.
 using System;

@@ -1,5 +1,5 @@
 // Stand-in for the third-party MatrixLibrary (not available here): a dense matrix with the members that
-// 002 VNAHelper and 017 Common call. The arithmetic is handed on to MathNet.Numerics.
+// Rendalor.TestLibrary.Common's VNAHelper and the common test library's Common call. The arithmetic is handed on to MathNet.Numerics.
 using MathNet.Numerics.LinearAlgebra;
 
 namespace MatrixLibrary

@@ -1,4 +1,4 @@
-// Stand-in for AppLimit.NetSparkle's Sparkle (the updater), written from the calls 023_Rendalor
+// Stand-in for AppLimit.NetSparkle's Sparkle (the updater), written from the calls Rendalor
 // makes: StartLoop reads the appcast it was given (a local path or a file: URL) now and then every
 // check period, and reports the newest version it finds there against the running (or reference)
 // assembly's version through Trace. It goes to no network, downloads and installs nothing: an

@@ -1,5 +1,5 @@
 // Stand-in for the SKCLNET licensing library (licence files, class LFile), which is not available here.
-// 003_ProgramDataAccess creates an LFile and calls none of its members; 023's OpenLicense opens the licence
+// ProgramDataAccess creates an LFile and calls none of its members; Rendalor's OpenLicense opens the licence
 // file with the product key. This stand-in grants no licence: OpenLicense always refuses, so the licence
 // check stays in force.
 namespace SKCLNET

@@ -1,7 +1,7 @@
 // Stand-in for NI-VISA (NationalInstruments.VisaNS): no VISA library and no instrument bus exist here.
-// Enum types that 016_RendalorInstrument names by reflection. Names and values are taken from 016's own
+// Enum types that Rendalor.Instrument names by reflection. Names and values are taken from Rendalor.Instrument's own
 // enums (AttributeType.vb, VisaStatusCode.vb, AccessModes.vb, IOProtocol.vb, StatusByteFlags.vb and the
-// enums in RendalorMessageBasedSession.vb), which 016 converts by value or matches by member name.
+// enums in RendalorMessageBasedSession.vb), which Rendalor.Instrument converts by value or matches by member name.
 namespace NationalInstruments.VisaNS
 {
     public enum AttributeType

@@ -1,5 +1,5 @@
 // Stand-in for NI-VISA (NationalInstruments.VisaNS): no VISA library and no instrument bus exist here.
-// The service-request event types: 016 binds a handler taking (Object, Object) and reads EventType.
+// The service-request event types: Rendalor.Instrument binds a handler taking (Object, Object) and reads EventType.
 using System;
 
 namespace NationalInstruments.VisaNS

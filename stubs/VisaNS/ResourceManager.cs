@@ -3,7 +3,7 @@
 // answers for the instrument:
 //   - the environment variable VISANS_RESOURCES: "GPIB0::7::INSTR=127.0.0.1:5025;USB0::...::INSTR=127.0.0.1:5026"
 //   - the file VisaNS.resources.txt beside this assembly: one "name = host:port" a line, '#' starts a comment.
-// None by default. FindResources throws ArgumentException when nothing matches, which 016 takes as "nothing found".
+// None by default. FindResources throws ArgumentException when nothing matches, which Rendalor.Instrument takes as "nothing found".
 using System;
 using System.Collections.Generic;
 using System.IO;

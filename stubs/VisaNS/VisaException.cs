@@ -1,5 +1,5 @@
 // Stand-in for NI-VISA (NationalInstruments.VisaNS): no VISA library and no instrument bus exist here.
-// The exception 016 recognises by full type name; ErrorCode is compared with the timeout status code.
+// The exception Rendalor.Instrument recognises by full type name; ErrorCode is compared with the timeout status code.
 using System;
 
 namespace NationalInstruments.VisaNS

@@ -356,7 +356,7 @@ Public Class AssetJobsTests
                     Directory.CreateDirectory(GetDirAllAssetsFromSettings())
                     Assert.True(New Builder().CreateAccessDBFromDataset(network, networkFile))
 
-                    ' The DESIGN test named after the model: 017's Characterization, importing a
+                    ' The DESIGN test named after the model: the common test library's Characterization, importing a
                     ' sensor cal-factor file.
                     Dim db = CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction)
                     Dim modelID = AddRow(db, "Models", "ModelID", "ModelDescription", "DESIGN")

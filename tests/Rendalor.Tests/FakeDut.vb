@@ -6,7 +6,7 @@ Imports System.Threading
 ''' An instrument on 127.0.0.1 as the NI-VISA stand-in reaches it: <paramref name="resource"/> (by
 ''' default the socket resource of its own port) is named in VISANS_RESOURCES until Dispose. It
 ''' answers the queries it is given and *OPC? with 1, line by line (parts split on ";" answered
-''' together, the escape "\n" 016 sends dropped), any other query with <paramref name="otherQueries"/>
+''' together, the escape "\n" Rendalor.Instrument sends dropped), any other query with <paramref name="otherQueries"/>
 ''' when that is given, and keeps what it was sent.
 ''' </summary>
 Friend NotInheritable Class FakeDut

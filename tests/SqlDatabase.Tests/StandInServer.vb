@@ -54,7 +54,7 @@ Public NotInheritable Class StandInServer
         End Get
     End Property
 
-    ''' <summary>As 023 frmMain builds it for a SQL Server database.</summary>
+    ''' <summary>As Rendalor's frmMain builds it for a SQL Server database.</summary>
     Public Function NewAdapter() As Adapter
         Return New Adapter(Transaction.TransactionType.SQL, Source, Database, User, Password, String.Empty, False)
     End Function

@@ -47,7 +47,7 @@ namespace TestLibraries.Tests
             return file;
         }
 
-        /// <summary>017 VersionCheck.SWVersionCheck with the DUT answering HVER with the given version.</summary>
+        /// <summary>The common test library's VersionCheck.SWVersionCheck with the DUT answering HVER with the given version.</summary>
         private static int SWVersionCheck(string installed, string stimulasTail, out string activity)
         {
             string packageDb = PackageDb();

@@ -24,7 +24,7 @@ Public Class VectorNetworkAnalyzerTests
         Assert.Null(factory.CreateIInstrument("XYZ", InstrumentObject.HWInterfaceType.Usb, "1"))
     End Sub
 
-    ' The MS4640x driver is the native VNA driver (020): creating it opens a native session,
+    ' The MS4640x driver is the native VNA driver (InstrumentDrivers): creating it opens a native session,
     ' which cannot load here.
     <Fact>
     Public Sub FactoryMS4640xOpensTheNativeDriver()
