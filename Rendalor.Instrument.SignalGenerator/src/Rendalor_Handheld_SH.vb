@@ -997,7 +997,7 @@ Public Class Rendalor_Handheld_SH
             ' unchanged.
             Case DeviceID.DEV_SPA_SN, DeviceID.DEV_VNA_SN, DeviceID.DEV_TG_SN, DeviceID.DEV_MWVNA_SN
                 'SN : XX-10227-011-012345
-                'pad left with zeros to ensure the correct value is obtained.  Fix for mantis Issue 602
+                'pad left with zeros to ensure the correct value is obtained.
                 responseString = responseString.PadLeft(8, "0"c)
             Case Else
         End Select

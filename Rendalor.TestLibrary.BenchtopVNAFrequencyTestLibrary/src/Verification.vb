@@ -1140,7 +1140,7 @@ Partial Friend Class Verification
                 ReportActivity("Setting data points to " & numberOfDataPoints & "...")
                 vna.SetSweepPoint(numberOfDataPoints)
 
-                ' Throttle the IFBW so we don't overrun the contoller (#1621)
+                ' Throttle the IFBW so we don't overrun the contoller
                 If numberOfDataPoints < 500 Then
                     ReportActivity("Setting IF BW to 1kHz...")
                     vna.SetIFBW(1000)
@@ -1452,7 +1452,7 @@ Partial Friend Class Verification
                     failCount += 1
                 End If
 
-                ' Throttle the IFBW so we don't overrun the contoller (#1621)
+                ' Throttle the IFBW so we don't overrun the contoller
                 If numberOfDataPoints < 500 Then
                     ReportActivity("Setting IF BW to 1kHz...")
                     vna.SetIFBW(1000)
