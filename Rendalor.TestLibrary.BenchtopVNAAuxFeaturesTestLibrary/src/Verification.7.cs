@@ -105,7 +105,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     if (Result <= maxTestFrequency * 1000000)
                     {
                         // Converts Hz to MHz. For example, 2,500,000,000 Hz is stored as 2500.
-                        Frequencies.Add((double)Convert.ToDouble(Result / 1000000));
+                        Frequencies.Add(Convert.ToDouble(Result / 1000000));
                     }
                     else
                     {
