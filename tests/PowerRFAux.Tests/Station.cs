@@ -106,7 +106,7 @@ namespace PowerRFAux.Tests
         }
 
         /// <summary>
-        /// Runs a test method as the executive's InvokeTest does (frmMain.11.vb): the library loaded
+        /// Runs a test method as the executive's InvokeTest does (frmMain.InvokeTestAndHistory.vb): the library loaded
         /// from the program folder, the class by name, the three-argument constructor with the DB
         /// adapter and the pipe name, the public parameterless method, then Dispose by name; on the
         /// DUT's named thread.
