@@ -337,9 +337,11 @@ Public Class AssetJobsTests
                 Sub(program)
                     ' The station's characterized asset, and the network characterization file.
                     Dim station As New Transaction(GeStationDataMdbPath())
-                    Dim assetID = AddRow(station, "Assets", "AssetID", "AssetNumber", asset, "ModelNumber", model, "Manufacturer", "Maker",
+                    ' A second sensor of the model, for a cal-factor file laid out as the import documents.
+                    Dim documented = NewAssetNumber()
+                    Dim assetIDs = {asset, documented}.Select(Function(a) AddRow(station, "Assets", "AssetID", "AssetNumber", a, "ModelNumber", model, "Manufacturer", "Maker",
                                          "Description", "Power sensor", "SerialNumber", "S1", "IsCalRequired", False, "IsCharacterized", True,
-                                         "RemoteInterfaceType", "None", "CertificateType", CertNameNone())
+                                         "RemoteInterfaceType", "None", "CertificateType", CertNameNone())).ToArray()
                     Dim network As New DataSet
                     Dim info = network.Tables.Add("CharDataInfo")
                     info.Columns.Add("InfoID", GetType(Integer)).AutoIncrement = True
@@ -371,40 +373,46 @@ Public Class AssetJobsTests
                     Dim setupID = AddRow(db, "TestSetup", "SetupID", "SetupDescription", "Sensor on the bench", "Equipment", "")
                     AddRow(db, "TestSetupJoin", Nothing, "TestID", CInt(testID), "SetupID", CInt(setupID), "SetupSequence", 1)
 
-                    Dim csv = Path.Combine(GetDirAllAssetsFromSettings(), asset & ".csv")
-                    IO.File.WriteAllText(csv, "GHz,CF" & vbLf & "1,98.5" & vbLf & "2,97.25" & vbLf & "3,96.0" & vbLf)
+                    ' Characterize the asset with its file (named by its number), then View Data: the rows shown.
+                    Dim characterize As Func(Of String, String, DataTable) =
+                        Function(a, content)
+                            Dim csv = Path.Combine(GetDirAllAssetsFromSettings(), a & ".csv")
+                            IO.File.WriteAllText(csv, content)
+                            Dim viewed As DataTable = Nothing
+                            Using s As New Script(
+                                OnWindow(Of frmCharacterizationUtility)(
+                                    Sub(f)
+                                        Dim list = Ctl(Of ListBox)(f, "lstAssets")
+                                        list.SelectedItem = a
+                                        Assert.Equal("Date Characterized:  --/--/----", Ctl(Of Label)(f, "Label3").Text)
+                                        Handle(f, "btnCharacterize_Click")
+                                    End Sub),
+                                ChooseFile(csv),
+                                OnWindow(Of frmCharacterizationUtility)(
+                                    Sub(f)
+                                        ' The run ends when Characterize shows again; then View Data.
+                                        Dim wait = Stopwatch.StartNew()
+                                        While Not Ctl(Of Button)(f, "btnCharacterize").Visible AndAlso wait.Elapsed.TotalSeconds < 60
+                                            Application.DoEvents()
+                                            Threading.Thread.Sleep(20)
+                                        End While
+                                        Using viewer As New Script(Function()
+                                                                       Dim v = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Text = "Characterization: " & a)
+                                                                       If v Is Nothing OrElse Not v.Visible Then Return False
+                                                                       viewed = CType(v.Controls.OfType(Of DataGridView)().Single().DataSource, DataTable)
+                                                                       v.Close()
+                                                                       Return True
+                                                                   End Function)
+                                            Handle(f, "btnViewData_Click")
+                                        End Using
+                                        f.Close()
+                                    End Sub))
+                                program.Invoke("CharUtilityToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                            End Using
+                            Return viewed
+                        End Function
 
-                    Dim shown As DataTable = Nothing
-                    Using s As New Script(
-                        OnWindow(Of frmCharacterizationUtility)(
-                            Sub(f)
-                                Dim list = Ctl(Of ListBox)(f, "lstAssets")
-                                list.SelectedItem = asset
-                                Assert.Equal("Date Characterized:  --/--/----", Ctl(Of Label)(f, "Label3").Text)
-                                Handle(f, "btnCharacterize_Click")
-                            End Sub),
-                        ChooseFile(csv),
-                        OnWindow(Of frmCharacterizationUtility)(
-                            Sub(f)
-                                ' The run ends when Characterize shows again; then View Data.
-                                Dim wait = Stopwatch.StartNew()
-                                While Not Ctl(Of Button)(f, "btnCharacterize").Visible AndAlso wait.Elapsed.TotalSeconds < 60
-                                    Application.DoEvents()
-                                    Threading.Thread.Sleep(20)
-                                End While
-                                Using viewer As New Script(Function()
-                                                               Dim v = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Text = "Characterization: " & asset)
-                                                               If v Is Nothing OrElse Not v.Visible Then Return False
-                                                               shown = CType(v.Controls.OfType(Of DataGridView)().Single().DataSource, DataTable)
-                                                               v.Close()
-                                                               Return True
-                                                           End Function)
-                                    Handle(f, "btnViewData_Click")
-                                End Using
-                                f.Close()
-                            End Sub))
-                        program.Invoke("CharUtilityToolStripMenuItem_Click", Nothing, EventArgs.Empty)
-                    End Using
+                    Dim shown = characterize(asset, "GHz,CF" & vbLf & "1,98.5" & vbLf & "2,97.25" & vbLf & "3,96.0" & vbLf)
                     Assert.Contains("Completed characterizing '" & asset & "'", String.Join(vbLf, boxes.Texts))
 
                     ' The local data the test library wrote, as View Data showed it.
@@ -418,16 +426,28 @@ Public Class AssetJobsTests
                     Assert.Equal(model, uploaded("ModelNumber"))
                     Assert.Equal(3, remoteData.Select("InfoID = " & uploaded("InfoID").ToString()).Length)
 
+                    ' The documented layout: no header, row 0 the 1 GHz reference factor, the table after it.
+                    ' The table is 2 and 3 GHz, and the reference factor is kept on its first row.
+                    shown = characterize(documented, "1,100" & vbLf & "2,98.5" & vbLf & "3,97.25" & vbLf)
+                    Assert.Contains("Completed characterizing '" & documented & "'", String.Join(vbLf, boxes.Texts))
+                    Dim rows = shown.Rows.Cast(Of DataRow).OrderBy(Function(r) CDbl(r("Frequency"))).ToArray()
+                    Assert.Equal({2000000000.0, 3000000000.0}, rows.Select(Function(r) CDbl(r("Frequency"))).ToArray())
+                    Assert.Equal({98.5, 97.25}, rows.Select(Function(r) CDbl(r("Magnitude"))).ToArray())
+                    Assert.Equal(100.0, CDbl(rows(0)("CalibrationFactor")))
+                    Assert.True(IsDBNull(rows(1)("CalibrationFactor")))
+
                     ' The station file as it was: the program's own deletes.
                     Dim localInfo As New DataTable
                     station.QueryRecordFromTable(localInfo, "SELECT * FROM CharDataInfo")
                     Dim charTrans = GetType(frmCharacterizationUtility).GetNestedType("CharacterizationTransaction", RunningProgram.Any)
                     Dim charLocal = Activator.CreateInstance(charTrans, GeStationDataMdbPath())
-                    For Each r In localInfo.Select("AssetID = " & assetID)
+                    For Each r In localInfo.Select("AssetID IN (" & String.Join(",", assetIDs) & ")")
                         charTrans.GetMethod("DeleteDataAndInfo").Invoke(charLocal, {CLng(r("InfoID"))})
                     Next
                     Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                    For Each a In {asset, documented}
+                        local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
+                    Next
                 End Sub)
         End Using
     End Sub
