@@ -542,7 +542,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 args.Add(vna);
                 args.Add(traceDataList);
                 args.Add(numberOfDBRows);
-                args.Add(testStopFrequency);
+                args.Add(testStopFrequency / 1000000);  // Iterate takes the maximum test frequency in MHz
                 rc = GenericTestClass.ReturnCode.PASS;
             }
             catch (ThreadAbortException)
