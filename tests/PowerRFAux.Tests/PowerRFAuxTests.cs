@@ -115,5 +115,28 @@ namespace PowerRFAux.Tests
             Assert.DoesNotContain("1000 MHz data point is out of tolerance", activity);
             Assert.Contains("Total number of frequency points which are out of tolerance = 1", activity);
         }
+
+        [Fact]
+        public void AuxFeatures_DriftComplexLimits_SkipsATestPointAboveTheMaximumTestFrequencyAndPasses()
+        {
+            _station.Dut.Answers[":SYSTem:INTernal:TEMperature?"] = q => "41.5";
+            ListModeAnalyser(new[] { "1000000000", "2000000000" }, new[] { "0.12", "0.2" });
+            const string library = "Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary.dll";
+            const string className = "Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary.Verification";
+            // scales, reference, IFBW, no smoothing, REFL, CONT, 1 port, trace 1 (magnitude) / 2 (phase), no waits, 0.5 dB / 10 deg over 1-9 GHz, no phase compensation
+            const string stimulas = "1,5,0,5,1000,0,REFL,CONT,1,{0},0,0,0,0,0.5,1:9,10,1:9,false";
+            long magnitude = _station.AddTest(303, library, className, "DriftComplexLimits", string.Format(stimulas, 1), "1,'MHz',8000,'MHz','S11'", "Connect the short");
+            long phase = _station.AddTest(304, library, className, "DriftComplexLimits", string.Format(stimulas, 2), "1,'MHz',8000,'MHz','S11'");
+            _station.AddTestPoints(magnitude, "MHz", new[] { 1000.0, 2000.0 }, upper: 0.5, lower: -0.5);
+            // Initialize sets the sweep up from the first test's points (two); the second test lists a 9 GHz point, above the 8 GHz stop, between them
+            _station.AddTestPoints(phase, "MHz", new[] { 1000.0, 9000.0, 2000.0 }, upper: 0.5, lower: -0.5);
+
+            int result = _station.Invoke(library, className, "DriftComplexLimits", magnitude, phase);
+
+            string activity = _station.Executive.ActivityText;
+            Assert.True(result == -1, activity);   // PASS
+            Assert.Equal(2, activity.Split('\n').Count(l => l.StartsWith("Worst case result = 0.2 (deg), at 2000 MHz")));
+            Assert.DoesNotContain("9000 MHz data point", activity);
+        }
     }
 }
