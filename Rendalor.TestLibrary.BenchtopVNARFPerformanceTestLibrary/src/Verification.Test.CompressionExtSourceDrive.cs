@@ -17,7 +17,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
     {
         /// <summary>
         /// Runs one compression pass with args [0]=analyzer, [1]=generator, [2]=receiver count for
-        /// the power-off check, [3]=port drive, [4]=minimum IFBW in Hz. Returns the
+        /// the power-off check, [3]=start frequency in Hz, [4]=stop frequency in Hz. Returns the
         /// PASS/FAIL/SKIP/EXCEPTION code as an int, or 0 when no source cal data is found.
         /// </summary>
         public int CompressionExtSourceDrive_Iterate(int iteration, ref List<object> args)
@@ -27,8 +27,8 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
             Rendalor_MS46000x vna = (Rendalor_MS46000x)args[0];
             Rendalor_MG3690x synth = (Rendalor_MG3690x)args[1];
             int param = (int)args[2];
-            decimal corrPortDrive = (decimal)args[3];
-            decimal minIFBW = (decimal)args[4];
+            decimal startFreq_Hz = (decimal)args[3];
+            decimal stopFreq_Hz = (decimal)args[4];
 
             try
             {
@@ -78,16 +78,16 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     throw new NullReferenceException("No tests points available for test in database.");
                 }
 
-                // Counts test points whose frequency in Hz is at or below minIFBW. This count
-                // sizes the source cal array, caps how many cal rows are read, and divides the
+                // Counts test points whose frequency in Hz is at or below the stop frequency. This
+                // count sizes the source cal array, caps how many cal rows are read, and divides the
                 // progress step, so a zero count fails at the progress division below.
-                int skippedFrequencyCount = 0;
+                int pointsUpToStopFreqCount = 0;
                 foreach (DataRow TestPointsDataRow in dtTestPoints.Rows)
                 {
                     decimal tempFrequency = 0;
                     decimal tempFreqInHertz = base.GetFrequencyInHertz(ref tempFrequency, TestPointsDataRow, "Parameter1");
-                    if (minIFBW >= tempFreqInHertz)
-                        skippedFrequencyCount++;
+                    if (stopFreq_Hz >= tempFreqInHertz)
+                        pointsUpToStopFreqCount++;
                 }
 
                 DataTable dtDUT = new DataTable();
@@ -97,7 +97,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // Only the row array is allocated here; each inner array is made when its cal row
                 // is read. A test point with no matching cal row hits a null inner array, and the
                 // catch reports it.
-                double[][] sourceCalValue = new double[skippedFrequencyCount][];
+                double[][] sourceCalValue = new double[pointsUpToStopFreqCount][];
 
                 String bbgSourceCalData = String.Empty;
                 CharacterizationHelper characterizationHelper = null;
@@ -135,7 +135,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     {
                         // Stops once the array is full; extra cal rows are logged by nothing and
                         // ignored.
-                        if (nRow >= skippedFrequencyCount) break;
+                        if (nRow >= pointsUpToStopFreqCount) break;
 
                         if ((sourceCalValueRows != null) && (sourceCalValueRows.Length > 0))
                         {
@@ -265,7 +265,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 Application.DoEvents();
                 // Integer progress step shared across the counted points, for example (94 - 21) /
                 // 10 = 7. A zero count throws DivideByZeroException here.
-                int freqIncrement = (94 - ProgressBar) / (skippedFrequencyCount);
+                int freqIncrement = (94 - ProgressBar) / (pointsUpToStopFreqCount);
                 float tempProgress = ProgressBar;
 
                 ReportActivity("RF Ranging set to normal low which forces IF Gain to low...");
@@ -390,7 +390,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     nRow++;
                     // Stops after as many points as were counted and cal rows were read, even if
                     // the test point table holds more.
-                    if (nRow >= skippedFrequencyCount) break;
+                    if (nRow >= pointsUpToStopFreqCount) break;
                 }
                 // Both limits are exclusive; a value equal to either limit fails.
                 if (((double)maxCompressionPoint < upLimit) && ((double)maxCompressionPoint > dnLimit))
