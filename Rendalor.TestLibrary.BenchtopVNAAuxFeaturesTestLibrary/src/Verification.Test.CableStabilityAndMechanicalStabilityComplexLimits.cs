@@ -540,13 +540,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 this.GetSpecDataTable((DatabaseLibrary.Adapter)this.adapter, ref specTable);
 
                 //Get start and stop frequency
-                decimal outStop = (decimal)0;
+                decimal startFrequencyInHertz = (decimal)0;
                 int numberOfPoints = 0;
 
-                decimal startFrequencyInHertz = GetTestPointsCountStartAndStopFrequency(sa, specTable, ref numberOfPoints, ref outStop);
+                decimal stopFrequencyInHertz = GetTestPointsCountStartAndStopFrequency(sa, specTable, ref numberOfPoints, ref startFrequencyInHertz);
 
                 //Set discrete frequency list file for filter low state
-                SetDUTDiscreteFrequencyListFilterLow(sa, row, specTable, outStop / (decimal)1000000.0, startFrequencyInHertz / (decimal)1000000.0, 1, numberOfPoints, "Parameter1");
+                SetDUTDiscreteFrequencyListFilterLow(sa, row, specTable, startFrequencyInHertz / (decimal)1000000.0, stopFrequencyInHertz / (decimal)1000000.0, 1, numberOfPoints, "Parameter1");
 
                 ProgressBar += 3;
 
@@ -640,7 +640,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 // that read args by position depend on this order.
                 args.Add(sa);
                 args.Add(pPreDefined);
-                args.Add(startFrequencyInHertz);
+                args.Add(stopFrequencyInHertz);
                 args.Add(numberOfPoints);
 
                 returnCode = ReturnCode.TEST_COMPLETE;

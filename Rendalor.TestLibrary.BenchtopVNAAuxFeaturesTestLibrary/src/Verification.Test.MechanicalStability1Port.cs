@@ -102,12 +102,12 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 testPointCount = 0;
 
                 //get Testpoints for test/measurement
-                decimal strttestFreqNumber = GetTestPointsCountStartAndStopFrequency(dut,
+                decimal testStopFreqHz = GetTestPointsCountStartAndStopFrequency(dut,
                     TestPoints, ref testPointCount, ref testStartFreqHz);
 
                 //set frequency range and discrete frequency list
                 SetDUTDiscreteFrequencyListFilterLow(dut, testSpecsData, TestPoints,
-                    testStartFreqHz / 1000000, strttestFreqNumber / 1000000, 1, testPointCount,
+                    testStartFreqHz / 1000000, testStopFreqHz / 1000000, 1, testPointCount,
                     "Parameter1");
                 ProgressBar = ProgressBar + 5;
 
@@ -249,16 +249,16 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     }
 
                     ReportActivity("Add Segment Upper range: " + (testStartFreqHz / 1000000) +
-                        " to " + (strttestFreqNumber / 1000000) + " MHz...");
+                        " to " + (testStopFreqHz / 1000000) + " MHz...");
                     ReportActivity("Set Segment limits: " + limitDelta + " to " +
                              limitDelta + strLimitDeltaUnits);
-                    dut.AddLimitSegmentUpper(1, testStartFreqHz, strttestFreqNumber, limitDelta, limitDelta);
+                    dut.AddLimitSegmentUpper(1, testStartFreqHz, testStopFreqHz, limitDelta, limitDelta);
 
                     ReportActivity("Add Segment Lower range: " + (testStartFreqHz / 1000000) + " to " +
-                        (strttestFreqNumber / 1000000) + " MHz...");
+                        (testStopFreqHz / 1000000) + " MHz...");
                     ReportActivity("Set Segment limits: " + -limitDelta + " to " +
                              -limitDelta + strLimitDeltaUnits);
-                    dut.AddLimitSegmentLower(1, testStartFreqHz, strttestFreqNumber, -limitDelta, -limitDelta);
+                    dut.AddLimitSegmentLower(1, testStartFreqHz, testStopFreqHz, -limitDelta, -limitDelta);
 
                     ReportActivity("Turning On Limits Display Trace Number " + trace + "...");
                     dut.SetLimitDisplayState(1, (VectorNetworkAnalyzer_Base.State)Convert.ToInt32(VectorNetworkAnalyzer_Base.State.ON));

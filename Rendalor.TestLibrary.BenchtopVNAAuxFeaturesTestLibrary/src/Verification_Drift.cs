@@ -98,11 +98,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 GetSpecDataTable(adapter, ref datapoints);
 
                 int testPoints = 0;
-                decimal stopFreq = 0;
+                decimal startFreq = 0;
                 // Frequencies come back in hertz and are divided by 1,000,000 here, so
                 // 2,500,000,000 Hz is passed as 2500 MHz.
-                decimal StartFreq = GetTestPointsCountStartAndStopFrequency(VNA, datapoints, ref testPoints, ref stopFreq);
-                SetDUTDiscreteFrequencyListFilterLow(VNA, specRow, datapoints, stopFreq / 1000000m, StartFreq / 1000000m, 1, testPoints, "Parameter1");
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(VNA, datapoints, ref testPoints, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(VNA, specRow, datapoints, startFreq / 1000000m, stopFreq / 1000000m, 1, testPoints, "Parameter1");
 
                 // set output power level
                 int portCount = VNA.GetPortCount();
