@@ -621,17 +621,17 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     ProgressBar += 3;
                 }
 
-                // Yes sets pPreDefined, No leaves it false, and Cancel aborts the test as an
+                // Yes sets operatorConfirmed, No leaves it false, and Cancel aborts the test as an
                 // error.
                 MsgBoxResult dlgRes = this.ShowTestPrompt(2U, MsgBoxStyle.YesNoCancel);
                 if (dlgRes == MsgBoxResult.Cancel)
                 {
                     throw new OperationCanceledException("User Aborted the Mechanical Stability Test...");
                 }
-                bool pPreDefined = false;
+                bool operatorConfirmed = false;
                 if (dlgRes == MsgBoxResult.Yes)
                 {
-                    pPreDefined = true;
+                    operatorConfirmed = true;
                 }
 
                 ProgressBar += 3;
@@ -639,7 +639,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 // These values are appended after any arguments already in the list. Later steps
                 // that read args by position depend on this order.
                 args.Add(sa);
-                args.Add(pPreDefined);
+                args.Add(operatorConfirmed);
                 args.Add(stopFrequencyInHertz);
                 args.Add(numberOfPoints);
 

@@ -20,7 +20,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
         {
             ReturnCode returnResults = ReturnCode.ABORT;
             Rendalor_MS46000x vna = (Rendalor_MS46000x)args[0];
-            bool ignoreErrorPoints = (bool)args[1];
+            bool operatorConfirmed = (bool)args[1];
             decimal maxFreq = (decimal)args[2];
             int noOfPoints = (int)args[3];
 
@@ -208,7 +208,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                     "Lower Limit", lowerLimit.ToArray());
 
                 // decide final results
-                if (noOfFailPoints < 1 && ignoreErrorPoints != false)
+                if (noOfFailPoints < 1 && operatorConfirmed != false)
                 {
                     mechanicalStabilityTestResult = ReturnCode.Success;
                 }
