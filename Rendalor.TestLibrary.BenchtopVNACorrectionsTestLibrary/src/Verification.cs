@@ -1279,12 +1279,12 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 vna.SetDisplayFormat(VectorNetworkAnalyzer_Base.DisplayType.Real_Imag);
                 Thread.Sleep(2000);
                 ReportActivity("Acquiring full band trace ripple data Real-Imag format..");
-                double[] corrNoTransformAddressZeroDelayTestDataSet = null;
+                double[] corrNoTransformAddressZeroDelayTestDataSetImag = null;
                 string trcRealImagInfo = "";
                 // One call returns both parts of the Real-Imag display. The return value and the
                 // out array are stored in args in that order, and Iterate casts them back by
                 // index.
-                double[] corrNoTransformAddressZeroDelayTestDataSetRealImag = vna.GetTraceDataPairDualDisplayType(1, (int)sweepPoints, ref trcRealImagInfo, ref corrNoTransformAddressZeroDelayTestDataSet);
+                double[] corrNoTransformAddressZeroDelayTestDataSetReal = vna.GetTraceDataPairDualDisplayType(1, (int)sweepPoints, ref trcRealImagInfo, ref corrNoTransformAddressZeroDelayTestDataSetImag);
                 ReportActivity("Real imaginary data acquisition completed...");
                 // change the format back to log mag
                 vna.SetDisplayFormat(VectorNetworkAnalyzer_Base.DisplayType.Log_Mag);
@@ -1294,10 +1294,10 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 args.Add(vna);
                 args.Add(sweepFreqList);
                 args.Add(corrLogMagAddressDUTTestDataSet);
-                args.Add(corrNoTransformAddressZeroDelayTestDataSetRealImag);
+                args.Add(corrNoTransformAddressZeroDelayTestDataSetReal);
                 // Iterate reads these by position, so this Add order is a contract with
                 // CorrectedDirSourceMatch_Iterate.
-                args.Add(corrNoTransformAddressZeroDelayTestDataSet);
+                args.Add(corrNoTransformAddressZeroDelayTestDataSetImag);
                 args.Add(electLength);
                 args.Add(numRipples);
 
@@ -1329,11 +1329,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
             Rendalor_MS46000x vna = (Rendalor_MS46000x)args[0];
             double[] testFreqList = (double[])args[1];
             // The args order is fixed by CorrectedDirSourceMatch_Initialize. The items are vna,
-            // frequencies, log-mag data, the two real/imag arrays, electrical length and ripple
-            // count. Changing either side alone breaks these casts.
+            // frequencies, log-mag data, the real array, the imaginary array, electrical length
+            // and ripple count. Changing either side alone breaks these casts.
             double[] testLogMagAddressDUTTestDataSet = (double[])args[2];
-            double[] testNoTransformAddressDUTPortAddressF1TestDataSet = (double[])args[3];
-            double[] testNoTransformAddressDUTPortAddressF1TestDataSetRealImag = (double[])args[4];
+            double[] testNoTransformAddressDUTPortAddressF1TestDataSetReal = (double[])args[3];
+            double[] testNoTransformAddressDUTPortAddressF1TestDataSetImag = (double[])args[4];
             double electLength = (double)args[5];
             int numRipples = (int)args[6];
 
@@ -1378,8 +1378,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 // expected
                 List<Double> testFreqMhzList = new List<Double>();
                 List<Double> testLogMagAddressDUTTestDataSetList = new List<Double>();
-                List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetList = new List<Double>();
-                List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetRealImagList = new List<Double>();
+                List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetRealList = new List<Double>();
+                List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetImagList = new List<Double>();
                 List<Double> testUpperLimitDoubleNaNList = new List<Double>();
                 List<Double> testLowerLimitDoubleNaNList = new List<Double>();
 
@@ -1396,8 +1396,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     {
                         testFreqMhzList.Add(Convert.ToDouble(retVal2));
                         testLogMagAddressDUTTestDataSetList.Add(testLogMagAddressDUTTestDataSet[pointCounter]);
-                        testNoTransformAddressDUTPortAddressF1TestDataSetList.Add(testNoTransformAddressDUTPortAddressF1TestDataSet[pointCounter]);
-                        testNoTransformAddressDUTPortAddressF1TestDataSetRealImagList.Add(testNoTransformAddressDUTPortAddressF1TestDataSetRealImag[pointCounter]);
+                        testNoTransformAddressDUTPortAddressF1TestDataSetRealList.Add(testNoTransformAddressDUTPortAddressF1TestDataSetReal[pointCounter]);
+                        testNoTransformAddressDUTPortAddressF1TestDataSetImagList.Add(testNoTransformAddressDUTPortAddressF1TestDataSetImag[pointCounter]);
                         testUpperLimitDoubleNaNList.Add(Double.NaN);
                         testLowerLimitDoubleNaNList.Add(Double.NaN);
                     }
@@ -1453,8 +1453,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                     {
                         // create variables to store data in
                         List<Double> testFreqMhzListGroup = new List<Double>();
-                        List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetListGroup = new List<Double>();
-                        List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetRealImagListGroup = new List<Double>();
+                        List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetRealListGroup = new List<Double>();
+                        List<Double> testNoTransformAddressDUTPortAddressF1TestDataSetImagListGroup = new List<Double>();
                         // dummy variable
                         double testFreqMhzToStoreVariable = 0;
                         // must initialize the number of ripples to zero
@@ -1467,8 +1467,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                             testFreqMhzToStoreVariable = testFreqMhzList[dataLoop + rippleCntr];
                             // store the data values at the current ripple counter location
                             testFreqMhzListGroup.Add(testFreqMhzToStoreVariable);
-                            testNoTransformAddressDUTPortAddressF1TestDataSetListGroup.Add(testNoTransformAddressDUTPortAddressF1TestDataSetList[dataLoop + rippleCntr]);
-                            testNoTransformAddressDUTPortAddressF1TestDataSetRealImagListGroup.Add(testNoTransformAddressDUTPortAddressF1TestDataSetRealImagList[dataLoop + rippleCntr]);
+                            testNoTransformAddressDUTPortAddressF1TestDataSetRealListGroup.Add(testNoTransformAddressDUTPortAddressF1TestDataSetRealList[dataLoop + rippleCntr]);
+                            testNoTransformAddressDUTPortAddressF1TestDataSetImagListGroup.Add(testNoTransformAddressDUTPortAddressF1TestDataSetImagList[dataLoop + rippleCntr]);
                             // only step on while more than half a ripple period remains before the end of the sweep
                             if ((freqMatchLocationMHz / 2) < (testFreqMhzList[testFreqMhzList.Count - 1] - testFreqMhzToStoreVariable))
                             {
@@ -1481,8 +1481,8 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                         // Calculate the verification result
                         double freqOfMin = 0;
-                        double tempValue = ComputeLeastSquaresCorrectedResult(testNoTransformAddressDUTPortAddressF1TestDataSetListGroup.ToArray(),
-                                                                               testNoTransformAddressDUTPortAddressF1TestDataSetRealImagListGroup.ToArray());
+                        double tempValue = ComputeLeastSquaresCorrectedResult(testNoTransformAddressDUTPortAddressF1TestDataSetRealListGroup.ToArray(),
+                                                                               testNoTransformAddressDUTPortAddressF1TestDataSetImagListGroup.ToArray());
                         // display the interm result, make sure it is in debug mode
                         if (IsEngineeringMode)
                         {
