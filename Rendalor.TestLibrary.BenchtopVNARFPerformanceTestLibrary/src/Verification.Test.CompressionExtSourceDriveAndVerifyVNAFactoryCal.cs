@@ -16,7 +16,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
     public partial class Verification : Common
     {
         /// <summary>
-        /// Runs one compression pass with args [0]=analyzer, [1]=generator, [2]=receiver count for
+        /// Runs one compression pass with args [0]=analyzer, [1]=generator, [2]=port count (one A receiver a port) for
         /// the power-off check, [3]=start frequency in Hz, [4]=stop frequency in Hz. Returns the
         /// PASS/FAIL/SKIP/EXCEPTION code as an int, or 0 when no source cal data is found.
         /// </summary>
@@ -26,7 +26,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
             Rendalor_MS46000x vna = (Rendalor_MS46000x)args[0];
             Rendalor_MG3690x synth = (Rendalor_MG3690x)args[1];
-            int param = (int)args[2];
+            int numberOfPorts = (int)args[2];
             decimal startFreq_Hz = (decimal)args[3];
             decimal stopFreq_Hz = (decimal)args[4];
 
@@ -176,7 +176,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 decimal lastPowerReading = -999;
                 vna.SetMarkerState(1, Rendalor_MS46000x.State.ON);
                 // This is for preliminary check, if noise Floor or any power set before the test is too high
-                for (int i = 1; i <= param; i++)
+                for (int i = 1; i <= numberOfPorts; i++)
                 {
                     ReportActivity("Setting user defined Parameter type for reciever threshold Pre-check with power OFF to A" + Convert.ToString(i) + "...");
                     vna.SetMeasurementParameter(1, 1, Rendalor_MS46000x.MeasurementParameter.USR,

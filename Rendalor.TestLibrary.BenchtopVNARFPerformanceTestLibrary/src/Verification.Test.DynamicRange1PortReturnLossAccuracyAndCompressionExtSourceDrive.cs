@@ -703,11 +703,11 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 ReportActivity("Set DUT source power to " + powerLevelFor7dB + " dBm on all souces..");
                 // This holds the DUT port count, and the three loops below run over ports 1 to
                 // that count inclusive.
-                int numberOfDataPoints = dutVNA.GetPortCount();
+                int numberOfPorts = dutVNA.GetPortCount();
                 int indexCounter = 0;
                 bool rfState = false;
 
-                for (indexCounter = 1; indexCounter <= numberOfDataPoints; indexCounter++)
+                for (indexCounter = 1; indexCounter <= numberOfPorts; indexCounter++)
                 {
                     // rfState is false, so every port gets the power level with its internal RF
                     // left off.
@@ -731,7 +731,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                     ReportActivity("DUT source mode set to multiple source...");
                 }
                 ReportActivity("Set DUT internal source state to OFF on all sources...");
-                for (indexCounter = 1; indexCounter <= numberOfDataPoints; indexCounter++)
+                for (indexCounter = 1; indexCounter <= numberOfPorts; indexCounter++)
                 {
                     //turn off all internal sources
                     dutVNA.SetInternalSourceState(1, Rendalor_MS46000x.IntSourceState.INACTIVE, indexCounter);
@@ -739,7 +739,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 ReportActivity("Get DUT internal source state on all sources...");
                 Rendalor_MS46000x.IntSourceState getState;
-                for (indexCounter = 1; indexCounter <= numberOfDataPoints; indexCounter++)
+                for (indexCounter = 1; indexCounter <= numberOfPorts; indexCounter++)
                 {
                     //get state on all sources
                     getState = dutVNA.GetInternalSourceState(1, indexCounter);
@@ -783,7 +783,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 // place various instrument objects in shared arguments
                 args.Add(dutVNA);
                 args.Add(sigGen);
-                args.Add(numberOfDataPoints);
+                args.Add(numberOfPorts);
                 args.Add(startFreq_Hz);
                 args.Add(stopFreq_Hz);
 
