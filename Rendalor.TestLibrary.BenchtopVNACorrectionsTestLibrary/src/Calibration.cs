@@ -182,13 +182,13 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 DataTable specDataTable = new DataTable();
                 GetSpecDataTable((Adapter)adapter, ref specDataTable);
 
-               //Build swept table and return the alignmentBandwidth. Alignment bandwidth = bw used to combine frequency points into one sweep
+               //Build swept table: get the test point count and the start and stop frequency in Hz
                pts = 0;
-               decimal alignmentBandwidth = new decimal(0);
-                decimal startAndStopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref alignmentBandwidth);
-                // Alignment bandwidth and start/stop are converted from Hz to MHz for the helper.
+               decimal startFreq = new decimal(0);
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref startFreq);
+                // The start and stop frequency are converted from Hz to MHz for the helper.
                 // For example 500,000 Hz is passed as 0.5.
-                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, alignmentBandwidth / new decimal(1000000), startAndStopFreq / new decimal(1000000), 1, pts, "Parameter1");
+                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, startFreq / new decimal(1000000), stopFreq / new decimal(1000000), 1, pts, "Parameter1");
                 ProgressBar += 5;
 
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
@@ -501,11 +501,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 DataTable specDataTable = new DataTable();
                 GetSpecDataTable((Adapter)adapter, ref specDataTable);
 
-                //Build swept table and return the alignmentBandwidth. Alignment bandwidth = bw used to combine frequency points into one sweep
+                //Build swept table: get the test point count and the start and stop frequency in Hz
                 pts = 0;
-                decimal alignmentBandwidth = new decimal(0);
-                decimal startAndStopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref alignmentBandwidth);
-                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, alignmentBandwidth / new decimal(1000000), startAndStopFreq / new decimal(1000000), 1, pts, "Parameter1");
+                decimal startFreq = new decimal(0);
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, startFreq / new decimal(1000000), stopFreq / new decimal(1000000), 1, pts, "Parameter1");
                 ProgressBar += 5;
 
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
@@ -810,11 +810,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 DataTable specDataTable = new DataTable();
                 GetSpecDataTable((Adapter)adapter, ref specDataTable);
 
-                //Build swept table and return the alignmentBandwidth. Alignment bandwidth = bw used to combine frequency points into one sweep
+                //Build swept table: get the test point count and the start and stop frequency in Hz
                 pts = 0;
-                decimal alignmentBandwidth = new decimal(0);
-                decimal startAndStopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref alignmentBandwidth);
-                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, alignmentBandwidth / new decimal(1000000), startAndStopFreq / new decimal(1000000), 1, pts, "Parameter1");
+                decimal startFreq = new decimal(0);
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, startFreq / new decimal(1000000), stopFreq / new decimal(1000000), 1, pts, "Parameter1");
                 ProgressBar += 5;
 
                 ReportActivity("Setting DUT Trace Smoothing to OFF...");
@@ -1438,11 +1438,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 DataTable specDataTable = new DataTable();
                 GetSpecDataTable((Adapter)adapter, ref specDataTable);
 
-                //Build swept table and return the alignmentBandwidth. Alignment bandwidth = bw used to combine frequency points into one sweep
+                //Build swept table: get the test point count and the start and stop frequency in Hz
                 pts = 0;
-                decimal alignmentBandwidth = new decimal(0);
-                decimal startAndStopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref alignmentBandwidth);
-                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, alignmentBandwidth / new decimal(1000000), startAndStopFreq / new decimal(1000000), 1, pts, "Parameter1");
+                decimal startFreq = new decimal(0);
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, startFreq / new decimal(1000000), stopFreq / new decimal(1000000), 1, pts, "Parameter1");
                 ProgressBar += 5;
 
                 if ((int)power != -999)
@@ -1661,11 +1661,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 DataTable specDataTable = new DataTable();
                 GetSpecDataTable((Adapter)adapter, ref specDataTable);
 
-                //Build swept table and return the alignmentBandwidth. Alignment bandwidth = bw used to combine frequency points into one sweep
+                //Build swept table: get the test point count and the start and stop frequency in Hz
                 pts = 0;
-                decimal alignmentBandwidth = new decimal(0);
-                decimal startAndStopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref alignmentBandwidth);
-                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, alignmentBandwidth / new decimal(1000000), startAndStopFreq / new decimal(1000000), 1, pts, "Parameter1");
+                decimal startFreq = new decimal(0);
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, startFreq / new decimal(1000000), stopFreq / new decimal(1000000), 1, pts, "Parameter1");
                 ProgressBar += 5;
 
                 if ((int)power != -999)
@@ -1891,11 +1891,11 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
                 DataTable specDataTable = new DataTable();
                 GetSpecDataTable((Adapter)adapter, ref specDataTable);
 
-                //Build swept table and return the alignmentBandwidth. Alignment bandwidth = bw used to combine frequency points into one sweep
+                //Build swept table: get the test point count and the start and stop frequency in Hz
                 pts = 0;
-                decimal alignmentBandwidth = new decimal(0);
-                decimal startAndStopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref alignmentBandwidth);
-                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, alignmentBandwidth / new decimal(1000000), startAndStopFreq / new decimal(1000000), 1, pts, "Parameter1");
+                decimal startFreq = new decimal(0);
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref pts, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, startFreq / new decimal(1000000), stopFreq / new decimal(1000000), 1, pts, "Parameter1");
                 ProgressBar += 5;
 
                 if ((int)power != -999)
@@ -2350,10 +2350,9 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
                     //Build swept table from the specifications
                     testPoints = 0;
-                    // From here on, freqStart holds the alignment bandwidth written by the helper,
-                    // not a start frequency, and freqStop holds the returned start/stop value. The
-                    // next call then divides both by 1,000,000, so an alignment bandwidth of
-                    // 2,000,000 is passed as 2.
+                    // From here on, freqStart holds the start frequency in Hz written by the helper
+                    // and freqStop the stop frequency in Hz it returns. The next call divides both
+                    // by 1,000,000, so a start frequency of 2,000,000 Hz is passed as 2.
                     freqStop = GetTestPointsCountStartAndStopFrequency(currentDut, specDataTable, ref testPoints, ref freqStart);
                     SetDUTDiscreteFrequencyListFilterLow(currentDut, specsRow, specDataTable, freqStart / new decimal(1000000), freqStop / new decimal(1000000), 1, testPoints, "Parameter1");
 
