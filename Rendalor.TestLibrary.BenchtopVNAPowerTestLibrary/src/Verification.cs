@@ -371,7 +371,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 
                 // get the test specs
                 string[] dutPowerSpecs = Strings.Split(row["Stimulas"].ToString(), ",");
-                int user_fstart = Convert.ToInt32(dutPowerSpecs[0].Trim());
+                int testPointCount = Convert.ToInt32(dutPowerSpecs[0].Trim());
                 float user_yscale = Convert.ToSingle(dutPowerSpecs[1].Trim());
                 float user_RefVal = Convert.ToSingle(dutPowerSpecs[2].Trim());
                 int user_RefPos = Convert.ToInt32(dutPowerSpecs[3].Trim());
@@ -445,23 +445,23 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                                                       startFreqActual, stopFreqActual))
                     throw new ArgumentException("Could not set start/stop frequencies. Values may be invalid");
                 /// Proper Sweeping
-                if (user_fstart > 5) // must have minimum of 5 points to measure for specification tests
+                if (testPointCount > 5) // must have minimum of 5 points to measure for specification tests
                 {
-                    ReportActivity("Setting datapoints to " + user_fstart + " with CW mode off...");
-                    vna.SetSweepPoint(1, user_fstart);
+                    ReportActivity("Setting datapoints to " + testPointCount + " with CW mode off...");
+                    vna.SetSweepPoint(1, testPointCount);
                 }
                 else // if we enter less than 5 points, adjust to 85 points for the test (5 datapoints * 17)
                 {
-                    ReportActivity("Setting datapoints to " + 17 * user_fstart + " with CW mode off...");
-                    vna.SetSweepPoint(1, user_fstart * 17);
+                    ReportActivity("Setting datapoints to " + 17 * testPointCount + " with CW mode off...");
+                    vna.SetSweepPoint(1, testPointCount * 17);
                 }
                 ReportActivity("Setting CW frequency to sweep start frequency initially...");
                 vna.SetCwFreq(1, startFreqActual,
                               InstrumentObject.FrequencyUnit.Hz);
                 ReportActivity("Setting DUT CW Sweep mode state to ON...");
                 vna.SetCwSweepModeState(1, InstrumentObject.State.ON);
-                ReportActivity("Setting No of CW datapoints to " + 17 * user_fstart + "...");
-                vna.SetCwSweepPoint(1, user_fstart * 17);
+                ReportActivity("Setting No of CW datapoints to " + 17 * testPointCount + "...");
+                vna.SetCwSweepPoint(1, testPointCount * 17);
 
                 if (nPmPortNumber == 1 || nPmPortNumber == 2)
                 {// TEST SET MODEL 
@@ -874,7 +874,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 }
 
                 string[] dutPowerSpecs = Strings.Split(row["Stimulas"].ToString(), ",");
-                int user_fstart = Convert.ToInt32(dutPowerSpecs[0].Trim());
+                int testPointCount = Convert.ToInt32(dutPowerSpecs[0].Trim());
                 float user_yscale = Convert.ToSingle(dutPowerSpecs[1].Trim());
                 float user_RefVal = Convert.ToSingle(dutPowerSpecs[2].Trim());
                 int user_RefPos = Convert.ToInt32(dutPowerSpecs[3].Trim());
@@ -946,23 +946,23 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                                                       startFreqActual, stopFreqActual))
                     throw new ArgumentException("Could not set start/stop frequencies. Values may be invalid");
                 /// Proper Sweeping
-                if (user_fstart > 5) // must have minimum of 5 points to measure for specification tests
+                if (testPointCount > 5) // must have minimum of 5 points to measure for specification tests
                 {
-                    ReportActivity("Setting datapoints to " + user_fstart + " with CW mode off...");
-                    vna.SetSweepPoint(1, user_fstart);
+                    ReportActivity("Setting datapoints to " + testPointCount + " with CW mode off...");
+                    vna.SetSweepPoint(1, testPointCount);
                 }
                 else // if we enter less than 5 points, adjust to 85 points for the test (5 datapoints * 17)
                 {
-                    ReportActivity("Setting datapoints to " + 17 * user_fstart + " with CW mode off...");
-                    vna.SetSweepPoint(1, user_fstart * 17);
+                    ReportActivity("Setting datapoints to " + 17 * testPointCount + " with CW mode off...");
+                    vna.SetSweepPoint(1, testPointCount * 17);
                 }
                 ReportActivity("Setting CW frequency to sweep start frequency initially...");
                 vna.SetCwFreq(1, startFreqActual,
                               InstrumentObject.FrequencyUnit.Hz);
                 ReportActivity("Setting DUT CW Sweep mode state to ON...");
                 vna.SetCwSweepModeState(1, InstrumentObject.State.ON);
-                ReportActivity("Setting No of CW datapoints to " + 17 * user_fstart + "...");
-                vna.SetCwSweepPoint(1, user_fstart * 17);
+                ReportActivity("Setting No of CW datapoints to " + 17 * testPointCount + "...");
+                vna.SetCwSweepPoint(1, testPointCount * 17);
                 /// End of Proper Sweep
 
                 // set up power levels
@@ -1454,7 +1454,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 
                 // get the test specs
                 string[] dutPowerSpecs = Strings.Split(row["Stimulas"].ToString(), ",");
-                int user_fstart = Convert.ToInt32(dutPowerSpecs[0].Trim());
+                int testPointCount = Convert.ToInt32(dutPowerSpecs[0].Trim());
                 double user_Power = Convert.ToDouble(dutPowerSpecs[5].Trim());
                 string defaultParameter = Convert.ToString(dutPowerSpecs[8].Trim());
 
@@ -1518,11 +1518,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // The point count in stimulus field 0 must equal the number of stored results.
                 // Otherwise measValues[j] in the loop could run past the list or pair the wrong
                 // values.
-                if (user_fstart != measValues.Count)
+                if (testPointCount != measValues.Count)
                 {
                     throw new IndexOutOfRangeException("The number of datapoints in Data Base do not match the expected number of points."
                                                        + Environment.NewLine
-                                                       + "Expected Points = " + user_fstart + " : DataBase Points = " + measValues.Count);
+                                                       + "Expected Points = " + testPointCount + " : DataBase Points = " + measValues.Count);
                 }
                 // open datatable for table row insertion as test results are iterated
                 DataTable testPointResults2 = new DataTable();
@@ -1569,15 +1569,15 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                         // iteration. Later points and iterations keep those counts.
                         if (iteration == 1 && j == 0)
                         {
-                            ReportActivity("Setting datapoints to " + 17 * user_fstart + " with CW mode off...");
-                            vna.SetSweepPoint(1, user_fstart * 17);
+                            ReportActivity("Setting datapoints to " + 17 * testPointCount + " with CW mode off...");
+                            vna.SetSweepPoint(1, testPointCount * 17);
                         }
                         ReportActivity("Setting CW frequency to sweep start frequency initially...");
                         vna.SetCwFreq(1, startFreqActual, InstrumentObject.FrequencyUnit.Hz);
                         if (iteration == 1 && j == 0)
                         {
-                            ReportActivity("Setting No of CW datapoints to " + 17 * user_fstart + "...");
-                            vna.SetCwSweepPoint(1, user_fstart * 17);
+                            ReportActivity("Setting No of CW datapoints to " + 17 * testPointCount + "...");
+                            vna.SetCwSweepPoint(1, testPointCount * 17);
                         }
 
                         ReportActivity("Setting DUT CW Sweep mode state to ON...");
@@ -1790,7 +1790,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 
                 string[] dutPowerSpecs = Strings.Split(row["Stimulas"].ToString(), ",");
                 // get the test specs
-                int user_fstart = Convert.ToInt32(dutPowerSpecs[0].Trim());
+                int testPointCount = Convert.ToInt32(dutPowerSpecs[0].Trim());
                 float user_yscale = Convert.ToSingle(dutPowerSpecs[1].Trim());
                 float user_RefVal = Convert.ToSingle(dutPowerSpecs[2].Trim());
                 int user_RefPos = Convert.ToInt32(dutPowerSpecs[3].Trim());
@@ -1827,13 +1827,13 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                 // frequency list for spot freq measurement
                 DataTable testPoints = new DataTable();
                 base.GetSpecDataTable((Adapter)adapter, ref testPoints);
-                // user_fstart is reset here and then filled from the spec test points, so stimulus
+                // testPointCount is reset here and then filled from the spec test points, so stimulus
                 // field 0 has no effect in this test.
-                user_fstart = 0;
+                testPointCount = 0;
                 decimal startFreq = 0;
-                decimal endFreq = GetTestPointsCountStartAndStopFrequency(vna, testPoints, ref user_fstart, ref startFreq);
+                decimal endFreq = GetTestPointsCountStartAndStopFrequency(vna, testPoints, ref testPointCount, ref startFreq);
 
-                SetDUTDiscreteFrequencyListFilterLow(vna, row, testPoints, startFreq / 1e6M, endFreq / 1e6M, 1, user_fstart, "Parameter1");
+                SetDUTDiscreteFrequencyListFilterLow(vna, row, testPoints, startFreq / 1e6M, endFreq / 1e6M, 1, testPointCount, "Parameter1");
 
                 long lSweepCount = ((VectorNetworkAnalyzer_Base)vna).GetSweepPoint();
                 ReportActivity("Number of sweep datapoints: " + lSweepCount);
@@ -1987,7 +1987,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                                    /////////////// Get Trace 1 data from log-mag channel. Subtracting Memory
                 ReportActivity("Retrieving current trace data...");
                 string memoryUnit = "";
-                double[] normalizedTraceData = vna.GetTraceDataLogMag(1, user_fstart, ref memoryUnit);
+                double[] normalizedTraceData = vna.GetTraceDataLogMag(1, testPointCount, ref memoryUnit);
                 // add the stored reference results to the normalized trace
                 int i2 = 0;               //Idx number
                 foreach (double measVal in measDataList2)
@@ -1995,7 +1995,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
                     double measValInput = (double)measVal; // convert the measVal to double and save as measValInput
                     // Each stored reference value is added to the normalized trace at the same
                     // index. The earlier check that lSweepCount equals measDataList2.Count keeps
-                    // i2 inside both arrays, as long as user_fstart matches the sweep count.
+                    // i2 inside both arrays, as long as testPointCount matches the sweep count.
                     normalizedTraceData[i2] = normalizedTraceData[i2] + measValInput;
                     i2 = i2 + 1;
                 }
@@ -2239,7 +2239,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 
 				// Meas specs
 				string[] dutPowerSpecs = Strings.Split(row["Stimulas"].ToString(), ",");
-				int user_fstart = Convert.ToInt32(dutPowerSpecs[0].Trim());
+				int testPointCount = Convert.ToInt32(dutPowerSpecs[0].Trim());
 				float user_yscale = Convert.ToSingle(dutPowerSpecs[1].Trim());
 				float user_RefVal = Convert.ToSingle(dutPowerSpecs[2].Trim());
 				int user_RefPos = Convert.ToInt32(dutPowerSpecs[3].Trim());
@@ -2273,11 +2273,11 @@ namespace Rendalor.TestLibrary.BenchtopVNAPowerTestLibrary
 				// frequency list for spot freq measurement
 				DataTable testPoints = new DataTable();
 				base.GetSpecDataTable((Adapter)adapter, ref testPoints);
-				user_fstart = 0;
+				testPointCount = 0;
 				decimal startFreq = 0;
-				decimal endFreq = GetTestPointsCountStartAndStopFrequency(vna, testPoints, ref user_fstart, ref startFreq);
+				decimal endFreq = GetTestPointsCountStartAndStopFrequency(vna, testPoints, ref testPointCount, ref startFreq);
 
-				SetDUTDiscreteFrequencyListFilterLow(vna, row, testPoints, startFreq / 1e6M, endFreq / 1e6M, 1, user_fstart, "Parameter1");
+				SetDUTDiscreteFrequencyListFilterLow(vna, row, testPoints, startFreq / 1e6M, endFreq / 1e6M, 1, testPointCount, "Parameter1");
 
 				long lSweepCount = ((VectorNetworkAnalyzer_Base)vna).GetSweepPoint();
 				ReportActivity("Number of sweep datapoints: " + lSweepCount);
