@@ -81,7 +81,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
 
                 // Parse the stimulus field.		
                 string[] arrStim = Strings.Split(specsRow["Stimulas"].ToString(), ",", -1, CompareMethod.Binary);
-                int numDisplayTraces = Convert.ToInt32(arrStim[0].Trim());
+                int testPointCount = Convert.ToInt32(arrStim[0].Trim());
                 float topOfScaleYAxisdBLevel = Convert.ToSingle(arrStim[1].Trim());
                 float bottomOfScaleYAxisdBLevel = Convert.ToSingle(arrStim[2].Trim());
                 int referenceLevelmLevel = Convert.ToInt32(arrStim[3].Trim());
@@ -155,11 +155,11 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 GetSpecDataTable(this.adapter, ref specDataTable);
 
                 // start / stop
-                numDisplayTraces = 0;
+                testPointCount = 0;
                 decimal startFreq = new decimal(0);
-                decimal stopFreq = this.GetTestPointsCountStartAndStopFrequency(vna, specDataTable, ref numDisplayTraces, ref startFreq);
+                decimal stopFreq = this.GetTestPointsCountStartAndStopFrequency(vna, specDataTable, ref testPointCount, ref startFreq);
                 // The frequencies are held in Hz and are passed in MHz.
-                SetDUTDiscreteFrequencyListFilterLow(vna, specsRow, specDataTable, (startFreq / 1000000), (stopFreq / 1000000), 1, numDisplayTraces, "Parameter1");
+                SetDUTDiscreteFrequencyListFilterLow(vna, specsRow, specDataTable, (startFreq / 1000000), (stopFreq / 1000000), 1, testPointCount, "Parameter1");
 
                 // Update progress bar
                 this.ProgressBar += 60;
@@ -451,7 +451,7 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 string SparamName = specsRow["SParameter"].ToString();
                 string[] arrStim = Strings.Split(specsRow["Stimulas"].ToString(), ",", -1, CompareMethod.Binary);
 
-                int numDisplayTraces = Convert.ToInt32(arrStim[0].Trim());
+                int testPointCount = Convert.ToInt32(arrStim[0].Trim());
                 float topOfScaleYAxisdBLevel = Convert.ToSingle(arrStim[1].Trim());
                 float bottomOfScaleYAxisdBLevel = Convert.ToSingle(arrStim[2].Trim());
                 int referenceLevelmLevel = Convert.ToInt32(arrStim[3].Trim());
@@ -595,11 +595,11 @@ namespace Rendalor.TestLibrary.BenchtopVNARFPerformanceTestLibrary
                 DataTable specDataTable = new DataTable();
                 GetSpecDataTable(this.adapter, ref specDataTable);
 
-                numDisplayTraces = 0;
+                testPointCount = 0;
                 decimal startFreq = new decimal(0);
                 // This nested method will fill the output parameters specified above
-                decimal stopFreq = this.GetTestPointsCountStartAndStopFrequency(vna, specDataTable, ref numDisplayTraces, ref startFreq);
-                SetDUTDiscreteFrequencyListFilterLow(vna, specsRow, specDataTable, startFreq / 1000000, stopFreq / 1000000, 1, numDisplayTraces, "Parameter1");
+                decimal stopFreq = this.GetTestPointsCountStartAndStopFrequency(vna, specDataTable, ref testPointCount, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(vna, specsRow, specDataTable, startFreq / 1000000, stopFreq / 1000000, 1, testPointCount, "Parameter1");
 
                 double dNumberOfDataPoints = ((VectorNetworkAnalyzer_Base)vna).GetSweepPoint();
 
