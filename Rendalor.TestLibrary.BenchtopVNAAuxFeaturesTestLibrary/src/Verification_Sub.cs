@@ -54,7 +54,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 string[] Stim = SpecRow["Stimulas"].ToString().Split(new[] { ',' });
 
                 // VNA Settings
-                int numSweepsToAveraging = Convert.ToInt32(Stim[0].Trim());   // Specify Number of Sweeps to Include in Averaging
+                int testPointCount = Convert.ToInt32(Stim[0].Trim());   // Specify Number of Sweeps to Include in Averaging
                 long ifBandwidth = Convert.ToInt64(Stim[1].Trim());             // IFBandwidth DUT Measurement Setting
                 double port1Power = Convert.ToDouble(Stim[2].Trim());             // Port 1 power level for system
                 float magPerDiv = Convert.ToSingle(Stim[3].Trim());               // Y per division scale for magnitude
@@ -111,12 +111,12 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 GetSpecDataTable(adapter, ref dt);
                 // The averaging count from Stim[0] is dropped here. The helper writes the value
                 // through ref, together with startFreq, and returns stopFreq.
-                numSweepsToAveraging = 0;
+                testPointCount = 0;
                 decimal startFreq = 0;
                 // Frequencies are in Hz and divided by 1,000,000 for the MHz-based call below. For
                 // example, 2,000,000,000 Hz becomes 2000 MHz.
-                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(vna, dt, ref numSweepsToAveraging, ref startFreq);
-                SetDUTDiscreteFrequencyListFilterLow(vna, SpecRow, dt, startFreq / 1000000, stopFreq / 1000000, 1, numSweepsToAveraging, "Parameter1");
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(vna, dt, ref testPointCount, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(vna, SpecRow, dt, startFreq / 1000000, stopFreq / 1000000, 1, testPointCount, "Parameter1");
                 
                 #region Configure Magnitude and Phase Traces Setting
                 this.ProgressBar += 5;
@@ -630,7 +630,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 string[] Stim = SpecRow["Stimulas"].ToString().Split(new[] { ',' });
 
                 // VNA Settings
-                int numSweepsToAveraging = Convert.ToInt32(Stim[0].Trim());   // Specify Number of Sweeps to Include in Averaging
+                int testPointCount = Convert.ToInt32(Stim[0].Trim());   // Specify Number of Sweeps to Include in Averaging
                 // Indices 7 to 10 are colon-separated lists of limit-line segment frequencies and
                 // values, one pair of lists for magnitude and one for phase.
                 float mag_PerDiv = Convert.ToSingle(Stim[1].Trim());   // Y per division scale for mag and phase
@@ -741,9 +741,9 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 decimal startFreq = 0;
                 // The averaging count from Stim[0] is dropped here too, and the helper writes the
                 // value through ref.
-                numSweepsToAveraging = 0;
-                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(vna, dt, ref numSweepsToAveraging, ref startFreq);
-                SetDUTDiscreteFrequencyListFilterLow(vna, SpecRow, dt, startFreq / 1000000, stopFreq / 1000000, 1, numSweepsToAveraging, "Parameter1");
+                testPointCount = 0;
+                decimal stopFreq = GetTestPointsCountStartAndStopFrequency(vna, dt, ref testPointCount, ref startFreq);
+                SetDUTDiscreteFrequencyListFilterLow(vna, SpecRow, dt, startFreq / 1000000, stopFreq / 1000000, 1, testPointCount, "Parameter1");
                 this.ProgressBar += 3;
 
                 ReportActivity("Reading Start Frequency...");
@@ -866,7 +866,7 @@ namespace Rendalor.TestLibrary.BenchtopVNAAuxFeaturesTestLibrary
                 // to continuous sweep and close it.
                 args.Add(vna);
                 args.Add(reversed);
-                args.Add(numSweepsToAveraging);
+                args.Add(testPointCount);
                 args.Add(stopFreq);
                 returnFlag = ReturnCode.CONTINUE_WITH_SUCCESS;
                 #endregion
