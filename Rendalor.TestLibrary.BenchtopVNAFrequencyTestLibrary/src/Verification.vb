@@ -1902,7 +1902,7 @@ Partial Friend Class Verification
             Dim freqOut As Decimal = 0
             Dim freqOutPower As Double = 0
             Dim TP1 As Double
-            TP1 = specUL - specLL / 2
+            TP1 = (specUL + specLL) / 2
             ' freqOut is whichever of the minimum and maximum deltas lies farther from TP1, and on
             ' a tie the minimum is reported. This only chooses what is saved; pass or fail comes
             ' from the check below.
@@ -3022,7 +3022,10 @@ Partial Friend Class Verification
                     iCount += 1
                     progCount += ProgressBarTemp
                     ProgressBar = CInt(progCount)
-                    testStatus = EvaluateTestPointResult(specNumber, CLng((drFreq("TestPointID"))))
+                    Dim pointStatus As ReturnCode = EvaluateTestPointResult(specNumber, CLng((drFreq("TestPointID"))))
+                    If testStatus = ReturnCode.Success Then
+                        testStatus = pointStatus
+                    End If
                 End If
             Next drFreq
             Thread.Sleep(1500)
@@ -3059,6 +3062,7 @@ Partial Friend Class Verification
     Public Function HarmonicDistortionUsingSPA_Terminate(ByVal iteration As Integer, ByRef args As List(Of Object)) As Integer
         Dim resultCode As ReturnCode = ReturnCode.ErrorCode
         Dim vna As Rendalor_MS46000x = DirectCast(args.Item(0), Rendalor_MS46000x)
+        Dim spa As SpectrumAnalyzer.Rendalor_HandHeld_SH = DirectCast(args.Item(1), SpectrumAnalyzer.Rendalor_HandHeld_SH)
 
         Try
             ProgressBar = 98
@@ -3073,6 +3077,12 @@ Partial Friend Class Verification
             Return ReturnCode.RunTimeException				' Failure status of test code.
         Finally
             Call ReturnVNAToContinuousSweepCloseDUTSession(vna)
+            If Not spa Is Nothing Then
+                If spa.IsSessionOpen Then
+                    spa.CloseSession()
+                End If
+                spa = Nothing
+            End If
 
             ProgressBar = 0
         End Try
