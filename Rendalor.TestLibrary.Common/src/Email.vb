@@ -8,12 +8,19 @@ Public Class Email
 
     Public Sub SendMail(ByVal smtpServer As String, ByVal senderEmailAddress As String, ByVal senderDisplayName As String, ByVal recipientEmailAddress As String, ByVal messageSubject As String, ByVal messageBody As String)
         Dim emailClient As New SmtpClient(smtpServer)
-        Dim MainAddress As MailAddress = New MailAddress(senderEmailAddress, senderDisplayName)
-        Dim toAddress As MailAddress = New MailAddress(recipientEmailAddress)
-        Dim mailer As MailMessage = New MailMessage(MainAddress, toAddress)
-        mailer.Body = messageBody
-        mailer.Subject = messageSubject
-        emailClient.Send(mailer)
-        mailer.Dispose()
+        Try
+            Dim MainAddress As MailAddress = New MailAddress(senderEmailAddress, senderDisplayName)
+            Dim toAddress As MailAddress = New MailAddress(recipientEmailAddress)
+            Dim mailer As MailMessage = New MailMessage(MainAddress, toAddress)
+            Try
+                mailer.Body = messageBody
+                mailer.Subject = messageSubject
+                emailClient.Send(mailer)
+            Finally
+                mailer.Dispose()
+            End Try
+        Finally
+            emailClient.Dispose()
+        End Try
     End Sub
 End Class
