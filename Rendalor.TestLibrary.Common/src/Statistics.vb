@@ -33,8 +33,10 @@ Public Class Statistics
             sumOfSquaresOfDifferences += difference * difference
         Next
         ' Sample deviation, dividing by n - 1. The square root goes through Double, so precision
-        ' drops to about 15 digits. Example: 2 and 4 give sqrt(2 / 1) ≈ 1.414.
-        deviation = CDec(System.Math.Sqrt(CDbl((sumOfSquaresOfDifferences / (numbers.Count - 1)))))
+        ' drops to about 15 digits. Example: 2 and 4 give sqrt(2 / 1) ≈ 1.414. A single number gives 0.
+        If numbers.Count > 1 Then
+            deviation = CDec(System.Math.Sqrt(CDbl((sumOfSquaresOfDifferences / (numbers.Count - 1)))))
+        End If
         Return deviation
     End Function
 
