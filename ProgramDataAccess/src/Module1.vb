@@ -41,15 +41,24 @@ Module Module1
             Dim current_db As String = System.IO.Path.Combine(nextgen_data_folder, "current150.mdb")
             If System.IO.File.Exists(vnapvs_db) Then
                 Dim vnapvsConnection = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & vnapvs_db)
-                vnapvsConnection.Open()
-                Dim vnapvs_version As Integer = DBVersion(vnapvsConnection)
-                Dim cmd As New OleDbCommand("SELECT count(*) FROM Measurements", vnapvsConnection)
-                Dim measurement_row_count = cmd.ExecuteScalar
-                vnapvsConnection.Close()
+                Dim vnapvs_version As Integer
+                Dim measurement_row_count As Object
+                Try
+                    vnapvsConnection.Open()
+                    vnapvs_version = DBVersion(vnapvsConnection)
+                    Dim cmd As New OleDbCommand("SELECT count(*) FROM Measurements", vnapvsConnection)
+                    measurement_row_count = cmd.ExecuteScalar
+                Finally
+                    vnapvsConnection.Close()
+                End Try
                 Dim currentConnection = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & current_db)
-                currentConnection.Open()
-                Dim current_version As Integer = DBVersion(currentConnection)
-                currentConnection.Close()
+                Dim current_version As Integer
+                Try
+                    currentConnection.Open()
+                    current_version = DBVersion(currentConnection)
+                Finally
+                    currentConnection.Close()
+                End Try
 
                 If vnapvs_version = current_version Then
                     Exit Sub
