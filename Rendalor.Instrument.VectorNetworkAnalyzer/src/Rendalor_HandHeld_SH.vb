@@ -1526,7 +1526,7 @@ Public Class Rendalor_HandHeld_SH
     End Function
     Public Overridable Function GetBatterySN() As String
         Dim response As String = String.Empty
-        Query(":BASe:BATTery:SERialnumber", response)
+        Query(":BASe:BATTery:SERialnumber?", response)
         Return response.Trim
     End Function
     ''' <summary>
@@ -1802,7 +1802,9 @@ Public Class Rendalor_HandHeld_SH
         memStart = New IO.MemoryStream(data, 0, data.Length)
 
         'Create a bitmap from the memory stream
-        bmp = New Bitmap(memStart)
+        Using streamBmp As New Bitmap(memStart)
+            bmp = New Bitmap(streamBmp)
+        End Using
         memStart.Close()
 
         Return bmp
@@ -2015,9 +2017,9 @@ Public Class Rendalor_HandHeld_SH
 
                 Query(data404, locReadPosition)
 
-                If locReadPosition.Length <> 1 Or locReadPosition(0) <> 49 Then
+                If locReadPosition.Length <> 1 OrElse locReadPosition(0) <> 49 Then
                     memStream.Close()
-                    Throw New InstrumentException("Invalid byte received (" & locReadPosition(0) & ") after sending data", "BASe:FILe:PUT")
+                    Throw New InstrumentException("Invalid byte received (" & If(locReadPosition.Length > 0, CStr(locReadPosition(0)), "") & ") after sending data", "BASe:FILe:PUT")
                 End If
 
             Catch ex As Exception
@@ -2521,9 +2523,9 @@ Public Class Rendalor_HandHeld_SH
 
         ' Read Self Test Result.
         response = "" ' Read Self Test Result.
-        ' Empty reads are retried every 100 ms. loopCount carries over from the wait, and the test
-        ' throws once it passes 100. A short test therefore gets about 96 more reads, while
-        ' EXTENDED, already at 300, throws on its first empty read.
+        ' Empty reads are retried every 100 ms. loopCount restarts at zero after the wait, and the
+        ' test throws once it passes 100, so every test type gets about 100 reads.
+        loopCount = 0
         While (True)
             Read(response)
             If Not String.IsNullOrEmpty(response) Then
@@ -3381,7 +3383,7 @@ Public Class Rendalor_HandHeld_SH
     ''' </summary>
     ''' <remarks></remarks>
     Public Overridable Sub StartPowerMeterCalibration()
-        WriteOPC(":SENSe:CORREection:COLLect:PMONitor:STARt", 60)
+        WriteOPC(":SENSe:CORRection:COLLect:PMONitor:STARt", 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
@@ -3390,7 +3392,7 @@ Public Class Rendalor_HandHeld_SH
     ''' </summary>
     ''' <remarks></remarks>
     Public Overridable Sub StopPowerMeterCalibration()
-        WriteOPC(":SENSe:CORREection:COLLect:PMONitor:ABORt", 60)
+        WriteOPC(":SENSe:CORRection:COLLect:PMONitor:ABORt", 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
@@ -3406,7 +3408,7 @@ Public Class Rendalor_HandHeld_SH
         Dim parsedString() As String
 
         ' Get information for the current calibration point
-        Query(":SENSe:CORREection:COLLect:PMONitor:REFErence?", readResponse)
+        Query(":SENSe:CORRection:COLLect:PMONitor:REFErence?", readResponse)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
         parsedString = Split(readResponse, ",")
 
@@ -3474,7 +3476,7 @@ Public Class Rendalor_HandHeld_SH
         Dim result As String
         Dim readResponse As String = String.Empty
 
-        Query(":SENSe:CORREection:COLLect:PMONitor:PRECaldone?", readResponse)
+        Query(":SENSe:CORRection:COLLect:PMONitor:PRECaldone?", readResponse)
         Try
             result = readResponse
         Catch ex As Exception
@@ -3488,7 +3490,7 @@ Public Class Rendalor_HandHeld_SH
     Public Overridable Function IsPowerMeterCalCompleted() As Boolean
         Dim isCalCompleted As Boolean
         Dim readResponse As String = String.Empty
-        Query(":SENSe:CORREection:COLLect:PMONitor:COMPlete?", readResponse)
+        Query(":SENSe:CORRection:COLLect:PMONitor:COMPlete?", readResponse)
 
         Try
             Dim value As Integer = Integer.Parse(readResponse)
@@ -4091,8 +4093,8 @@ Public Class Rendalor_HandHeld_SH
     ''' <param name="calCoeffientValue">Cal Coeffient Value</param>
     ''' <remarks></remarks>
     Public Overridable Sub SetCalKitCalCoeficient(ByVal type As CalCoeffientType, ByVal calCoeffientValue As String)
-        type = CType(Replace(CType(type, Integer), "_", ""), CalCoeffientType)
-        WriteOPC("SENS:CORR:CKIT:USER1:COAX:SOLT:" & type.ToString & " " & calCoeffientValue, 60)
+        Dim typeName As String = Replace(type.ToString, "_", "")
+        WriteOPC("SENS:CORR:CKIT:USER1:COAX:SOLT:" & typeName & " " & calCoeffientValue, 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
