@@ -1647,7 +1647,7 @@ Public Class Rendalor_Handheld
 
     Public Overridable Function GetTraceFormat(ByVal traceNumber As Integer) As DisplayType
         Dim response As String = String.Empty
-        Query(":CALC" & traceNumber.ToString() & ":FORM?", response)
+        Query(":CALC1:PAR" & traceNumber.ToString() & ":FORM?", response)
 
         Dim RespStr As String = response.Trim().ToUpper()
 
@@ -2256,7 +2256,7 @@ Public Class Rendalor_Handheld
         If parts.Length > 1 Then
             Dim i As Integer
             For i = 1 To parts.Length - 2
-                path = IO.Path.Combine(path, parts(i))
+                path = path.TrimEnd("/"c) & "/" & parts(i)
             Next
         End If
 
@@ -2630,7 +2630,7 @@ Public Class Rendalor_Handheld
             End If
             Dim BytesContained As Integer
             Dim blockSizeRemaining As Integer
-            Dim tempBytes() As Byte = Nothing
+            Dim tempBytes() As Byte = New Byte() {}
             BytesContained = temp.Substring(2, Second_Byte)
             blockString = temp.Remove(0, Second_Byte + 2)
             If blockString <> "" Then
