@@ -122,7 +122,7 @@ Public Class Rendalor_MS46000x
     End Function
 
     Public Overloads Sub SetStartFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
-        WriteOPC(":SENSe" & channel & ":FREQuency:STARt" & " " & frequency.ToString & " " & unit.ToString, 60)
+        WriteOPC(":SENSe" & channel & ":FREQuency:STARt" & " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
     Public Overloads Sub SetStopFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
@@ -1964,6 +1964,9 @@ Public Class Rendalor_MS46000x
 
         parts = Split(directoryName, "\")
         currentPath = parts(0)
+        If currentPath.EndsWith(":") Then
+            currentPath &= "\"
+        End If
         For index As Integer = 1 To parts.Length - skipCount
             currentPath = System.IO.Path.Combine(currentPath, parts(index))
             WriteOPC(":MMEMory:MDIRectory '" & currentPath & "'", 60)
@@ -2018,8 +2021,7 @@ Public Class Rendalor_MS46000x
             Dim headerLength As Integer = headerDigits + 2
             response = response.Substring(headerLength, response.Length - headerLength)
             ' For a header "#48000", headerDigits is 4 and the block length is 8000. The 6 header
-            ' characters are cut from the reply and the target becomes 7994 characters.
-            expectedLength = expectedLength - headerLength
+            ' characters are cut from the reply and the target stays at 8000 characters.
         Else
             ' Without header parsing, the target equals the first reply's length, so no further
             ' reads happen.
@@ -2027,19 +2029,21 @@ Public Class Rendalor_MS46000x
         End If
 
         writer = New System.IO.BinaryWriter(System.IO.File.Open(pcPathFileName, System.IO.FileMode.Create))
-        ' BinaryWriter.Write(String) writes a length prefix before each string's encoded text. The
-        ' file is therefore a sequence of length-prefixed strings, one per read, and a reader must
-        ' use BinaryReader.ReadString for each chunk.
-        writer.Write(response)
-        receivedLength = response.Length
-        ' Reads continue until the running character count reaches the target.
-        Do While expectedLength > receivedLength
-            response = String.Empty
-            device.SendReadCommand(response)
-            receivedLength = receivedLength + response.Length
-            writer.Write(response)
-        Loop
-        writer.Close()
+        Try
+            ' BinaryWriter.Write(Char()) writes each chunk's encoded text with no length prefix, so
+            ' the file holds the chunks' text one after another, in the order read.
+            writer.Write(response.ToCharArray())
+            receivedLength = response.Length
+            ' Reads continue until the running character count reaches the target.
+            Do While expectedLength > receivedLength
+                response = String.Empty
+                device.SendReadCommand(response)
+                receivedLength = receivedLength + response.Length
+                writer.Write(response.ToCharArray())
+            Loop
+        Finally
+            writer.Close()
+        End Try
     End Sub
 
     ''' <summary>
