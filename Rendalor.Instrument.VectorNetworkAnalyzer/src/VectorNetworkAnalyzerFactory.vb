@@ -174,6 +174,7 @@ Public Class VectorNetworkAnalyzerFactory
                 numCheck Like "MS20[2-3][4-5]B*", _
                 numCheck Like "MT8220T*", _
                 numCheck Like "T3664", _
+                numCheck Like "S331L*", _
                 numCheck Like "MW82119*"
 
                 seriesNum = ModelNumber.Rendalor_HandHeld_SH
@@ -195,7 +196,6 @@ Public Class VectorNetworkAnalyzerFactory
                 numCheck Like "S3[36][1-2]E*", _
                 numCheck Like "S412E*", _
                 numCheck Like "MT821[2-3]E*", _
-                numCheck Like "S331L*", _
                 numCheck Like "S820E*", _
                 numCheck Like "3-74200-#", _
                 numCheck Like "3-84321-#"
