@@ -534,6 +534,11 @@ Public Class VectorNetworkAnalyzer_Base
     Public Overridable Function GetTraceFormat(traceNumber As Integer) As DisplayType Implements IVectorNetworkAnalyzer.GetTraceFormat
         Dim resp As String = String.Empty
         Me.QueryOPC(":CALC" & (traceNumber).ToString() & ":FORM?", resp, 20)
+        For Each dt As DisplayType In [Enum].GetValues(GetType(DisplayType))
+            If DisplayTypeToSCPI(dt) = resp.Trim().ToUpper() Then
+                Return dt
+            End If
+        Next
         Return DirectCast([Enum].Parse(GetType(DisplayType), resp), DisplayType)
     End Function
 
@@ -580,7 +585,7 @@ Public Class VectorNetworkAnalyzer_Base
     End Sub
 
     Public Overridable Sub SetMarkerSearch(channel As Integer, searchType As MarkerSearchType) Implements IVectorNetworkAnalyzer.SetMarkerSearch
-        Me.WriteOPC(":CALC" + CStr(Me.GetActiveChannel) + ":MARK:SEA MAX " & searchType.ToString(), 60)
+        Me.WriteOPC(":CALC" + CStr(channel) + ":MARK:SEA " & searchType.ToString(), 60)
     End Sub
 
     Public Overridable Sub SetMarkerX(markerNumber As Integer, xValue As Decimal) Implements IVectorNetworkAnalyzer.SetMarkerX
@@ -1434,7 +1439,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     Public Function GetDataBlockFormat() As DataBlockFormat Implements IVectorNetworkAnalyzer.GetDataBlockFormat
         Dim resp As String = String.Empty
-        SendQueryCommand(":FORMat:DATA", resp)
+        SendQueryCommand(":FORMat:DATA?", resp)
         ' These comparisons are exact and case-sensitive on the untrimmed reply. Any other
         ' text throws.
         If resp = "ASC" Then
