@@ -98,7 +98,7 @@ Public Class ELVA_DPM
 
     ''' <summary>
     ''' Rejects zero and negative values. The meter receives GHz with no unit suffix, e.g.
-    ''' 1,500,000,000 Hz becomes "sens:freq 1.5". The string is formatted with the current
+    ''' 1,500,000,000 Hz becomes "sens:freq 1.5". The string is formatted with the invariant
     ''' culture.
     ''' </summary>
     Public Overrides Sub SetCalFactorFreq(ByVal frequencyInHz As Long)
@@ -108,7 +108,7 @@ Public Class ELVA_DPM
 
         Dim cmd As String
         ' Convert frequency in Hertz to GHz
-        Dim freq As String = frequencyInHz / 1.0E+09
+        Dim freq As String = (frequencyInHz / 1.0E+09).ToString(System.Globalization.CultureInfo.InvariantCulture)
         cmd = "sens:freq " & freq
         Write(cmd)
         ' The following Sleep period is to avoid response collision
@@ -121,7 +121,7 @@ Public Class ELVA_DPM
         Try
             ' The reply is in GHz, e.g. "1.5" gives 1,500,000,000 Hz. The Decimal-by-Double
             ' product is a Double, and the result is rounded to the nearest whole Hz.
-            Return Convert.ToInt64(CDec(freqInGigaHz) * 1.0E+9)
+            Return Convert.ToInt64(Decimal.Parse(freqInGigaHz, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture) * 1.0E+9)
         Catch ex As Exception
             Throw New InstrumentException("Failed to get frequency: " & freqInGigaHz, ex)
         End Try
@@ -138,7 +138,7 @@ Public Class ELVA_DPM
             ' empty reply fails the conversion and is wrapped.
             Dim st() As String = Split(sOutput, " ")
 
-            powerReading = CDec(st(0))
+            powerReading = Decimal.Parse(st(0), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture)
             Return powerReading
         Catch ex As Exception
             Throw New InstrumentException("Failed to get power reading: " & sOutput, ex)
