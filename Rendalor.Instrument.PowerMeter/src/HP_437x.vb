@@ -51,9 +51,9 @@ Public Class HP_437x
     End Sub
 
     Public Overloads Sub Calibrate0dBm(ByVal calFactorPercentage As Double)
-        ' The value is formatted with the current culture, e.g. 98.5 gives "CL98.5% EN". The
+        ' The value is formatted with the invariant culture, e.g. 98.5 gives "CL98.5% EN". The
         ' call then blocks for 8 s.
-        Dim cmd As String = "CL" & calFactorPercentage.ToString() & "% EN"
+        Dim cmd As String = "CL" & calFactorPercentage.ToString(System.Globalization.CultureInfo.InvariantCulture) & "% EN"
         Write(cmd)
         System.Threading.Thread.Sleep(8000)
     End Sub
