@@ -271,7 +271,7 @@ Public Class PowerMeter_Base
         ' CW mode is set with a plain Write just before the trigger, so the reading is taken
         ' in CW no matter what mode the channel had before.
         Me.SetChannelMeasurementMode(channelNumber, PowerMeter_Base.MeasurementMode.CW)
-        Dim powerAsString As String = Me.TriggerImmediate()
+        Dim powerAsString As String = Me.TriggerImmediate(channelNumber)
         ' A leading "E" or "e" is cut off before parsing. Substring(0, 1) throws if the
         ' reading text is empty.
         If powerAsString.Substring(0, 1).ToUpper = "E" Then
@@ -471,7 +471,7 @@ Public Class PowerMeter_Base
             Case ChannelConfiguration.SensorB
                 querystring += "B"
             Case ChannelConfiguration.ExternalVolts
-                querystring += "B"
+                querystring += "V"
             Case ChannelConfiguration.SensorA_Minus_B
                 querystring += "A-B"
             Case ChannelConfiguration.SensorB_Minus_A
@@ -1200,8 +1200,7 @@ Public Class PowerMeter_Base
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Overridable Function TriggerImmediate() As Decimal Implements IPowerMeter.TriggerImmediate
-        ' Fixed to channel 1, which is the channel CheckSensorZeroAndCal reads after setting
-        ' the requested channel to CW.
+        ' Fixed to channel 1.
         Dim commandString As String = "TR1 1"
         Dim power As Decimal
         QueryDecimal(commandString, power)
