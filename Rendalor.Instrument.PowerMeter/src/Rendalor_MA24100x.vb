@@ -120,13 +120,13 @@ Public Class Rendalor_MA24100x
             ' The reply only has to contain OK somewhere; anything else fails the open. A
             ' simulated sensor has no START reply and passes.
             If SimulationMode OrElse strData.Contains("OK") Then
+                '' it turned out, the timeout had to be increased
+                Me.Timeout = timeOutValue
+
                 ' IdentityQuery sends START again before IDN? and overwrites strData with the
                 ' IDN reply.
                 Me.IdentityQuery(strData)
                 _isSessionOpen = True
-
-                '' it turned out, the timeout had to be increased
-                Me.Timeout = timeOutValue
 
             Else
                 errMsg = " - Failed to validate the START response " & Me.InterfaceType.ToString & " connection at address " & Me.Address
@@ -190,6 +190,7 @@ Public Class Rendalor_MA24100x
     Public Overrides Sub CloseSession()
 
         MyBase.CloseSession()
+        _isSessionOpen = False
 
     End Sub
 
