@@ -358,9 +358,9 @@ Public Class Rendalor_MA24200x
     ''' <remarks></remarks>
     Private Function UpdateSensorSN(ByVal sn As String, ByVal modualNo As String, ByVal sensorModel As String, ByVal maxFreqInGHz As Single, ByVal minFreqInGHz As Single) As Boolean
         Dim currentDate As Date = Date.Now
-        ' Process_MfgDate needs exactly two '/' characters. In a custom format string, '/'
-        ' becomes the current culture's date separator.
-        Dim sensorMfgDate As String = currentDate.ToString("M/d/yyyy")
+        ' Process_MfgDate needs exactly two '/' characters. The invariant culture keeps '/' as
+        ' the date separator.
+        Dim sensorMfgDate As String = currentDate.ToString("M/d/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Dim sensorSerialNo As String = sn ' Pass in paramter
         Dim sensorModuleSerialNo As String = modualNo ' Pass in paramter
         Dim sensorModelNo As String = sensorModel.ToString()
