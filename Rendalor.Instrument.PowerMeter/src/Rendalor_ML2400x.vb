@@ -105,17 +105,20 @@ Public Class Rendalor_ML2400x
         Dim temperature As Double
         Dim value As String = ""
 
-        ' SCAL 0 runs only after a successful Read. If Read throws, the meter is left in SCAL
-        ' 11. Conversion happens after SCAL 0, so a non-numeric reply still resets it and then
+        ' SCAL 0 runs in a Finally block, so the meter is reset even if Read throws.
+        ' Conversion happens after SCAL 0, so a non-numeric reply still resets it and then
         ' throws.
         Write("SCAL 11")
-        System.Threading.Thread.Sleep(500)
-        Write("TR2")
-        Write("O 1")
-        Me.Read(value)
-        Write("SCAL 0")
+        Try
+            System.Threading.Thread.Sleep(500)
+            Write("TR2")
+            Write("O 1")
+            Me.Read(value)
+        Finally
+            Write("SCAL 0")
+        End Try
 
-        temperature = Convert.ToDouble(value)
+        temperature = Convert.ToDouble(value, System.Globalization.CultureInfo.InvariantCulture)
         Return temperature
     End Function
 
