@@ -97,15 +97,16 @@ Public Class Rendalor_prideVan
         'Rendalor USB MinoDor Model MA24106A
         rspTkns = response.Split(","c)
         ' A response with no comma leaves all four fields Nothing. Fields 0, 1, 2 and 4 are
-        ' read, so anything with commas needs at least five fields, otherwise
-        ' IndexOutOfRangeException is raised.
+        ' read (field 3 for the version when there are only four fields), so anything with
+        ' commas needs at least four fields, otherwise IndexOutOfRangeException is raised.
         If rspTkns.GetUpperBound(0) <> 0 Then
             If Not String.IsNullOrEmpty(rspTkns(0).Trim()) Then manufacturer = rspTkns(0).Trim(trimChars)
             ' Keeps the text before the first "/", e.g. "Maker,M1/opt,SN1,x,V2" gives model
             ' M1, serial SN1 and version V2.
             If Not String.IsNullOrEmpty(rspTkns(1).Trim()) Then modelNumber = Split(rspTkns(1).Trim(), "/")(0)
             If Not String.IsNullOrEmpty(rspTkns(2).Trim()) Then serialNumber = rspTkns(2).Trim(trimChars)
-            If Not String.IsNullOrEmpty(rspTkns(4).Trim()) Then version = rspTkns(4).Trim(trimChars)
+            Dim versionIdx As Integer = If(rspTkns.GetUpperBound(0) >= 4, 4, 3)
+            If Not String.IsNullOrEmpty(rspTkns(versionIdx).Trim()) Then version = rspTkns(versionIdx).Trim(trimChars)
         End If
     End Sub
 End Class
