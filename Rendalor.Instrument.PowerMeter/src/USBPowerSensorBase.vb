@@ -255,6 +255,7 @@ Imports System.Runtime.InteropServices
 
             System.Runtime.InteropServices.Marshal.StructureToPtr(readCRC, ptr, False)
             Dim convertedCRC As UInteger = CType(Marshal.PtrToStructure(ptr, GetType(UInt32)), UInteger)
+            System.Runtime.InteropServices.Marshal.FreeCoTaskMem(ptr)
 
             If convertedCRC <> crc Then
                 Throw New InstrumentException("Sensor Failed Checksum check. Operation aborted.")
