@@ -116,7 +116,7 @@ Partial Public Class Adapter
         Dim tblTestSetupJoin As New DataTable
         ' If this query fails, SetupID stays empty for every row and the method still returns
         ' True.
-        If QueryDB(tblTestSetupJoin, "SELECT * FROM TestSetupJoin", True, CommandBehavior.Default) Then
+        If table.Columns.Contains("TestID") AndAlso QueryDB(tblTestSetupJoin, "SELECT * FROM TestSetupJoin", True, CommandBehavior.Default) Then
             For Each testRow As DataRow In table.Rows
                 Dim setupIdsArray() As DataRow
                 ' Needs a TestID column in the result. Setups are listed in SetupSequence order.
@@ -139,7 +139,7 @@ Partial Public Class Adapter
         Dim linkedModelTable As New DataTable
         Dim linkedModelRows() As DataRow
         'NOT Modeldescription returned based on current modes and options to prevent duplicate modelDescription in the default case 
-        If QueryDB(linkedModelTable, "SELECT ModelDescription, SpecsID FROM ModelSpecsJoin INNER JOIN models ON ModelSpecsJoin.ModelID=models.ModelID WHERE " & station.ToString & "Test=" & DBBool(isTested, Nothing) & " AND NOT ModelDescription='" & productModel.Replace("'", "''") & "'", True, CommandBehavior.Default) Then
+        If QueryDB(linkedModelTable, "SELECT ModelDescription, SpecsID FROM ModelSpecsJoin INNER JOIN models ON ModelSpecsJoin.ModelID=models.ModelID WHERE " & station.ToString & "Test=" & DBBool(isTested, Nothing) & " AND NOT " & productModelSearchCriteria, True, CommandBehavior.Default) Then
             For Each specsRow As DataRow In table.Rows
                 ' Relies on the SpecsID column ensured during the input checks. Names come out
                 ' sorted, e.g. "M2, M5".
