@@ -159,7 +159,7 @@ Partial Public Class Adapter
             ' With limit markers in the spec description, sales limits come per point from the
             ' file's own columns. In that case the test limits and Uncertainty from Specifications
             ' are not copied to any row.
-            If (SpecDescription.Contains("SL:") Or SpecDescription.Contains("SU:") Or SpecDescription.Contains("TL:") Or SpecDescription.Contains("TU")) Then
+            If (SpecDescription.Contains("SL:") Or SpecDescription.Contains("SU:") Or SpecDescription.Contains("TL:") Or SpecDescription.Contains("TU:")) Then
                 Start_Value = True
                 title_array = measurementFileLine(0).Split(New Char() {","c})
                 ' If several headers match, the last matching column wins.
