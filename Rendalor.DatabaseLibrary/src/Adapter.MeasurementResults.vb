@@ -94,7 +94,7 @@ Partial Public Class Adapter
     Dim sql As String = "SELECT " & fields &
         " FROM Products INNER JOIN Models ON Products.ModelID = Models.ModelID" &
         " INNER JOIN ProductStatus ON Products.ProductStatus = ProductStatus.StatusID" &
-        " WHERE Models.ModelDescription = '" & Replace(productModel, "'", "''") & "' " &
+        " WHERE " & productWhereExpr & " " &
         " AND " & GetSQLProductStatus(status) &
         " ORDER BY SerialNumber DESC"
 
@@ -204,6 +204,10 @@ Partial Public Class Adapter
       fields = "SerialNumber,DateRevised,Passed,Result,SpecUnits,ResultLocation,ResultLocationDescription,TestSpecUpperLimit,TestSpecLowerLimit,TestTime,Station,FirmwareVersion,AMSVersion,ModelSpecsJoin.SpecsID AS SpecsID,ModelSpecsJoin.Revision as Revision,Products.ModelID, DateEffective"
     End If
 
+    If Not String.IsNullOrEmpty(optionsName) AndAlso Not fields.Contains("Options") AndAlso Not (fields = "*") Then
+      fields &= ",Products.Options"
+    End If
+
     Dim sql As String = "SELECT " & fields &
         " FROM (((Products INNER JOIN Models ON Products.ModelID = Models.ModelID) " &
         "INNER JOIN (Measurements INNER JOIN " &
@@ -270,6 +274,10 @@ Partial Public Class Adapter
     Dim minMaxString As String
 
     If firstRunOnly Then minMaxString = "MIN" Else minMaxString = "MAX"
+
+    If Not String.IsNullOrEmpty(optionsName) AndAlso Not fields.Contains("Options") AndAlso Not (fields = "*") Then
+      fields &= ",Products.Options"
+    End If
 
     Dim sqlBefore As String = ""
     Dim sqlAfter As String = ""
@@ -454,7 +462,7 @@ Partial Public Class Adapter
           " AND DateRevised = (SELECT TOP 1 MAX(DateRevised) FROM Measurements M2 " &
           " WHERE ModelSpecsJoin.SpecsID = M2.SpecsID AND Products.ProductID = M2.ProductID " &
           "AND ModelSpecsJoin.ModelID = Products.ModelID) " &
-      "ORDER BY ProductionSequence"
+      "ORDER BY " & station.ToString & "Sequence"
     End If
 
 
