@@ -144,7 +144,7 @@ Partial Public Class Adapter
                     " WHERE ModelSpecsJoin.SpecsID = M2.SpecsID" & _
                     " AND Products.ProductID = M2.ProductID" & _
                     " AND ModelSpecsJoin.ModelID = Products.ModelID)" & _
-                    " ORDER BY ProductionSequence"
+                    " ORDER BY ModelSpecsJoin." & station.ToString & "Sequence"
         End If
         SendUpdate("Querying Measurements for latest test results...")
         Return QueryDB(table, query)
@@ -192,7 +192,7 @@ Partial Public Class Adapter
         Dim rowDestination As DataRow
         Dim sFreqAsDouble As Double
 
-        assetArray = assetUsed.Split(",")
+        assetArray = assetUsed.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
 
         For Each rowMain In tblMeasurementResult.Rows
             If Not rowMain("Test").ToString.Equals(test) Then
