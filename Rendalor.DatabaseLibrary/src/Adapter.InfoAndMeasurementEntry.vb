@@ -28,12 +28,12 @@ Partial Public Class Adapter
         If runNumber = 1 Then
             earliestDateStr = _
                 " AND DateRevised = (Select MIN(DateRevised) FROM Measurements A WHERE A.SpecsID = ModelSpecsJoin.SpecsID " & _
-                " AND Measurements.MoreTesting = 0 " & _
+                " AND A.MoreTesting = 0 " & _
                 " AND A.ProductID = Products.ProductID) "
         ElseIf runNumber = 2 Then
             earliestDateStr = _
                 " AND DateRevised = (Select MAX(DateRevised) FROM Measurements A WHERE A.SpecsID = ModelSpecsJoin.SpecsID " & _
-                " AND Measurements.MoreTesting = 0 " & _
+                " AND A.MoreTesting = 0 " & _
                 " AND A.ProductID = Products.ProductID) "
         End If
 
@@ -270,7 +270,7 @@ Partial Public Class Adapter
         "AND Measurements.SpecsID = Specifications.SpecsID " & _
         "INNER JOIN Tests on Tests.TestID =  Specifications.TestID " & _
         "INNER JOIN TestGroup on TestGroup.GroupID = Tests.GroupID " & _
-        "WHERE " & resultFilter
+        If(String.IsNullOrEmpty(resultFilter), "", "WHERE " & resultFilter)
 
         SendUpdate("Querying measurement results ...")
         Return QueryDB(table, cmdStr, True, CommandBehavior.Default)
