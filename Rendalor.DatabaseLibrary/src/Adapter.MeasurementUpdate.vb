@@ -61,11 +61,11 @@ Partial Public Class Adapter
                             dataCounter += 1
                             params.Add(param)
                         Else 'single value
-                            sQuery &= col.ColumnName & "='" & EscapeSqlText(measurement.Rows(0)(col.ColumnName)) & "',"
+                            If IsDBNull(measurement.Rows(0)(col.ColumnName)) Then sQuery &= col.ColumnName & "=NULL," Else sQuery &= col.ColumnName & "='" & EscapeSqlText(measurement.Rows(0)(col.ColumnName)) & "',"
                         End If
                     End If
                 Else
-                    If measurement.Rows(0)(col.ColumnName, DataRowVersion.Original) <> measurement.Rows(0)(col.ColumnName, DataRowVersion.Current) Then
+                    If Not Object.Equals(measurement.Rows(0)(col.ColumnName, DataRowVersion.Original), measurement.Rows(0)(col.ColumnName, DataRowVersion.Current)) Then
                         If relatedCols.Contains(col.ColumnName) Then
                             skipMeasAssetJoin = True
                         ElseIf TypeOf measurement.Rows(0)(col.ColumnName) Is Array AndAlso Not IsDBNull(measurement.Rows(0)(col.ColumnName)) Then 'array value
@@ -263,7 +263,7 @@ Partial Public Class Adapter
             End If
             measAssetJoin.Rows.Add(assetJoinRow)
         Next
-        Return SaveDataToTable(measAssetJoin, "MeasurementAssetJoin")
+        Return measAssetJoin.Rows.Count = 0 OrElse SaveDataToTable(measAssetJoin, "MeasurementAssetJoin")
 
     End Function
 
@@ -424,6 +424,7 @@ Partial Public Class Adapter
                 first = False
             End If
         Next
+        If first Then Return True
         query &= " )"
         Return QueryDB(assetInfo, query, True, CommandBehavior.Default)
     End Function
