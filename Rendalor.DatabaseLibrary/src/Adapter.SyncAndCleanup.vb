@@ -33,7 +33,7 @@ Partial Public Class Adapter
         condition = "ProductID=" & CStr(productID)
 
         setValue = fieldName & "="
-        value = value.Replace("'", "")
+        If value IsNot Nothing Then value = value.Replace("'", "")
         If String.IsNullOrEmpty(value) Then
             ' set field to NULL in the Database if value is NULL
             setValue &= "NULL"
@@ -127,7 +127,7 @@ Partial Public Class Adapter
         condition = "ProductID=" & CStr(productID)
 
         setValue = fieldName & "="
-        value = value.Replace("'", "")
+        If value IsNot Nothing Then value = value.Replace("'", "")
         If String.IsNullOrEmpty(value) Then
             ' set field to NULL in the Database if value is NULL
             setValue &= "NULL"
@@ -277,7 +277,7 @@ Partial Public Class Adapter
 
         For Each r As DataRow In table.Rows
 
-            Dim setValue As String = "FWVersion='" & r("FirmwareVersion") & "'"
+            Dim setValue As String = "FWVersion='" & r("FirmwareVersion").ToString().Replace("'", "''") & "'"
             condition = "ProductID=" & r("ProductID")
             If ts.UpdateRecordInTable("Products", setValue, condition) <> 1 Then
                 SendError("Failed to update record in Products table" & _
