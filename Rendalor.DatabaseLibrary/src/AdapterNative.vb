@@ -682,9 +682,11 @@ Partial Public Class Adapter
                 Dim commandText As String = "SELECT * FROM TestPointResults WHERE MeasurementID=" & oldRowRecord("MeasurementID")
                 backupTrans.QueryRecordFromTable(resultsTable, commandText, CommandBehavior.Default)
 
-                ' A measurement without TestPointResults rows is not sent on this path.
+                ' A measurement without TestPointResults rows is sent on its own.
                 If resultsTable.Rows.Count > 0 Then
                     If AddMeasurement(tempMeasRecords, resultsTable, productRecords, StationType.Production) = False Then Return False
+                Else
+                    If AddMeasurements(tempMeasRecords, productRecords) = False Then Return False
                 End If
                 ' Clearing before the next pass keeps the one-row rule.
                 tempMeasRecords.Rows.Clear()
@@ -900,24 +902,25 @@ Partial Public Class Adapter
 
         Dim uncertaintyToStr As String = uncertainty.Trim
         ' An empty or zero uncertainty returns the result unformatted. OrElse keeps an empty
-        ' string from reaching Convert.ToDecimal. Text that is not a decimal number throws out
+        ' string from reaching Decimal.Parse. Text that is not a decimal number throws out
         ' of this function.
-        If uncertaintyToStr = String.Empty OrElse Convert.ToDecimal(uncertaintyToStr) = 0 Then
+        If uncertaintyToStr = String.Empty OrElse Decimal.Parse(uncertaintyToStr, Globalization.NumberStyles.Number Or Globalization.NumberStyles.AllowExponent) = 0 Then
             Return result.ToString
         End If
 
         ' Uncertainty Format EXP.VALUE
         ' 1.0 3... 4.2e-03... 6.7987e01
-        moveDecimal = CInt(Math.Floor(Math.Log10(Convert.ToDouble(Convert.ToDecimal(uncertaintyToStr)))))
+        moveDecimal = CInt(Math.Floor(Math.Log10(Convert.ToDouble(Decimal.Parse(uncertaintyToStr, Globalization.NumberStyles.Number Or Globalization.NumberStyles.AllowExponent)))))
+        Dim uncertaintyText As String = Decimal.Parse(uncertaintyToStr, Globalization.NumberStyles.Number Or Globalization.NumberStyles.AllowExponent).ToString(Globalization.CultureInfo.InvariantCulture)
         moveDecimal = -(moveDecimal - 1)
 
         ' The uncertainty value defines the result's required precision 
         ' Only keeps decimal places down to Uncertainty's most significant decimal value
         ' The length of the desired decimal places
         ' desired presicion is length of decimal places
-        If InStr(uncertaintyToStr, ".") > 0 Then
+        If InStr(uncertaintyText, ".") > 0 Then
             ' get length of decimal places
-            precision = Len(uncertaintyToStr) - InStr(uncertaintyToStr, ".")
+            precision = Len(uncertaintyText) - InStr(uncertaintyText, ".")
         Else
             precision = 0
         End If
