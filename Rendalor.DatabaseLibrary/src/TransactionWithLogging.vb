@@ -66,7 +66,9 @@ Public Class TransactionWithLogging
             tx.Commit()
             Return True
         Catch ex As Exception
-            tx.Rollback()
+            If tx IsNot Nothing Then
+                tx.Rollback()
+            End If
             Return False
         Finally
             Me.Disconnect(cxn)
@@ -259,7 +261,9 @@ Public Class TransactionWithLogging
             End If
             tx.Commit()
         Catch ex As Exception
-            tx.Rollback()
+            If tx IsNot Nothing Then
+                tx.Rollback()
+            End If
             cnt = 0
         Finally
             Me.Disconnect(cxn)
@@ -318,7 +322,7 @@ Public Class TransactionWithLogging
         ' see if the DDL we are execute is just a delete statement from a table that has logging
         Dim command As String = ddl.Trim
         Dim commandtokens() As String = command.Split(New Char() {" "c})
-        If commandtokens(0).ToUpper.Equals("DELETE") And commandtokens(1).ToUpper.Equals("FROM") And
+        If commandtokens.Length > 2 AndAlso commandtokens(0).ToUpper.Equals("DELETE") AndAlso commandtokens(1).ToUpper.Equals("FROM") AndAlso
             CanLogUpdates(commandtokens(2)) Then
             Dim tablename As String = commandtokens(2)
             commandtokens(2) = commandtokens(2) + " OUTPUT DELETED.*"
