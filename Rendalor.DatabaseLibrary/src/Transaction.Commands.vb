@@ -376,6 +376,7 @@ Partial Public Class Transaction
 #End If
         Catch ex1 As InvalidOperationException
             Tr.Rollback()
+            Return False
         Finally
             command.Connection = connection
             command.CommandText = Nothing
