@@ -1,4 +1,5 @@
 Imports System.Data.Common
+Imports System.Globalization
 
 Partial Public Class Transaction
 
@@ -34,7 +35,7 @@ Partial Public Class Transaction
                 If IsDBNull(row.Item(fieldName)) Then
                     where &= " IS NULL "
                 ElseIf row(i).GetType Is GetType(DateTime) Then
-                    where &= " = '" & CType(row.Item(fieldName), String) & "'"
+                    where &= " = '" & CType(row.Item(fieldName), DateTime).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'"
                 ElseIf row(i).GetType Is GetType(String) Then
                     where &= " = '" & row.Item(fieldName).Replace("'", "''") & "'"
                 ElseIf row(i).GetType Is GetType(Boolean) Then
@@ -46,7 +47,7 @@ Partial Public Class Transaction
                 ElseIf row(i).GetType Is GetType(Byte()) Then
                     where &= " is not null "
                 Else
-                    where &= " = " & CType(row.Item(fieldName), String)
+                    where &= " = " & Convert.ToString(row.Item(fieldName), CultureInfo.InvariantCulture)
                 End If
             End If
         Next
@@ -135,7 +136,7 @@ Partial Public Class Transaction
 
     Private Function DoQueriesFetchSame(ByVal command As DbCommand, ByVal query1 As String, ByVal query2 As String) As Boolean
         Dim result As New DataTable
-        command.CommandText = String.Format("select count (*) from ( {0} ) as a", query1)
+        command.CommandText = String.Format("select count (*) from ( {0} UNION {1} ) as a", query1, query2)
         ExecuteDBCommand(command, result)
 
         Dim result2 As New DataTable
