@@ -79,7 +79,7 @@ Partial Public Class Transaction
             QueryRecordFromTable(destSpecVetTable, String.Format(selectSpec, seqName, testName, destModelSql), CommandBehavior.Default)
             Dim connOleDb As DbConnection = Nothing
             Dim command As DbCommand = Nothing
-            Dim myTrans As SqlTransaction
+            Dim myTrans As SqlTransaction = Nothing
             Try
                 Connect(connOleDb, command)
                 myTrans = connOleDb.BeginTransaction()
@@ -94,13 +94,15 @@ Partial Public Class Transaction
                 If Not AreTablesSame(srcSpecVetTable, destSpecVetTable, New List(Of String)(New String() {seqName}), message) Then
                     Dim maxSrcSpecVetLine As Object
                     Dim srcSpecVet() As DataRow = srcSpecVetTable.Select(String.Format("{0}=MAX({0})", seqName))
-                    maxSrcSpecVetLine = srcSpecVet(0)(seqName) + 1
+                    If srcSpecVet.Length > 0 Then
+                        maxSrcSpecVetLine = srcSpecVet(0)(seqName) + 1
 
-                    selectSpec = "UPDATE ModelSpecsJoin " &
-                                    "set {0} = {0} + {1} " &
-                                    "FROM ModelSpecsJoin inner join Models on ModelSpecsJoin.ModelID=Models.ModelID  " &
-                                    "WHERE {2}=1 and ModelDescription = '{3}'"
-                    NonQuery(String.Format(selectSpec, seqName, maxSrcSpecVetLine.ToString(), testName, destModelSql))
+                        selectSpec = "UPDATE ModelSpecsJoin " &
+                                        "set {0} = {0} + {1} " &
+                                        "FROM ModelSpecsJoin inner join Models on ModelSpecsJoin.ModelID=Models.ModelID  " &
+                                        "WHERE {2}=1 and ModelDescription = '{3}'"
+                        NonQuery(String.Format(selectSpec, seqName, maxSrcSpecVetLine.ToString(), testName, destModelSql))
+                    End If
                 End If
                 ' Each source row copies its sequence value to the destination rows that match
                 ' it on the test columns.
@@ -120,10 +122,10 @@ Partial Public Class Transaction
                 Next
                 myTrans.Commit()
             Catch ex As OleDb.OleDbException
-                myTrans.Rollback()
+                If myTrans IsNot Nothing Then myTrans.Rollback()
                 Throw New TransactionException("Failed to execute OLE query ", ex)
             Catch ex As SqlException
-                myTrans.Rollback()
+                If myTrans IsNot Nothing Then myTrans.Rollback()
                 Throw New TransactionException("Failed to execute SQL query ", ex)
             Catch ex As InvalidOperationException
                 myTrans.Rollback()
