@@ -274,7 +274,7 @@ cont:
                         CommandBehavior.Default)
                     For Each row As DataRow In tblList.Rows
                         Dim srcMatchTable2 As New DataTable
-                        QueryRecordFromTable(srcMatchTable2, setupCommand & row.Item("TestID").ToString, CommandBehavior.Default)
+                        QueryRecordFromTable(srcMatchTable2, setupCommand & row.Item("TestID").ToString & " ORDER BY SetupSequence", CommandBehavior.Default)
                         If AreTablesSame(srcSetupJoinTable, srcMatchTable2, New List(Of String) From {"TestID", "SetupID"}, reportNotEqual) = True Then
                             Dim dstTestPointsTable2 As New DataTable
                             QueryRecordFromTable(dstTestPointsTable2, pointCommand & row.Item("TestID").ToString & " order by TestPointSequence", CommandBehavior.Default)
@@ -375,7 +375,7 @@ cont5:
                 For i As Integer = 0 To importantFields.Count - 1
 
                     Dim col As String = importantFields(i)
-                    If (IsDBNull(srcTestRow("ServiceTest")) Or srcTestRow("ServiceTest") = False) And col.ToUpper.StartsWith("SALESSPEC") Then
+                    If (IsDBNull(srcTestRow("ServiceTest")) OrElse srcTestRow("ServiceTest") = False) And col.ToUpper.StartsWith("SALESSPEC") Then
                         Continue For
                     End If
                     If areFieldsSame(srcTestRow.Item(col), foundTable.Rows(0).Item(col)) = False Then listUpdateFields.Add(CStr(srcTestRow("SpecsID")))
@@ -420,6 +420,7 @@ cont5:
 
                 If commit Then
                     Try
+                        sqlTran = Nothing
                         Connect(conDest, cmdDest)
                         sqlTran = CType(conDest.BeginTransaction, System.Data.SqlClient.SqlTransaction)
                         cmdDest.Connection = conDest
@@ -446,6 +447,7 @@ cont5:
                                 If setTests.Length > 0 Then setTests &= ","
                                 setTests &= " ServiceGroupID=" & serviceGroupID.ToString
                             ElseIf IsDBNull(dstTestTable.Rows(0).Item("ServiceGroupDescription")) Then
+                                If setTests.Length > 0 Then setTests &= ","
                                 setTests &= " ServiceGroupID=null"
                             End If
                             If setGroupID Then
@@ -674,15 +676,15 @@ cont5:
                         sqlTran.Commit()
                     Catch exp As OleDbException
                         statusWindow.BeginInvoke(New Action(AddressOf ShowRollbackRetry))
-                        sqlTran.Rollback()
+                        If sqlTran IsNot Nothing Then sqlTran.Rollback()
                         Throw New TransactionException("Failed to execute OLE query ", exp)
                     Catch exp As SqlException
                         statusWindow.BeginInvoke(New Action(AddressOf ShowRollbackCancel))
-                        sqlTran.Rollback()
+                        If sqlTran IsNot Nothing Then sqlTran.Rollback()
                         Throw New TransactionException("Failed to execute SQL query ", exp)
                     Catch exp As InvalidOperationException
                         statusWindow.BeginInvoke(New Action(AddressOf ShowRollbackReset))
-                        sqlTran.Rollback()
+                        If sqlTran IsNot Nothing Then sqlTran.Rollback()
                         beginTransaction = True
                         Exit For
                     Finally
