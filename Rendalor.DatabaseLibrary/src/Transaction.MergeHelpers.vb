@@ -220,6 +220,7 @@ Partial Public Class Transaction
             ' A setup counts as existing when every column except SetupID and SetupSequence
             ' matches. An identical setup is therefore shared rather than duplicated.
             command.CommandText = "SELECT * from TestSetup " & BuildWhereFromRow(setupRow, New List(Of String)({"SetupSequence", "SetupID"}))
+            existingSetup = New DataTable()
             ExecuteDBCommand(command, existingSetup)
             insertedSetup = New DataTable()
             If existingSetup.Rows.Count = 0 Then
