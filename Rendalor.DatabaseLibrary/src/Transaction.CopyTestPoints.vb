@@ -218,7 +218,7 @@ Partial Public Class Transaction
 				ExecuteDBCommand(command, destTempSet)
 
 				If destTempSet.Rows.Count = 0 Then
-					selectCmd = "select TestPointSet.* from testpointset inner join testpoints on testpointset.setid=testpoints.setid where testID=" & srcTestID.ToString & "order by testpoints.TestPointSequence"
+					selectCmd = "select TestPointSet.* from testpointset inner join testpoints on testpointset.setid=testpoints.setid where testID=" & srcTestID.ToString & " order by testpoints.TestPointSequence"
 					srcTran.QueryRecordFromTable(destTempTest, selectCmd, CommandBehavior.Default)
 					destTempTest.Rows(0).Item("TestID") = destTestID
 					destTempTest.Rows(0).Item("SetID") = lastSetID
