@@ -144,6 +144,7 @@ Partial Public Class Transaction
 
                     testTP.RecordIndex = testTP.RecordIndex + 1
                     Dim destMSJ As DataTable = New DataTable
+                    Dim linkedRow As Integer = 0
                     Dim srcTests As DataTable = New DataTable
                     Dim destSpecs As DataTable = New DataTable
                     completedTests.SpecsTable = New DataTable
@@ -342,7 +343,7 @@ Partial Public Class Transaction
                                     ' The array is only widened when a test has more matching
                                     ' specs than there are columns.
                                     If testTP.GroupTable.Rows.Count - 1 > specsList.GetUpperBound(1) Then
-                                        specsList = New Integer(completedTests.TestTable.Rows.Count - 1, testTP.GroupTable.Rows.Count - 1) {}
+                                        ReDim Preserve specsList(completedTests.TestTable.Rows.Count - 1, testTP.GroupTable.Rows.Count - 1)
                                     End If
                                     For cntr = 0 To specsList.GetUpperBound(1)
                                         specsList(j, cntr) = 0
@@ -357,6 +358,9 @@ Partial Public Class Transaction
                             For j = 0 To specsList.GetUpperBound(0)
                                 For k = 0 To specsList.GetUpperBound(1)
                                     If specsList(j, k) > 0 Then
+                                        If whereIN.Length = 0 Then
+                                            linkedRow = j
+                                        End If
                                         whereIN = whereIN & CStr(specsList(j, k)) & ", "
                                     End If
                                 Next
@@ -368,6 +372,7 @@ Partial Public Class Transaction
                                 For m = 0 To copySetupAndTP.GetUpperBound(0)
                                     If copySetupAndTP(m) = True Then
                                         testID = CInt(completedTests.TestTable.Rows(m).Item("TestID"))
+                                        linkedRow = m
                                     End If
                                 Next
                                 ' When several candidates matched, the loop leaves testID at the
@@ -478,9 +483,9 @@ Partial Public Class Transaction
                         ' run.
                         CopyTestPoints(srcTran, CInt(srcTests.Rows(0)("TestID")), CInt(completedTests.TestTable.Rows(0)("TestID")), cmd, "", verbose, sourceSpecsList)
                     Else
-                        ' A reused test uses the first matching destination row, not the testID
-                        ' chosen above.
-                        testID = CInt(completedTests.TestTable.Rows(0).Item("TestID"))
+                        ' A reused test uses the destination row whose specification was linked
+                        ' above.
+                        testID = CInt(completedTests.TestTable.Rows(linkedRow).Item("TestID"))
                     End If
                     ' Attributes and report titles are copied for both new and reused tests, using
                     ' the source and destination model IDs.
