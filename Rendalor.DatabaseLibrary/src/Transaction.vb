@@ -416,7 +416,7 @@ Partial Public Class Transaction
             cmd.CommandType = CommandType.StoredProcedure
             Dim splitArgs() As String
             For Each arg In listOfargs
-                splitArgs = arg.Split(New Char() {":"c})
+                splitArgs = arg.Split(New Char() {":"c}, 2)
                 If String.IsNullOrEmpty(splitArgs(0).ToString()) Then
                     Continue For
                 End If
@@ -646,13 +646,13 @@ Partial Public Class Transaction
                         Dim d As DateTime = row(i)
                         tempString &= "'" & ConvertDateToStringNonRegional(d) & "',"
                     ElseIf TypeOf (row(i)) Is Array Then
-                        tempString += "@Image" & k & ","
+                        tempString += "@Image" & k & "_" & i & ","
 
                         If transType = TransactionType.MSAccess Then
-                            imageParam = New OleDb.OleDbParameter("@Image" & k, OleDb.OleDbType.VarBinary, row(i).Length)
+                            imageParam = New OleDb.OleDbParameter("@Image" & k & "_" & i, OleDb.OleDbType.VarBinary, row(i).Length)
                             imageParam.Value = row(i)
                         ElseIf transType = TransactionType.SQL Then
-                            imageParam = New SqlClient.SqlParameter("@Image" & k, SqlDbType.Image, row(i).Length)
+                            imageParam = New SqlClient.SqlParameter("@Image" & k & "_" & i, SqlDbType.Image, row(i).Length)
                             imageParam.Value = row(i)
                         Else
                             params = params.Replace(table.Columns(i).ColumnName + ",", "")
@@ -661,7 +661,7 @@ Partial Public Class Transaction
                         cmd.Parameters.Add(imageParam)
 
                     Else
-                        tempString &= row(i) & ","
+                        tempString &= Convert.ToString(row(i), System.Globalization.CultureInfo.InvariantCulture) & ","
                     End If
                 Next
 
@@ -675,6 +675,7 @@ Partial Public Class Transaction
                     cmd.Connection = connection
                     cmd.CommandText = sqlquery
                     cmd.ExecuteNonQuery()
+                    cmd.Parameters.Clear()
                 ElseIf transType = TransactionType.SQL Then
                     If sqllineSQL = Nothing Then
                         sqllineSQL = "INSERT INTO " & tableName & " (" & params & ") SELECT " & tempString
