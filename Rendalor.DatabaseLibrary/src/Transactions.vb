@@ -163,11 +163,11 @@ Partial Public Class Transaction
 
                 ' Lookup rows are matched by their text and created when missing, so the session
                 ' can be rebuilt from destination IDs.
-                Dim stationID As Integer = GetOrCreateIDForTable(command, "StationList", "StationID", "Station", SessionTable.Rows(0).Item("Station"))
-                Dim libraryID As Integer = GetOrCreateIDForTable(command, "LibraryDetail", "LibraryID", "LibraryVersion", SessionTable.Rows(0).Item("LibraryVersion"))
-                Dim testerID As Integer = GetOrCreateIDForTable(command, "TesterList", "TesterID", "Tester", SessionTable.Rows(0).Item("Tester"))
-                Dim programID As Integer = GetOrCreateIDForTable(command, "ProgramDetail", "ProgramID", "AMSVersion", SessionTable.Rows(0).Item("AMSVersion"))
-                Dim firmwareID As Integer = GetOrCreateIDForTable(command, "FirmwareDetail", "FirmwareID", "FirmwareVersion", SessionTable.Rows(0).Item("FirmwareVersion"))
+                Dim stationID As Integer = GetOrCreateIDForTable(command, "StationList", "StationID", "Station", Convert.ToString(SessionTable.Rows(0).Item("Station")))
+                Dim libraryID As Integer = GetOrCreateIDForTable(command, "LibraryDetail", "LibraryID", "LibraryVersion", Convert.ToString(SessionTable.Rows(0).Item("LibraryVersion")))
+                Dim testerID As Integer = GetOrCreateIDForTable(command, "TesterList", "TesterID", "Tester", Convert.ToString(SessionTable.Rows(0).Item("Tester")))
+                Dim programID As Integer = GetOrCreateIDForTable(command, "ProgramDetail", "ProgramID", "AMSVersion", Convert.ToString(SessionTable.Rows(0).Item("AMSVersion")))
+                Dim firmwareID As Integer = GetOrCreateIDForTable(command, "FirmwareDetail", "FirmwareID", "FirmwareVersion", Convert.ToString(SessionTable.Rows(0).Item("FirmwareVersion")))
 
                 ' A session with the same five IDs is reused, and a new one is inserted only when
                 ' none exists.
