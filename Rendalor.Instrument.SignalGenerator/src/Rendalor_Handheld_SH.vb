@@ -662,7 +662,9 @@ Public Class Rendalor_Handheld_SH
         End If
 
         Dim memStream As New MemoryStream(rawData, 0, rawData.Length)
-        Dim bmp As New Bitmap(memStream)
+        Dim streamBmp As New Bitmap(memStream)
+        Dim bmp As New Bitmap(streamBmp)
+        streamBmp.Dispose()
 
         memStream.Close()
 
@@ -1479,12 +1481,14 @@ Public Class Rendalor_Handheld_SH
     Public Sub LMR_SetModulationPattern(ByVal patternName As String)
         'This will find the pattern in the list, and if found, then set the pattern, by number
 
-        Dim foundItems As List(Of String) = LMR_GetModulationPatterns()
+        Dim queryResult As String = String.Empty
+        Query(":SOURce:DM:PATTern:LIST?", queryResult)
+        Dim foundItems As String() = Split(queryResult, ",")
 
         For Each item As String In foundItems
-            Dim splitArr As String() = Split(item, ": ")
-            If patternName = splitArr(1) Then
-                LMR_SetModulationPattern(CInt(splitArr(0)))
+            Dim splitArr As String() = item.Split(":"c)
+            If splitArr.Length > 1 AndAlso patternName = splitArr(1).Trim Then
+                LMR_SetModulationPattern(CInt(splitArr(0).Trim))
                 Exit Sub
             End If
         Next
