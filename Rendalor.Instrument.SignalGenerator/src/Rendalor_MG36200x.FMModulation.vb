@@ -559,10 +559,14 @@ Partial Public Class Rendalor_MG36200x
         respStr = respStr.Replace(vbCr, "")
         respStr = respStr.Replace(vbLf, "")
         Select Case respStr.ToUpper
-            ' "LOCKED1" and "LOCKED2" both read back as Locked, so a Locked1 or Locked2
-            ' setting cannot be told apart from plain Locked after a read.
-            Case "LOCK", "LOCKED1", "LOCKED2"
+            ' Each locked mode is accepted in its short or long form and read back as the
+            ' mode that was set.
+            Case "LOCK", "LOCKED"
                 eFMPLLMode = FMPLLMode.Locked
+            Case "LOCK1", "LOCKED1"
+                eFMPLLMode = FMPLLMode.Locked1
+            Case "LOCK2", "LOCKED2"
+                eFMPLLMode = FMPLLMode.Locked2
             Case "UNL", "UNLOCKED"
                 eFMPLLMode = FMPLLMode.Unlocked
             Case Else
