@@ -107,7 +107,7 @@ Partial Public Class Rendalor_MG36200x
                 'DDC : U54
                 HWCompAndPartNum &= "DDC/HET U54 PE43704 @"
                 DSAGetAddress = "#H180"
-            Case TestFreqInGHz <= 20D
+            Case TestFreqInGHz < 20D
                 'SWF : U40
                 HWCompAndPartNum &= "SWF U40 ADRF5730 @"
                 DSAGetAddress = "#H174"
@@ -263,7 +263,7 @@ Partial Public Class Rendalor_MG36200x
         End If
 
         'Set End 
-        DebugRegRawBitMask = DebugRegRawBitMask.Replace("$$$$", DebugRegCurrent)
+        DebugRegRawBitMask = DebugRegRawBitMask.Replace("$$$$", If(DebugRegCurrent.StartsWith("#H", StringComparison.OrdinalIgnoreCase), DebugRegCurrent.Substring(2), DebugRegCurrent))
 
         ' The register is written to the ALC block, while GetALCShiftRegisterHex reads it from the
         ' MISCellaneous block at 0x13C.
@@ -295,6 +295,7 @@ Partial Public Class Rendalor_MG36200x
         Dim checkBit As Short = 0
         Dim returnTrueFalse As Boolean
         Dim bitString As String = String.Empty
+        CPUStatusBitsString = CPUStatusBitsString.PadLeft(8, "0"c)
 
         Select Case statusBit
             Case CPUStatusBits.ALCLeveled
@@ -618,7 +619,7 @@ Partial Public Class Rendalor_MG36200x
         Dim closingLoopPattern As String = "Closing loops*"
         Dim ctrlLoopPattern As String = "Control loops open*"
         Dim tuningFormat As New Regex(tuningPattern)
-        Dim closingLoopFormat As New Regex(closingLoopPattern)
+        Dim closingLoopFormat As New Regex(closingLoopPattern, RegexOptions.IgnoreCase)
         Dim ctrlLoopFormat As New Regex(ctrlLoopPattern)
         Dim responseMsg As String = String.Empty
         Query(cmd, responseMsg)
