@@ -439,6 +439,7 @@ Partial Public Class Rendalor_MG36200x
                             dicFAIL = dicInput("SG")
                         Case Else
                             bDataFound = False
+                            Continue For
                     End Select
 
                     ' The last element of the group array is the group's summary, and its "value"
