@@ -490,7 +490,7 @@ Partial Public Class Rendalor_MG36200x
       Return Int16.Parse(subStr, Globalization.NumberStyles.HexNumber)
    End Function
    Protected Sub WriteYIGShiftRegister(ByVal regValue As Short)
-      Dim cmdStr As String = ":DIAG:DEB: REG YIG,#H0,#H"
+      Dim cmdStr As String = ":DIAG:DEB:REG YIG,#H0,#H"
       ' "X4" always gives four hex digits, including for negative values: 40 gives "0028" and
       ' -1 gives "FFFF".
       SendWriteCommand(cmdStr & regValue.ToString("X4"))
@@ -868,23 +868,23 @@ Partial Public Class Rendalor_MG36200x
 
       Select Case dacPot
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPA
-            moduleStr = "FEM:DP A"
+            moduleStr = "FEM:DP? A"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPB
-            moduleStr = "FEM:DP B"
+            moduleStr = "FEM:DP? B"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPC
-            moduleStr = "FEM:DP C"
+            moduleStr = "FEM:DP? C"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPD
-            moduleStr = "FEM:DP D"
+            moduleStr = "FEM:DP? D"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPE
-            moduleStr = "FEM:DP E"
+            moduleStr = "FEM:DP? E"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPF
-            moduleStr = "FEM:DP F"
+            moduleStr = "FEM:DP? F"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPG
-            moduleStr = "FEM:DP G"
+            moduleStr = "FEM:DP? G"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPH
-            moduleStr = "FEM:DP H"
+            moduleStr = "FEM:DP? H"
          Case Rendalor_MG36200x.DPOT_ModuleRegFEM70.FEM70_DPJ
-            moduleStr = "FEM:DP J"
+            moduleStr = "FEM:DP? J"
       End Select
 
       Integer.TryParse(CStr(RDACNum), channelNum)
