@@ -80,7 +80,7 @@ Imports Rendalor.Instrument
                                    Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz) Implements ISignalGenerator.SetFreq
         ' The unit is sent as the enum member name. For example, 1000000 with the default
         ' FrequencyUnit.Hz gives ":FREQuency:CW 1000000 Hz".
-        WriteOPC(":FREQuency:CW " & Convert.ToString(frequency) & " " & unit.ToString(), 60)
+        WriteOPC(":FREQuency:CW " & Convert.ToString(frequency, System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
     End Sub
 
     ''' <summary>
@@ -97,7 +97,7 @@ Imports Rendalor.Instrument
     ''' <param name="powerInDBm">Power value to be set in DBM</param>
     Public Overridable Sub SetPower(ByVal powerInDBm As Double) Implements ISignalGenerator.SetPower
         ' Power is always sent in dBm. For example, -10 gives ":POWer:AMPLitude -10 DBM".
-        WriteOPC(":POWer:AMPLitude " & Convert.ToString(powerInDBm) & " DBM", 60)
+        WriteOPC(":POWer:AMPLitude " & Convert.ToString(powerInDBm, System.Globalization.CultureInfo.InvariantCulture) & " DBM", 60)
     End Sub
 
     ''' <summary>
