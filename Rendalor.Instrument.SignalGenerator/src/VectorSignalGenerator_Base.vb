@@ -64,9 +64,9 @@ Public Class VectorSignalGenerator_Base
     ''' <param name="frequency">frequency value to set</param>
     ''' <param name="unit">unit of the value</param>
     Public Overridable Sub SetFreq(ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = 0) Implements ISignalGenerator.SetFreq
-        ' The unit's enum name is appended with no space. Convert.ToString uses the current
-        ' culture, so the decimal separator follows the thread culture.
-        Me.WriteOPC("FREQ " & Convert.ToString(frequency) & unit.ToString, 60)
+        ' The unit's enum name is appended with no space. Convert.ToString uses the invariant
+        ' culture, so the decimal separator is always a period.
+        Me.WriteOPC("FREQ " & Convert.ToString(frequency, System.Globalization.CultureInfo.InvariantCulture) & unit.ToString, 60)
     End Sub
 
     ''' <summary>
@@ -76,7 +76,7 @@ Public Class VectorSignalGenerator_Base
     Public Overridable Sub SetPower(ByVal powerInDBm As Double) Implements ISignalGenerator.SetPower
         ' For example, -10.5 is sent as "OLVL -10.5DBM" under a culture that uses a period as
         ' the decimal separator.
-        Me.WriteOPC("OLVL " & Convert.ToString(powerInDBm) & "DBM", 60)
+        Me.WriteOPC("OLVL " & Convert.ToString(powerInDBm, System.Globalization.CultureInfo.InvariantCulture) & "DBM", 60)
     End Sub
 
     ''' <summary>
