@@ -688,21 +688,17 @@ Partial Public Class Rendalor_HandHeld_SH
     End Sub
 
     ''' <summary>
-    ''' Each list entry is split on ": ". The text after the separator is compared with patternName
-    ''' exactly and case-sensitively, and the text before it is sent as the index. For example, "3:
-    ''' NAME" selects index 3.
+    ''' Each list entry is compared with patternName exactly and case-sensitively, and the entry's
+    ''' zero-based position in the list is sent as the index.
     ''' </summary>
     Public Sub LMR_SetModulationPattern(ByVal patternName As String)
         Dim patterns As List(Of String) = LMR_GetModulationPatterns()
         Dim substrings() As String
 
         For Each pattern As String In patterns
-            substrings = Split(pattern, ": ")
-
-            ' An entry without ": " has no second element, so this index throws instead of
-            ' skipping the entry.
-            If patternName = substrings(1) Then
-                LMR_SetModulationPattern(CInt(substrings(0)))
+            ' Entries carry no index prefix, so the position in the list is used as the index.
+            If patternName = pattern Then
+                LMR_SetModulationPattern(patterns.IndexOf(pattern))
                 Exit Sub
             End If
         Next
