@@ -279,7 +279,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
         ' The second argument is the ping timeout in milliseconds, so 10000 gives 10 s. No Telnet
         ' connection is tried if the ping fails.
-        If My.Computer.Network.Ping(ipAddress, Me.MINOR_VERSION_OFFSET) Then
+        If My.Computer.Network.Ping(ipAddress, 10000) Then
 
             Try
                 ' Port 23 is Telnet. The caller supplies an unconnected device and keeps it after
