@@ -134,7 +134,9 @@ Partial Public Class Rendalor_HandHeld_SH
         End If
 
         Dim ms As New IO.MemoryStream(sourceData, 0, sourceData.Length)
-        outputBitmap = New System.Drawing.Bitmap(CType(ms, System.IO.Stream))
+        Using streamBitmap As New System.Drawing.Bitmap(CType(ms, System.IO.Stream))
+            outputBitmap = New System.Drawing.Bitmap(streamBitmap)
+        End Using
         ms.Close()
 
         Return outputBitmap
@@ -330,9 +332,9 @@ Partial Public Class Rendalor_HandHeld_SH
 
                 ' The unit must answer each chunk with the single byte "1". Any other answer
                 ' closes the stream and stops the transfer.
-                If responseData.Length <> 1 Or responseData(0) <> AscW("1"c) Then
+                If responseData.Length <> 1 OrElse responseData(0) <> AscW("1"c) Then
                     fileStream.Close()
-                    Throw New InstrumentException("Invalid byte received (" & CStr(responseData(0)) & ") after sending data", "BASe:FILe:PUT")
+                    Throw New InstrumentException("Invalid byte received (" & If(responseData.Length > 0, CStr(responseData(0)), "") & ") after sending data", "BASe:FILe:PUT")
                 End If
 
             Catch e As Exception
@@ -437,7 +439,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
                 ' Raw value in hundredths above 1.0, so "25" becomes 1.25 and then "1.25".
                 ' Format "#.00" prints no digit before the point for values below 1.
-                response = CStr(1.0 + Val(response) / 100.0)
+                response = (1.0 + Val(response) / 100.0).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 response = Format(Val(response), "#.00")
 
             Case Rendalor_HandHeld_SH.DeviceID.DEV_TG_FPGA
