@@ -204,7 +204,7 @@ Partial Public Class Rendalor_HandHeld_SH
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
         Dim response As String = String.Empty
         Read(response)
-        If Split(response, ",").Length > 0 Then
+        If Not String.IsNullOrEmpty(response) AndAlso Split(response, ",")(0).Trim.Length > 0 Then
             ' Only the first comma-separated field is used as the bandwidth.
             Dim result As [Decimal] = ConvertStringToDecimal(Split(response, ",")(0))
             Return result
