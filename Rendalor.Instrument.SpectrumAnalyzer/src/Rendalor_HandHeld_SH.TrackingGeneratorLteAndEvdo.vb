@@ -1,5 +1,6 @@
 Imports Rendalor.Instrument
 Imports System.Threading
+Imports System.Globalization
 Partial Public Class Rendalor_HandHeld_SH
     Inherits SpectrumAnalyzer_Base
 
@@ -259,9 +260,9 @@ Partial Public Class Rendalor_HandHeld_SH
     End Sub
     Public Overridable Sub TG_SetNCOFrequency(ByVal freqInHz As Double)
 
-        ' Joining a Double into the command uses the current culture, so the decimal separator
-        ' that is sent follows the machine locale.
-        Write("DEBug:TG:NCO:FREQuency " & freqInHz)
+        ' The frequency is formatted with the invariant culture, so a period is always sent
+        ' as the decimal separator.
+        Write("DEBug:TG:NCO:FREQuency " & freqInHz.ToString(CultureInfo.InvariantCulture))
 
         ValidateQueryResponse("DEBug:TG:NCO:FREQuency", freqInHz, "Set TG NCO Frequency")
 
@@ -791,10 +792,6 @@ Partial Public Class Rendalor_HandHeld_SH
         Try
             If (data(0) <> "--") Then
                 demodSummary.PilotPower = ConvertStringToDecimal(data(0))
-            End If
-
-            If (data(0) <> "--") Then
-                demodSummary.MACPower = ConvertStringToDecimal(data(0))
             End If
 
             If (data(1) <> "--") Then
