@@ -42,6 +42,7 @@ Partial Public Class Rendalor_HandHeld_SH
                 If Not (returnData.Status(j)) Then
                     returnData.OverallPass = False
                 End If
+                i += 4
             Next j
 
         Catch ex As Exception
