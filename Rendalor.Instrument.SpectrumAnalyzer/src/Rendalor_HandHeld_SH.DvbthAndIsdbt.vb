@@ -652,7 +652,7 @@ Partial Public Class Rendalor_HandHeld_SH
     End Function
     ''' <summary>Performs Self Test.</summary>
     '''<param name="response">Response will be initialization is successful or failure with error code </param>
-    ''' <returns>BER Selftest : True when the instrument returns 1 as the test result value, False otherwise</returns>
+    ''' <returns>BER Selftest : True when the instrument returns 0 as the test result value, False otherwise</returns>
     ''' <remarks>
     ''' INITiate:DVBThber:SELFtest?
     '''Executes and returns the result of the Self Test for DVB-T/DVB-H BER measurement. 
@@ -683,9 +683,9 @@ Partial Public Class Rendalor_HandHeld_SH
         Dim result() As String = Split(response, ",")
         value = result(0)
 
-        ' True only when the first field reads as 1; every other value returns False. The full
+        ' True only when the first field reads as 0; every other value returns False. The full
         ' reply is left in response.
-        If (Val(value) = 1) Then
+        If (Val(value) = 0) Then
             Return True
         Else
             Return False
