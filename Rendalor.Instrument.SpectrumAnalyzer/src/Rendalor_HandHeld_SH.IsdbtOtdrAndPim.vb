@@ -84,7 +84,7 @@ Partial Public Class Rendalor_HandHeld_SH
             ' The reply must have at least 51 comma-separated fields, and field 50 must be an
             ' integer. Otherwise the indexing or CInt throws outside any Try.
             lockStatValue = CInt(splitData(50))
-            If count >= 60 Then
+            If lockStatValue <> 1 AndAlso count >= 60 Then
                 Return False
             End If
             Threading.Thread.Sleep(1000)
@@ -434,22 +434,27 @@ Partial Public Class Rendalor_HandHeld_SH
         Query("OTDR:SELFTEST?", response)
         ' Waits one second after the self-test reply before returning.
         System.Threading.Thread.Sleep(1000)
+        Return True
     End Function
 
     Public Overridable Function OTDR_GetModuleID(ByRef response As String) As Boolean
         Query("OTDR:ID?", response)
+        Return True
     End Function
 
     Public Overridable Function OTDR_GetModuleSN(ByRef response As String) As Boolean
         Query("OTDR:SERial?", response)
+        Return True
     End Function
 
     Public Overridable Function OTDR_GetFPGAVersion(ByRef response As String) As Boolean
         Query("OTDR:FPGA?", response)
+        Return True
     End Function
 
     Public Overridable Function OTDR_GetUnitROMVersion(ByRef response As String) As Boolean
         Query("OTDR:UNITROM?", response)
+        Return True
     End Function
 
     ''' <summary>
