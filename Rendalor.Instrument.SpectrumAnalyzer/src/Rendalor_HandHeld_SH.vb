@@ -1066,7 +1066,7 @@ End Function
 Public Overridable Function GetBatterySN() As String
 
     Dim resp As String = String.Empty
-    Me.Query(":BASe:BATTery:SERialnumber", resp)
+    Me.Query(":BASe:BATTery:SERialnumber?", resp)
 
     Return resp.Trim
 
