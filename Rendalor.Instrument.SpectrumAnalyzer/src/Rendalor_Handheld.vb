@@ -44,7 +44,7 @@ Public Class Rendalor_Handheld
 #Region " Private functions "
     ''' <summary>
     ''' Builds simulation data in the same shape as a real trace. The "#46000" prefix is cut by
-    ''' GetTraceDataParsed through its length digit, and each value is followed by a comma.
+    ''' GetTraceDataParsed through its length digit, and the values are separated by commas.
     ''' </summary>
     Private Function GenerateRandomTraceData(ByVal numOfPoints As Integer) As String
         Dim randomTraceData As String = "#46000"
@@ -56,7 +56,7 @@ Public Class Rendalor_Handheld
             randomValue = GenerateRandomNumber(-160, 20, generator)
             randomTraceData += randomValue.ToString() & ","
         Next
-        Return randomTraceData
+        Return randomTraceData.TrimEnd(","c)
     End Function
 #End Region
 
@@ -1165,7 +1165,7 @@ Public Class Rendalor_Handheld
     End Function
     Public Overridable Function GetCurrentApplicationNumber() As Integer
         If SimulationMode Then
-            Return CInt(SIMULATION_DEFAULT_VERSION)
+            Return CInt(SIMULATION_DEFAULT_APPLICATION)
         End If
         Dim response As String = String.Empty
         Query(":INST:NSEL?", response)
@@ -1412,7 +1412,7 @@ Public Class Rendalor_Handheld
             End If
 
             Dim traceDataLength As Integer
-            Dim bytes As Byte() = Nothing
+            Dim bytes As Byte() = New Byte() {}
             traceDataLength = CInt(resp.Substring(2, numBytes))
             returnValue = resp.Remove(0, numBytes + 2)
             If (returnValue <> "") Then
@@ -2064,7 +2064,7 @@ Public Class Rendalor_Handheld
         Loop Until Data(cnt - 1).IndexOf(Prompt) <> -1 Or estimatedEndTime.Subtract(startTime).TotalSeconds > TimeoutSecs Or IsTimeout
         Response = Data(0) & Data(1) & Data(2) & Data(3) & Data(4)
         estimatedEndTime = Now()
-        If estimatedEndTime.Subtract(startTime).TotalSeconds > Timeout Then
+        If estimatedEndTime.Subtract(startTime).TotalSeconds > TimeoutSecs Then
             Return False
         Else
             Return True
