@@ -588,10 +588,10 @@ Public Class Rendalor_Handheld_Raptor
         If InStr(sfca(0), ",") > 0 Then
             ' it is a raptor
             vals1 = Split(sfca(1), ",")
-            Return CType([Enum].Parse(GetType(SawFilterFrequency), vals1(0).Trim()), SawFilterFrequency)
+            Return CType([Enum].Parse(GetType(SawFilterFrequency), "_" & vals1(0).Trim()), SawFilterFrequency)
         Else
             Dim vals2 As String() = Split(sfca(1), Chr(10))
-            Return CType([Enum].Parse(GetType(SawFilterFrequency), vals2(0).Trim()), SawFilterFrequency)
+            Return CType([Enum].Parse(GetType(SawFilterFrequency), "_" & vals2(0).Trim()), SawFilterFrequency)
         End If
 
     End Function
