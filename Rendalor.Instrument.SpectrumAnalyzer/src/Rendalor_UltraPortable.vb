@@ -110,10 +110,10 @@ Public Class Rendalor_UltraPortable
     ''' <remarks>Overridden for Rendalor. Resolution to span ratio maps to 1/RBW ratios. Frontend ASIC may not support very high 1/RBW ratios (narrow RBWs at wide spans)</remarks>
     Public Overrides Sub SetSpanToRBWRatio(spanToRbwRatio As Integer)
         ' The instrument takes RBW/span rather than span/RBW, so the ratio is inverted and
-        ' rounded to two places: 10 sends 0.1, 3 sends 0.33 and 300 sends 0. The readback is
-        ' checked against this same rounded value. A ratio of 0 gives Infinity from the
-        ' floating-point division.
-        Dim rbwSpanRatio As Double = Math.Round(1 / spanToRbwRatio, 2)
+        ' rounded to two significant digits: 10 sends 0.1, 3 sends 0.33 and 300 sends 0.0033.
+        ' The readback is checked against this same rounded value. A ratio of 0 gives Infinity
+        ' from the floating-point division.
+        Dim rbwSpanRatio As Double = Double.Parse((1 / spanToRbwRatio).ToString("G2"))
 
         Me.Write(":SENSe:BANDwidth:RESolution:RATio " & rbwSpanRatio.ToString)
         Me.ValidateQueryResponse(":SENSe:BANDwidth:RESolution:RATio", rbwSpanRatio, "SetSpanToRBWRatio")
