@@ -451,7 +451,7 @@ Public Class Rendalor_MS266xx
             Case SpectrumAnalyzer_Base.TriggerType.IMMediate
                 WriteOPC("TM FREE", 60)
             Case SpectrumAnalyzer_Base.TriggerType.VIDeo
-                WriteOPC("TM VIDeo", 60)
+                WriteOPC("TM VID", 60)
             Case SpectrumAnalyzer_Base.TriggerType.LINE
                 WriteOPC("TM LINE", 60)
             Case SpectrumAnalyzer_Base.TriggerType.EXTernal, SpectrumAnalyzer_Base.TriggerType.EXTernal2
