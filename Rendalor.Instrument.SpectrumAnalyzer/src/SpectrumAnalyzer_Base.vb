@@ -20,8 +20,8 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
     Protected Const SIMULATION_DEFAULT_POWER_UPPER_BOUND As Double = 20
     Protected Const SIMULATION_DEFAULT_POWER_LOWER_BOUND As Double = -160
 
-    Protected Const SIMULATION_DEFAULT_FREQ_UPPER_BOUND As Double = 3
-    Protected Const SIMULATION_DEFAULT_FREQ_LOWER_BOUND As Double = 50000000000
+    Protected Const SIMULATION_DEFAULT_FREQ_UPPER_BOUND As Double = 50000000000
+    Protected Const SIMULATION_DEFAULT_FREQ_LOWER_BOUND As Double = 3
 
     ''' <summary>
     ''' Only two sweep modes exist. The Continuous_Sweep default corresponds to ":INIT:CONT ON"
@@ -164,9 +164,9 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
         ' rather than parsed numerically.
         QueryOPC(commandString, retVal, 20)
 
-        ' Only a reply containing "ON" maps to continuous. Every other reply, including an
+        ' A reply of "1" or one containing "ON" maps to continuous. Every other reply, including an
         ' empty one, yields Single_Sweep.
-        If (InStr(retVal, "ON") > 0) Then
+        If (InStr(retVal, "ON") > 0 OrElse Trim(retVal) = "1") Then
             Return SweepModeEnum.Continuous_Sweep
         Else
             Return SweepModeEnum.Single_Sweep
@@ -183,8 +183,15 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
         QueryOPC(commandString, retVal, 20)
 
         Try
+            Dim reply As String = Trim(retVal)
+            For Each name As String In [Enum].GetNames(GetType(SpectrumAnalyzer_Base.DetectionMethodEnum))
+                If reply.Length > 0 AndAlso name.StartsWith(reply, StringComparison.OrdinalIgnoreCase) Then
+                    reply = name
+                    Exit For
+                End If
+            Next
             Dim detectionMehtod As SpectrumAnalyzer_Base.DetectionMethodEnum = _
-                [Enum].Parse(GetType(SpectrumAnalyzer_Base.DetectionMethodEnum), Trim(retVal), True)
+                [Enum].Parse(GetType(SpectrumAnalyzer_Base.DetectionMethodEnum), reply, True)
             Return detectionMehtod
         Catch ex As Exception
             Throw New InstrumentException("Failed to parse Detection Method enum", ex)
@@ -361,7 +368,7 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
 
     ' Implements ISpectrumAnalyzer.SetRefLevel
     Public Overridable Sub SetRefLevel(ByVal refLevel As Single) Implements ISpectrumAnalyzer.SetRefLevel
-        WriteOPC(CMD_REF_LEVEL & " " & refLevel.ToString(), 60)
+        WriteOPC(CMD_REF_LEVEL & " " & refLevel.ToString(System.Globalization.CultureInfo.InvariantCulture), 60)
     End Sub
 
     ' Implements ISpectrumAnalyzer.SetYScale
