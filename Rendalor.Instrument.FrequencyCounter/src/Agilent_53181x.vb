@@ -48,7 +48,7 @@
     End Function
 
     Public Sub SetGateTime(ByVal gateTime As Double)
-        WriteOPC(":FREQ:ARM:STOP:TIM " & gateTime.ToString, 60)
+        WriteOPC(":FREQ:ARM:STOP:TIM " & gateTime.ToString(System.Globalization.CultureInfo.InvariantCulture), 60)
     End Sub
 
     Public Sub SetStartArmSource(ByVal startArmSource As StartArmSource)
