@@ -129,9 +129,9 @@ Public Class FrequencyCounter_Base
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Overridable Function GetMeasuredFreq(ByVal expectedFreqInHz As Decimal) As Decimal Implements IFrequencyCounter.GetMeasuredFreq
-        ' Example: 10000000 gives "MEAS:FREQ? 10000000 HZ". The value is formatted by CStr, so
-        ' it follows the current culture.
-        Dim mmCMD As String = "MEAS:FREQ? " & CStr(expectedFreqInHz) & " HZ"
+        ' Example: 10000000 gives "MEAS:FREQ? 10000000 HZ". The value is formatted with the
+        ' invariant culture, so the decimal separator is always a period.
+        Dim mmCMD As String = "MEAS:FREQ? " & expectedFreqInHz.ToString(System.Globalization.CultureInfo.InvariantCulture) & " HZ"
         Dim retVal As Decimal = 0D
         QueryOPCDecimal(mmCMD, retVal, 10)
         Return retVal
@@ -145,7 +145,7 @@ Public Class FrequencyCounter_Base
     ''' <returns></returns>
     ''' <remarks>This overload is not available on the Rendalor counter</remarks>
     Public Overridable Function GetMeasuredFreq(ByVal expectedFreqInHz As Decimal, ByVal resolutionInHz As Decimal) As Decimal Implements IFrequencyCounter.GetMeasuredFreq
-        Dim mmCMD As String = "MEAS:FREQ? " & CStr(expectedFreqInHz) & " HZ, " & CStr(resolutionInHz) & " HZ"
+        Dim mmCMD As String = "MEAS:FREQ? " & expectedFreqInHz.ToString(System.Globalization.CultureInfo.InvariantCulture) & " HZ, " & resolutionInHz.ToString(System.Globalization.CultureInfo.InvariantCulture) & " HZ"
         Dim retVal As Decimal = 0D
         QueryOPCDecimal(mmCMD, retVal, 10)
         Return retVal
@@ -166,7 +166,7 @@ Public Class FrequencyCounter_Base
     Public Overridable Function GetMeasuredFreq(ByVal channelNumber As ChannelNumber, ByVal expectedFreqInHz As Decimal, ByVal resolutionInHz As Decimal) As Decimal Implements IFrequencyCounter.GetMeasuredFreq
         ' CStr of the enum gives its number, so channel Two becomes "(@2)". This form passes
         ' 60 as the wait value where the other overloads pass 10.
-        Dim mmCMD As String = "MEAS:FREQ? " & CStr(expectedFreqInHz) & " HZ, " & CStr(resolutionInHz) & " HZ, (@" & CStr(channelNumber) & ")"
+        Dim mmCMD As String = "MEAS:FREQ? " & expectedFreqInHz.ToString(System.Globalization.CultureInfo.InvariantCulture) & " HZ, " & resolutionInHz.ToString(System.Globalization.CultureInfo.InvariantCulture) & " HZ, (@" & CStr(channelNumber) & ")"
         Dim retVal As Decimal = 0D
         QueryOPCDecimal(mmCMD, retVal, 60)
         Return retVal
@@ -281,7 +281,7 @@ Public Class FrequencyCounter_Base
     ''' <param name="lowerLimit"></param>
     ''' <remarks></remarks>
     Public Overridable Sub SetFilterLowerLimit(ByVal lowerLimit As Decimal) Implements IFrequencyCounter.SetFilterLowerLimit
-        WriteOPC(":CALC3:LFIL:LOWer " & CStr(lowerLimit), 60)
+        WriteOPC(":CALC3:LFIL:LOWer " & lowerLimit.ToString(System.Globalization.CultureInfo.InvariantCulture), 60)
     End Sub
 
     ''' <summary>
@@ -290,7 +290,7 @@ Public Class FrequencyCounter_Base
     ''' <param name="upperLimit"></param>
     ''' <remarks></remarks>
     Public Overridable Sub SetFilterUpperLimit(ByVal upperLimit As Decimal) Implements IFrequencyCounter.SetFilterUpperLimit
-        WriteOPC(":CALC3:LFIL:UPPer " & CStr(upperLimit), 60)
+        WriteOPC(":CALC3:LFIL:UPPer " & upperLimit.ToString(System.Globalization.CultureInfo.InvariantCulture), 60)
     End Sub
 
     Public Overridable Sub SetStatisticFilterState(ByVal state As State) Implements IFrequencyCounter.SetStatisticFilterState
