@@ -159,7 +159,7 @@ Public Class Pendulum_CNT90x
     Public Overrides Sub SetStatisticalFunctionType(ByVal funcType As StatisticalFunctionType)
         Select Case funcType
             Case StatisticalFunctionType.OFF
-                WriteOPC(":CALC:AVER 1", 60)
+                WriteOPC(":CALC:AVER:STAT OFF", 60)
             Case Else
                 ' Enum names MEAN, MAX and MIN are sent as the type keyword.
                 WriteOPC(":CALC:AVER:TYPE " & funcType.ToString, 60)
