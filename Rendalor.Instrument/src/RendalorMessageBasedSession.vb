@@ -1014,8 +1014,10 @@ Friend Class RendalorMessageBasedSession
             Dim rcvSize As Integer
             Dim rstr As Object = New System.Text.StringBuilder
 
+            _sslstream.ReadTimeout = CInt(_timeout.TotalMilliseconds)
             Do
                 rcvSize = _sslstream.Read(tmpbuffer, 0, tmpbuffer.Length)
+                If rcvSize = 0 Then Exit Do
                 Dim l As Integer, z As Object
                 Dim utf As Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 z = New Char(0 To utf.GetCharCount(tmpbuffer, 0, rcvSize) - 1) {}
@@ -1296,7 +1298,7 @@ Friend Class RendalorMessageBasedSession
 
             Dim b(0 To DEFAULT_BUFFER_SIZE - 1) As Byte
 
-            While _stream.DataAvailable
+            While Not _IsSslStream AndAlso _stream.DataAvailable
                 _stream.Read(b, 0, b.Length)
             End While
 
@@ -1345,9 +1347,9 @@ Friend Class RendalorMessageBasedSession
             Try
                 If attribute = AttributeType.SuppresEndEn Then
                     _lastVisaStatus = VisaStatusCode.Success
-                    ' VB converts True to -1, so this returns -1 when suppression is on and 0
-                    ' when off, not the 1 that SetAttributeInt32 accepts.
-                    Return _suppressEndEn = True
+                    ' Returns 1 when suppression is on and 0 when off, the values that
+                    ' SetAttributeInt32 accepts.
+                    Return If(_suppressEndEn, 1, 0)
                 Else
                     _lastVisaStatus = VisaStatusCode.ErrorNonsupportedAttribute
                     ' This ArgumentException is caught just below. Callers get an
@@ -1739,8 +1741,13 @@ Friend Class RendalorMessageBasedSession
                         ReDim Preserve tmpBuffer(bufferPos - 1)
                     End If
                 Else
-                    _serialPort.Read(tmpBuffer, 0, countToRead)
-                    _lastVisaStatus = VisaStatusCode.SuccessMaxCountRead
+                    Dim numRead As Integer = _serialPort.Read(tmpBuffer, 0, countToRead)
+                    If numRead < countToRead Then
+                        ReDim Preserve tmpBuffer(numRead - 1)
+                        _lastVisaStatus = VisaStatusCode.Success
+                    Else
+                        _lastVisaStatus = VisaStatusCode.SuccessMaxCountRead
+                    End If
                 End If
 
             Catch ex As TimeoutException
@@ -1815,8 +1822,8 @@ Friend Class RendalorMessageBasedSession
             Try
                 If attribute = AttributeType.SuppresEndEn Then
                     _lastVisaStatus = VisaStatusCode.Success
-                    ' VB converts True to -1, so this returns -1 or 0, not 1 or 0.
-                    Return _suppresEndEn = True
+                    ' Returns 1 or 0, the values that SetAttributeInt32 accepts.
+                    Return If(_suppresEndEn, 1, 0)
                 Else
                     _lastVisaStatus = VisaStatusCode.ErrorNonsupportedAttribute
                     ' Caught just below, so callers get an InstrumentException with status
