@@ -297,10 +297,10 @@ Public Class TreeNode
     Private Sub TreeNode_EnabledChanging(ByVal oldEnabled As Boolean, ByVal newEnabled As Boolean) Handles Me.EnabledChanging
         ' If all the siblings of this node are disabled then disable the
         ' parent node as well.
-        If (AllSiblingsDisabled(Me) AndAlso Me.Parent IsNot Nothing) Then
-            ' The test looks only at the siblings and ignores newEnabled. Any Enabled change on an
-            ' only child, or on a node whose siblings are all disabled, therefore disables the
-            ' parent. The parent's own setter then repeats this check one level up.
+        If (Not newEnabled AndAlso AllSiblingsDisabled(Me) AndAlso Me.Parent IsNot Nothing) Then
+            ' The parent is disabled only when this node is being disabled too, so disabling an
+            ' only child, or a node whose siblings are all disabled, disables the parent. The
+            ' parent's own setter then repeats this check one level up.
             CType(Me.Parent, TreeNode).Enabled = False
         End If
     End Sub
