@@ -270,6 +270,9 @@ Public Class TreeView
             For Each n In groupDepSibList
                 ' Here we are assigning nodeChecked for every node in the list.
                 CheckAllChildNodes(n, nodeChecked, controlKeyPressed)
+                If n.Nodes.Count = 0 Then
+                    n.Checked = nodeChecked And ((n.Status = TreeNode.StatusType.More) Or (Not controlKeyPressed))
+                End If
             Next
 
             ' Get ready to loop thru the next level.
