@@ -197,7 +197,9 @@ Public Class Charting
         'loop through data
         For i = startLoop To endLoop Step stepIncrement
             '  add values to series
-            m_ListViewData.Items.Add(i.ToString, FormatFrequency(Math.Round(xValue(i), X_ROUNDED_DIGITS)), "")
+            If Not m_ListViewData.Items.ContainsKey(i.ToString) Then
+                m_ListViewData.Items.Add(i.ToString, FormatFrequency(Math.Round(xValue(i), X_ROUNDED_DIGITS)), "")
+            End If
             m_ListViewData.Items.Item(i.ToString).SubItems.Add(Math.Round(yValue(i), Y_ROUNDED_DIGITS).ToString)
             j = m_Chart.Series.Item(dataSeriesName).Points.AddXY(Math.Round(xValue(i), X_ROUNDED_DIGITS), Math.Round(yValue(i), Y_ROUNDED_DIGITS))
 
@@ -308,6 +310,7 @@ Public Class Charting
 
         'first dimension is the data series, second dimension is the x value (freq) or series name if no index used
         'loop through all the series and add series
+        ' The callers size the first dimension one past the last series and leave that row empty.
         For yValueIndex As Integer = 0 To yValues.GetUpperBound(0) - 1
             ' If the first X entry is numeric, series are named by index. Otherwise column 0 of
             ' yValues holds the series names, and xValue(0) is a header.
@@ -333,7 +336,7 @@ Public Class Charting
 
                     If IsNumeric(xValue(0)) Then
                         'assign series name of the Y values
-                        seriesName = "Data Series " & i.ToString
+                        seriesName = "Data Series " & j.ToString
                     Else
                         'set the series name as the first value returned from the Y values
                         seriesName = yValues(j, 0)
@@ -347,11 +350,12 @@ Public Class Charting
         Next
 
         'force the x-axis min and max based on data values - top and bottom of the chart will start with data
-        m_Chart.ChartAreas(0).AxisX.Minimum = m_Chart.Series(yValues(0, 0)).Points(0).XValue
-        m_Chart.ChartAreas(0).AxisX.Maximum = m_Chart.Series(yValues(0, 0)).Points(m_Chart.Series(yValues(0, 0)).Points.Count - 1).XValue
+        Dim firstSeriesName As String = If(IsNumeric(xValue(0)), "Data Series 0", yValues(0, 0))
+        m_Chart.ChartAreas(0).AxisX.Minimum = m_Chart.Series(firstSeriesName).Points(0).XValue
+        m_Chart.ChartAreas(0).AxisX.Maximum = m_Chart.Series(firstSeriesName).Points(m_Chart.Series(firstSeriesName).Points.Count - 1).XValue
 
         'set tag of chart control to the current series name for use in the tooltip behavior
-        m_Chart.Tag = yValues(0, 0)
+        m_Chart.Tag = firstSeriesName
     End Sub
 
     ''' <summary>
@@ -564,11 +568,11 @@ Public Class Charting
         If fileDialog.ShowDialog() = DialogResult.OK Then
             'assign the image type enum after getting the file type
             imageType = ChartImageFormat.Bmp
-            If fileDialog.FileName.EndsWith("jpg") Then
+            If fileDialog.FileName.EndsWith("jpg", StringComparison.OrdinalIgnoreCase) Then
                 imageType = ChartImageFormat.Jpeg
-            ElseIf fileDialog.FileName.EndsWith("gif") Then
+            ElseIf fileDialog.FileName.EndsWith("gif", StringComparison.OrdinalIgnoreCase) Then
                 imageType = ChartImageFormat.Gif
-            ElseIf fileDialog.FileName.EndsWith("tif") Then
+            ElseIf fileDialog.FileName.EndsWith("tif", StringComparison.OrdinalIgnoreCase) Then
                 imageType = ChartImageFormat.Tiff
             End If
 
