@@ -335,10 +335,10 @@ Public Class DeviceStatus
         lblModelSerialNumber.Text = deviceModelNumber & " (S/N: " & deviceSerialNumber & ")"
         ' USB and None are shown without an address.
         If (Object.Equals(deviceInterfaceType, GetInterfaceType("Usb")) Or Object.Equals(deviceInterfaceType, GetInterfaceType("None"))) Then
-            lblInterfaceType.Text = deviceInterfaceType.ToString
+            lblInterfaceType.Text = Convert.ToString(deviceInterfaceType)
         Else
             ' Reads m_Address, so it must run after the address is stored above.
-            lblInterfaceType.Text = deviceInterfaceType.ToString & " (" & InterfaceAddress & ")"
+            lblInterfaceType.Text = Convert.ToString(deviceInterfaceType) & " (" & InterfaceAddress & ")"
         End If
 
         ' Uses m_Charting, which has to be created before this call.
