@@ -621,7 +621,7 @@ Friend Class ReportManager
             ' The key for skipping duplicates is group, asset number, model, description, serial
             ' number and cal due date. Manufacturer is not compared, so assets differing only
             ' there end up as one row.
-            selectStr = "GroupTitle = '" & dailyCheckGroupId & "' AND AssetNumber = '" & assetRow.Item("AssetNumber") & "' "
+            selectStr = "GroupTitle = '" & dailyCheckGroupId.Replace("'", "''") & "' AND AssetNumber = '" & assetRow.Item("AssetNumber").ToString.Replace("'", "''") & "' "
             selectStr = selectStr & UpdateSelectString("ModelNumber", model)
             selectStr = selectStr & UpdateSelectString("Description", assetDesc)
             selectStr = selectStr & UpdateSelectString("SerialNumber", serialNumber)
@@ -644,7 +644,7 @@ Friend Class ReportManager
             If field.GetType.Equals(GetType(Date)) Then
                 selectStr = selectStr & "=#" & CStr(field) & "#"
             Else
-                selectStr = selectStr & "='" & CStr(field) & "'"
+                selectStr = selectStr & "='" & CStr(field).Replace("'", "''") & "'"
             End If
         End If
         UpdateSelectString = selectStr
