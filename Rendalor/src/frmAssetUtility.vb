@@ -123,6 +123,8 @@ Public Class frmAssetUtility
 
     Private Sub btnAccept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAccept.Click
         ' Check if user made any changes to assets list via this dialog
+        dgvAssets.EndEdit()
+        CType(dgvAssets.DataSource, BindingSource).EndEdit()
         Dim tmp As DataTable = assets.GetChanges
         ' GetChanges returns Nothing when no row is added, modified or deleted.
         If tmp Is Nothing Then
@@ -697,7 +699,7 @@ Public Class frmAssetUtility
         If asset.Length > 0 Then
             ' Check if asset in text input is part of asset list
             For Each row As DataGridViewRow In dgvAssets.Rows
-                If row.Cells("AssetNumber").Value.ToLower.Equals(asset) Then
+                If Not row.IsNewRow AndAlso row.Cells("AssetNumber").Value.ToLower.Equals(asset) Then
                     Dim msg As String = "Are you sure you want to remove the asset?" + vbCrLf + vbCrLf + _
                                         "Asset Number: " + row.Cells("AssetNumber").Value + _
                                         ", Model Number: " + row.Cells("ModelNumber").Value
