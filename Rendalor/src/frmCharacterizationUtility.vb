@@ -81,8 +81,8 @@ Friend Class frmCharacterizationUtility
 
     Private Sub frmCharacterizationUtility_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If charThread IsNot Nothing Then
-            If charThread.ThreadState = ThreadState.Running Then
-                ' Only a thread whose state is exactly Running is aborted when the form closes.
+            If charThread.IsAlive Then
+                ' A thread that is still alive is aborted when the form closes.
                 charThread.Abort()
             End If
         End If
@@ -100,7 +100,7 @@ Friend Class frmCharacterizationUtility
 
         ' Without wildcard characters, LIKE matches the whole asset number. Anything other than
         ' exactly one match is reported as not found.
-        assets = assetsTable.Select(String.Format("AssetNumber like '{0}'", lstAssets.SelectedItem))
+        assets = assetsTable.Select(String.Format("AssetNumber like '{0}'", EscapeSql(lstAssets.SelectedItem)))
         If assets.Length = 1 Then
             Label1.Text = "Asset Number: " & assets(0).Item("AssetNumber")
             Label2.Text = "Model Number: " & assets(0).Item("ModelNumber")
@@ -482,7 +482,7 @@ Friend Class frmCharacterizationUtility
             Dim name As String = info(0)
             Dim number As Integer
 
-            Dim selectedAssetDR() As DataRow = assetsTable.Select(String.Format("AssetNumber like '{0}'", name))
+            Dim selectedAssetDR() As DataRow = assetsTable.Select(String.Format("AssetNumber like '{0}'", EscapeSql(name)))
 
             If selectedAssetDR.Length = 1 Then
                 'Start getting test info from design database
@@ -535,12 +535,14 @@ Friend Class frmCharacterizationUtility
                         Return
                     End If
 
-                    ' Only the date label changes; the asset and model labels keep their current
-                    ' text.
-                    SetLabels(Label1.Text, Label2.Text, "Date Characterized:  " & Now.Today.ToShortDateString)
+                    ' The labels are refreshed only while the characterized asset is still
+                    ' selected.
+                    If GetSelectedAsset() = name Then
+                        SetLabels("Asset Number: " & selectedAssetDR(0).Item("AssetNumber"), "Model Number: " & selectedAssetDR(0).Item("ModelNumber"), "Date Characterized:  " & Now.Today.ToShortDateString)
+                    End If
 
                     isSuccess = True
-                    MsgBox("Completed characterizing '" & GetSelectedAsset() & "'.", MsgBoxStyle.Information, "Characterization Complete")
+                    MsgBox("Completed characterizing '" & name & "'.", MsgBoxStyle.Information, "Characterization Complete")
                 Else
                     MsgBox("Test not found for '" & selectedAssetDR(0).Item("ModelNumber") & "'", MsgBoxStyle.Critical, "Contact Support Group")
                     Return
