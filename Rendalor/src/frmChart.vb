@@ -152,7 +152,7 @@ Public Class frmChart
 
             If Not rslt = "" Then
                 If IsNumeric(rslt) Then
-                    chartResult.ChartAreas(0).AxisX.Minimum = Val(rslt)
+                    chartResult.ChartAreas(0).AxisX.Minimum = CDbl(rslt)
                 End If
             End If
         End If
@@ -166,7 +166,7 @@ Public Class frmChart
 
             If Not rslt = "" Then
                 If IsNumeric(rslt) Then
-                    chartResult.ChartAreas(0).AxisX.Maximum = Val(rslt)
+                    chartResult.ChartAreas(0).AxisX.Maximum = CDbl(rslt)
                 End If
             End If
         End If
@@ -180,7 +180,7 @@ Public Class frmChart
 
             If Not rslt = "" Then
                 If IsNumeric(rslt) Then
-                    chartResult.ChartAreas(0).AxisY.Maximum = Val(rslt)
+                    chartResult.ChartAreas(0).AxisY.Maximum = CDbl(rslt)
                 End If
             End If
         End If
@@ -194,7 +194,7 @@ Public Class frmChart
 
             If Not rslt = "" Then
                 If IsNumeric(rslt) Then
-                    chartResult.ChartAreas(0).AxisY.Minimum = Val(rslt)
+                    chartResult.ChartAreas(0).AxisY.Minimum = CDbl(rslt)
                 End If
             End If
         End If
@@ -295,9 +295,13 @@ Public Class frmChart
             Me.ContextMenuStrip1.Show(Me.chartResult, e.X, e.Y)
         End If
 
-        ' This is set on every press, including axis hits that open the context menu, so the next
-        ' move still starts a drag.
+        ' This is set on every press, including axis hits that open the context menu, so a move
+        ' before release still starts a drag.
         isMouseDown = True
+    End Sub
+
+    Private Sub chartResult_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles chartResult.MouseUp
+        isMouseDown = False
     End Sub
 
     ''' <summary>
