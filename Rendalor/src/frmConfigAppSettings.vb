@@ -183,7 +183,7 @@ Friend Class frmConfigAppSettings
         If e.Modifiers = Keys.Control Then
             If e.KeyCode = Keys.A Then
                 ' This check keeps the tab from being added a second time.
-                If Not TabControl.TabPages.ContainsKey("Miscellaneous") Then
+                If adminTab IsNot Nothing AndAlso Not TabControl.TabPages.ContainsKey("Miscellaneous") Then
                     TabControl.TabPages.Add(adminTab)
                 End If
             End If
