@@ -139,8 +139,10 @@ Public Class frmDataViewer
             Call ViewReport(cmbModel.Text, cmbSN.Text)
             ' Runs after the new results are bound, so any filter left on the binding sources is
             ' dropped and the new serial shows unfiltered. The stored check-list filter strings
-            ' are not reset here.
+            ' are reset too.
             Call ToolStripButtonClear_Click(sender, e)
+            testFilterString = ""
+            groupFilterString = ""
             Me.Cursor = Cursors.Default
             Application.DoEvents()
         End If
@@ -727,6 +729,7 @@ Public Class frmDataViewer
         Dim Y1Spec As String() = Nothing
         Dim firstTime As Boolean = True
 
+        Try
         Do
             dataLine = r.ReadLine
             If Not dataLine Is Nothing Then
@@ -754,10 +757,10 @@ Public Class frmDataViewer
                             scrOffset(cnt) = Trim(Split(dataLine, ",")(0))
                             Y1Offset(cnt) = Trim(Split(dataLine, ",")(1))
                             ' A third field counts as a spec only if its header contains SPEC or
-                            ' LIMIT. Its value then goes to the lower limit (Y1Spec) when it
-                            ' contains LOWER, and otherwise to the upper limit (Y2Spec).
+                            ' LIMIT. Its value then goes to the lower limit (Y1Spec) when its
+                            ' header contains LOWER, and otherwise to the upper limit (Y2Spec).
                             If Trim(header(2)).ToUpper().Contains("SPEC") Or Trim(header(2)).ToUpper().Contains("LIMIT") Then
-                                If Trim(Split(dataLine, ",")(2)).ToUpper().Contains("LOWER") Then
+                                If Trim(header(2)).ToUpper().Contains("LOWER") Then
                                     ReDim Preserve Y1Spec(cnt)
                                     Y1Spec(cnt) = Trim(Split(dataLine, ",")(2))
                                 Else
@@ -769,11 +772,11 @@ Public Class frmDataViewer
                             scrOffset(cnt) = Trim(Split(dataLine, ",")(0))
                             Y1Offset(cnt) = Trim(Split(dataLine, ",")(1))
                             If Trim(header(2)).ToUpper().Contains("SPEC") Or Trim(header(2)).ToUpper().Contains("LIMIT") Then
-                                ' With four fields there are two spec columns. If field 2 contains
-                                ' LOWER it is the lower limit and field 3 the upper, otherwise the
-                                ' other way round.
+                                ' With four fields there are two spec columns. If the header of
+                                ' field 2 contains LOWER it is the lower limit and field 3 the
+                                ' upper, otherwise the other way round.
                                 ReDim Preserve Y1Spec(cnt), Y2Spec(cnt)
-                                If Trim(Split(dataLine, ",")(2)).ToUpper().Contains("LOWER") Then
+                                If Trim(header(2)).ToUpper().Contains("LOWER") Then
                                     Y1Spec(cnt) = Trim(Split(dataLine, ",")(2))
                                     Y2Spec(cnt) = Trim(Split(dataLine, ",")(3))
                                 Else
@@ -795,8 +798,9 @@ Public Class frmDataViewer
                 cnt = cnt + 1
             End If
         Loop While Not dataLine Is Nothing
-
-        r.Close()
+        Finally
+            r.Close()
+        End Try
         ' index stays 0 when no line had a comma, so one-column files take the two-column path.
         Select Case index
             Case 0, 1
@@ -1113,7 +1117,7 @@ Public Class frmDataViewer
                 ' The text filter replaces any check-list filter on both sources rather than
                 ' combining with it. It matches the trimmed text anywhere in Test Group, Test or
                 ' Measurement.
-                strFilter = "[Test Group] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%' OR [Test] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%' OR [Measurement] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%'"
+                strFilter = "[Test Group] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%' OR [Test] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%' OR [Measurement] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%'"
                 bndSrcLatestResults.Filter = strFilter
                 bndSrcAllResults.Filter = strFilter
             End If
@@ -1137,9 +1141,9 @@ Public Class frmDataViewer
     End Sub
 
     Private Sub ToolStripTextBoxFilter_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ToolStripTextBoxFilter.KeyPress
-        ' KeyPress is raised before the typed character reaches the text box, so a live re-filter
-        ' uses the text as it was before this key. For example, with "vol" typed, pressing "t"
-        ' still filters on "vol". Enter (character 13) turns the Apply toggle on and filters. Any
+        ' KeyPress is raised before the typed character reaches the text box, so a re-filter here
+        ' uses the text as it was before this key; TextChanged below filters again on the full
+        ' text. Enter (character 13) turns the Apply toggle on and filters. Any
         ' other key re-filters only while the toggle is already on.
         If Asc(e.KeyChar) = 13 Then
             ToolStripButtonApply.Checked = True
@@ -1150,5 +1154,26 @@ Public Class frmDataViewer
             Call ToolStripButtonApply_Click(sender, e)
         End If
     End Sub
+
+    Private Sub ToolStripTextBoxFilter_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripTextBoxFilter.TextChanged
+        If ToolStripButtonApply.Checked = True Then
+            Call ToolStripButtonApply_Click(sender, e)
+        End If
+    End Sub
+
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New StringBuilder()
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
 End Class
