@@ -4,6 +4,7 @@ Public Class frmEditCalInfo
 
     Private dbAdapter As Adapter
     Private calID As Int64
+    Private calLoaded As Boolean = False
     Private modelNumber As String = String.Empty
     Private serialNumber As String = String.Empty
 
@@ -57,6 +58,8 @@ Public Class frmEditCalInfo
             txtNotes.Text = row.Item("Notes")
         End If
 
+        calLoaded = True
+
 
     End Sub
 
@@ -64,6 +67,11 @@ Public Class frmEditCalInfo
     ''' btnOK has DialogResult OK, so the form closes after these three writes.
     ''' </summary>
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+
+        If Not calLoaded Then
+            Me.DialogResult = DialogResult.Cancel
+            Return
+        End If
 
         dbAdapter.SetCalibrationField(calID, "Customer", txtCustName.Text)
         dbAdapter.SetCalibrationField(calID, "RendalorReference", txtRendalorRef.Text)
