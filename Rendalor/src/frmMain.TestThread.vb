@@ -157,6 +157,7 @@ Partial Public Class frmMain
                             If Not GetAllSetupIDs(testIDs, setupIDs) Then
                                 ReportError("")
                                 ReportError("Adapter failed to get setup IDs for selected tests")
+                                runID = ReturnValue.ADAPTER_FAILED
                                 Exit Do
                             End If
 
@@ -451,6 +452,8 @@ Partial Public Class frmMain
                             WriteLog("'stationMgrLock' for Release Assets after measurement complete", TraceEventType.Information)
                             stationMgr.ReleaseAssets()
                         End SyncLock
+                        requiredAssets = Nothing
+                        currentDictionaryKey.Clear()
                     End If
                     'Uncheck all products
                     SetNodeChecked(treeViewTestStatus, productNode, False)
@@ -461,8 +464,9 @@ Partial Public Class frmMain
                 SetNodeChecked(treeViewTestStatus, testCategoryNode, False)
             Loop
             ' When no measurement node was checked, the method returns here. The traffic light,
-            ' tree reload, worker write-back and button reset below are not run.
+            ' tree reload and worker write-back below are not run; the buttons are restored here.
             If anyTested = False Then
+                SetTestControlButtons(True, False, False)
                 Exit Sub
             End If
 
@@ -477,6 +481,9 @@ Partial Public Class frmMain
             ' this Catch, and the cleanup below would not run.
             Thread.ResetAbort()
             WriteLog("Thread aborted", TraceEventType.Information)
+        Catch ex As Exception
+            WriteLog(ex.ToString, TraceEventType.Error)
+            runID = ReturnValue.ADAPTER_FAILED
         End Try
 
         Try
