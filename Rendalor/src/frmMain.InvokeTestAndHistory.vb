@@ -126,7 +126,7 @@ Partial Public Class frmMain
             SyncLock testHistoryLock
                 WriteLog("'testHistoryLock' for testHistory ImportRow", TraceEventType.Information)
                 ' Only the first row is used as the latest result.
-                testHistory.ImportRow(latestResult.Rows(0))
+                ImportTestHistoryRow(latestResult.Rows(0))
                 ' RefreshTestHistory uses Invoke, which waits for the UI thread, so this lock
                 ' stays held until the grid refresh finishes. Code on the UI thread must not wait
                 ' on testHistoryLock.
@@ -203,6 +203,14 @@ Partial Public Class frmMain
         End With
     End Sub
 
+    Private Sub ImportTestHistoryRow(ByVal row As DataRow)
+        If DataGridViewHistory.InvokeRequired Then
+            DataGridViewHistory.Invoke(New Action(Of DataRow)(AddressOf ImportTestHistoryRow), row)
+        Else
+            testHistory.ImportRow(row)
+        End If
+    End Sub
+
     Private Sub RefreshTestHistory()
         If DataGridViewHistory.InvokeRequired Then
             Dim d As New UIDelegate(AddressOf RefreshTestHistory)
@@ -213,6 +221,9 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub cmbModelNumFilter_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbModelNumFilter.SelectedIndexChanged
+        If DataGridViewHistory.DataSource Is Nothing Then
+            Exit Sub
+        End If
         If cmbModelNumFilter.Text = "" And cmbSerialNumFilter.Text = "" Then
             ' Quotes are doubled to keep the text inside the filter literal. Without wildcards in
             ' the text, LIKE matches the whole value, and an empty box drops that column from the
@@ -228,6 +239,9 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub cmbSerialNumFilter_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSerialNumFilter.SelectedIndexChanged
+        If DataGridViewHistory.DataSource Is Nothing Then
+            Exit Sub
+        End If
         If cmbModelNumFilter.Text = "" And cmbSerialNumFilter.Text = "" Then
             DataGridViewHistory.DataSource.DefaultView.RowFilter = ""
         ElseIf cmbModelNumFilter.Text = "" Then
