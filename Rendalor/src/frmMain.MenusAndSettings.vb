@@ -10,6 +10,9 @@ Partial Public Class frmMain
 
     ' The default name of the a new tabpage...this will be changed after the device scan
 
+    ' Set once the plugin menu items have been added, so they are added only once
+    Private plugInMenusLoaded As Boolean = False
+
 #End Region
 
 #Region "Async Worker Helper Functions"
@@ -500,13 +503,14 @@ Partial Public Class frmMain
                             Return False
                         End If
 
-                        configTree(ElementSetting)(attribute) = value.Trim()
+                        configTree(ElementSetting)(attribute) = If(value Is Nothing, Nothing, value.Trim())
                     Next
-                ElseIf ElementSetting = "PLUGIN" Then
+                ElseIf ElementSetting = "PLUGIN" AndAlso Not plugInMenusLoaded Then
                     ' The XPath is absolute, so only MENUITEM nodes under a root DATABASE element
-                    ' are read, whichever element triggered this call, and the whole file is
-                    ' loaded again each time a PLUGIN element is met.
+                    ' are read, whichever element triggered this call, and the menu items are
+                    ' added only the first time a PLUGIN element is met.
                     ProcessPlugIn(filename, "/DATABASE/PLUGIN/MENUITEM")
+                    plugInMenusLoaded = True
                 End If
             End While
         Catch ex As Exception
