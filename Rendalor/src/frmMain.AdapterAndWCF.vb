@@ -291,6 +291,7 @@ Partial Public Class frmMain
 							localDatabaseName = browseForDB.FileName
 						Else
 							Application.Exit()
+							Return False
 						End If
 					End If
 					' Always use MS-Access when using a local backup database
@@ -370,6 +371,14 @@ Partial Public Class frmMain
 
 				Else
 					WriteLog("Using local, SQL Server", TraceEventType.Information)
+					Dim dbName As String = GetDatabaseNameFromSettings()
+					dbAdapter = New Adapter(currentSQLType, _
+											My.Settings.SQLServerName, _
+											dbName, _
+											GetSQLUserName(dbName), _
+											GetSQLUserPassword(dbName), _
+											String.Empty, _
+											False)
 				End If
 			End If
 
@@ -390,7 +399,7 @@ Partial Public Class frmMain
 			StatusLabelDatabase.Text = "Database: " & GetDatabaseNameFromSettings()
 
 			' Set up station specific database information
-			dbAdapter.stationAssetsMDBPath = GeStationDataMdbPath()
+			If dbAdapter IsNot Nothing Then dbAdapter.stationAssetsMDBPath = GeStationDataMdbPath()
 		End Try
 		Return updateBackup
 
@@ -660,7 +669,7 @@ Partial Public Class frmMain
 
 					' Set the tool strip text
 					If (Not dbAdapter.IsInBackupMode) Then
-						If My.Settings.UseNetwork Then
+						If My.Settings.IsSQLAdapter Then
 							StatusLabelServer.Text = "Server: " & My.Settings.SQLServerName
 						Else
 							StatusLabelServer.Text = "Server: MS-Access"
