@@ -115,8 +115,7 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Returns "" when the model is empty, on any database failure, or when CalStatus is not 1, 2
-    ''' or 3. Only the first row of the calibration table is read, and an empty table makes Rows(0)
-    ''' throw.
+    ''' or 3. Only the first row of the calibration table is read, and an empty table returns "".
     ''' </summary>
     Private Function GetCalStatus(modelNumber As String, serialNumber As String) As String
 
@@ -141,6 +140,7 @@ Partial Public Class frmMain
         Dim numRows As Int64
         Dim row As DataRow
         numRows = calStatusTbl.Rows.Count
+        If (numRows = 0) Then Return ""
         row = calStatusTbl.Rows(0)
         If (row("CalStatus") = 1) Then
             Return STR_PRECAL
