@@ -159,7 +159,7 @@ Partial Public Class frmMain
                         ' Each page is selected before RemoveDut is called, because RemoveDut is
                         ' given no page argument.
                         For Each page In tabDevices.TabPages
-                            page.Select()
+                            tabDevices.SelectedTab = page
                             RemoveDut(msg, False)
                         Next
                         ' The calibration toolbar stays disabled until SetupUserInterface runs for
@@ -315,6 +315,10 @@ Partial Public Class frmMain
                 Try
                     'dig out the simulation psaInst from the instrument classes in the selected library
                     For Each address In viDevice
+                        If Not dmm Is Nothing Then
+                            dmm.CloseSession()
+                            dmm = Nothing
+                        End If
                         dmm = InstrumentAdapter.GetInstrumentObjectFromEnumString(selInterface, address)
                         ' Simulation opens the session without a physical connection.
                         If appMode = ApplicationModeEnum.Simulation Then
@@ -397,7 +401,7 @@ Partial Public Class frmMain
             SetTrafficLightOff()
 
             'create the device address string for internet address or usb serial number
-            If selInterface.Equals(GetInterfaceType("Usb")) Then
+            If selInterface.Equals(GetInterfaceType("Usb")) Or selInterface.Equals(GetInterfaceType("UsbRaw")) Then
 
                 If cmbUSBDevice.Text.Trim = "" Then
                     MsgBox("Please select a USB device from the drop down list!", MsgBoxStyle.Exclamation, "Add DUT")
@@ -486,6 +490,8 @@ Partial Public Class frmMain
                 If IsUnitShipped(ModelDescriptionFromModelAndRevision(dmm.ModelNumber, tempMdlRev), dmm.SerialNumber) Then
                     Dim modify As MsgBoxResult = MsgBox("This unit has been shipped.  Do you want to re-test this unit?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, dmm.ModelNumber & " S/N: " & dmm.SerialNumber)
                     If modify = MsgBoxResult.No Then
+                        btnRemoveDUT.Enabled = True
+                        btnReload.Enabled = True
                         Cursor = Cursors.Default
                         Exit Sub
                     End If
@@ -543,9 +549,14 @@ Partial Public Class frmMain
             Cursor = Cursors.Default
 
         Catch ex As Exception
+            btnRemoveDUT.Enabled = True
+            btnReload.Enabled = True
+            Cursor = Cursors.Default
+            WriteLog(ex.ToString, TraceEventType.Error)
             MsgBox("Failed to open " & selInterface.ToString & " connection with DUT!" & vbNewLine _
                    & "Make sure device is switched on and connected to the PC." _
-                   & vbNewLine & vbNewLine & "Note: For USB devices, please wait for the driver to load.", MsgBoxStyle.Information, "Unable to Connect to DUT")
+                   & vbNewLine & vbNewLine & "Note: For USB devices, please wait for the driver to load." _
+                   & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Information, "Unable to Connect to DUT")
 
             SetTestControlButtons(False, False, False)
         End Try
