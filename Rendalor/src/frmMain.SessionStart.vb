@@ -109,7 +109,7 @@ Partial Public Class frmMain
                         Try
                             For Each datarw As DataRow In dtModelInfo.Rows
                                 If Convert.ToString(datarw.Item("Revision")).Length > 0 Then
-                                    If Convert.ToInt32(strSoftVer) < Convert.ToInt32(datarw.Item("Revision")) Then
+                                    If String.IsNullOrEmpty(strSoftVer) OrElse Convert.ToInt32(strSoftVer) < Convert.ToInt32(datarw.Item("Revision")) Then
                                         strSoftVer = datarw.Item("Revision")
                                     End If
                                 End If
@@ -371,7 +371,10 @@ Partial Public Class frmMain
             myForm.txtSerNum.Text = strSerNum
             myForm.txtRendalorRef.Text = strRendalorRef
 
-            If myForm.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Return
+            If myForm.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                myForm.Dispose()
+                Return
+            End If
 
             ' Get the customer name, serial number, and model number from the textboxes
             strModelNumber = myForm.dgvModelNumber.SelectedRows(0).Cells("ModelDescription").Value.ToString
@@ -381,6 +384,7 @@ Partial Public Class frmMain
             ' Get interface, connection info, and product listed based on user selection
             Dim enumIntf As System.Enum = GetInterfaceType(cmbInterface.Text)
             strRevision = myForm.dgvModelNumber.SelectedRows(0).Cells("Revision").Value.ToString
+            myForm.Dispose()
 
             If enumIntf Is Nothing Then
 
