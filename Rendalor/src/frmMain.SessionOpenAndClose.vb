@@ -46,7 +46,10 @@ Partial Public Class frmMain
 btnOpenCal_Restart:
         openFrm = New frmOpenCal(dbAdapter)
         Results = openFrm.ShowDialog()
-        If Results = Windows.Forms.DialogResult.Cancel Then Return
+        If Results = Windows.Forms.DialogResult.Cancel Then
+            openFrm.Dispose()
+            Return
+        End If
         ' The dialog is expected to return OK with a row selected. All values come from the first
         ' selected row.
         modelDescriptionToOpen = openFrm.dgvCalibrationsGrid.SelectedRows(0).Cells("ModelDescription").Value.ToString
@@ -56,6 +59,7 @@ btnOpenCal_Restart:
         calStatus = openFrm.dgvCalibrationsGrid.SelectedRows(0).Cells("CalStatus").Value
         testPlatform = GetInterfaceType(cmbInterface.Text)
         Revision = openFrm.dgvCalibrationsGrid.SelectedRows(0).Cells("Revision").Value.ToString
+        openFrm.Dispose()
         ' Nothing from GetInterfaceType is taken to mean the instrument library could not be
         ' loaded.
         If testPlatform Is Nothing Then
