@@ -78,13 +78,21 @@ Partial Public Class frmMain
 
                     If dbAdapter.GetProductInformation(dt, Worker.DUT.SerialNumber, Worker.DUT.ModelNumber, prodStatus, "FWVersion") = False Then
                         ReportError("FAILED to get Product information from database")
+                        SetTestControlButtons(True, False, False)
                         Exit Sub
                     End If
 
                     ' Reads the firmware from the live DUT rather than the cached Version, so a
                     ' failed read here means the connection is gone.
-                    If ReadDUTInfo(Worker.DUT.InterfaceType, Worker.DUT.Address, readFwVersion) = False Then
+                    Dim fwRead As Boolean
+                    If IsUSBPowerSensor(Worker.DUT.ModelNumber) = True Then
+                        fwRead = ReadUSBPowerSensorInfo(Worker.DUT.InterfaceType, Worker.DUT.Address, readFwVersion)
+                    Else
+                        fwRead = ReadDUTInfo(Worker.DUT.InterfaceType, Worker.DUT.Address, readFwVersion)
+                    End If
+                    If fwRead = False Then
                         ReportError("Connection to DUT has been lost.")
+                        SetTestControlButtons(True, False, False)
                         Exit Sub
                     End If
 
@@ -133,8 +141,10 @@ Partial Public Class frmMain
             Worker.Task.Start(devTab)
 
         Catch ex As Exception
-            ' Any failure here is only logged and never shown to the operator.
+            ' Any failure here is logged, shown to the operator, and the Run button is enabled again.
             WriteLog("Some Error occured while running test.." + ex.ToString, TraceEventType.Error)
+            ReportError("Some Error occured while running test.. " & ex.Message)
+            SetTestControlButtons(True, False, False)
         End Try
 
     End Sub
