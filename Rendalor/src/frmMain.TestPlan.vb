@@ -371,6 +371,7 @@ Partial Public Class frmMain
                     Else
                         ' No Equipment/Components selected. So do not allow test to run.
                         available = False
+                        compAvailable = False
                     End If
 
                     avalaibilityDict.Add(equipment, compAvailable)
