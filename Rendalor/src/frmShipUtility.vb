@@ -100,6 +100,8 @@ Public Class frmShipUtility
             ' Disable the buttons
             Me.btnShip.Enabled = False
             Me.btnClose.Enabled = False
+            Me.btnStart.Enabled = False
+            Me.cmbModel.Enabled = False
 
             ' An empty S/N box searches every fully tested unit of the model. Otherwise only the
             ' typed serial is checked.
@@ -146,6 +148,8 @@ Public Class frmShipUtility
             ' Enable the buttons
             Me.btnShip.Enabled = True
             Me.btnClose.Enabled = True
+            Me.btnStart.Enabled = True
+            Me.cmbModel.Enabled = True
 
             Me.StatusLabel.Text = "Ready"
             Application.DoEvents()
@@ -154,6 +158,14 @@ Public Class frmShipUtility
             Me.ProgressBar.Visible = False
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            WriteLog("Error occured in btnStart_Click method: " & ex.Message, TraceEventType.Critical)
+            Me.btnStop.Visible = False
+            Me.btnShip.Enabled = True
+            Me.btnClose.Enabled = True
+            Me.btnStart.Enabled = True
+            Me.cmbModel.Enabled = True
+            Me.ProgressBar.Visible = False
+            Me.Cursor = Cursors.Default
             MsgBox("Some error occured.", MsgBoxStyle.Critical, "Contact Support Group")
         End Try
     End Sub
@@ -267,7 +279,7 @@ Public Class frmShipUtility
     ' Remarks: Also must be visible only for after-shipment state of the unit.
     Private Sub DataGridViewer_CellClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewer.CellClick
         ' check if Don't Know cell was selected
-        If (TypeOf DataGridViewer.Columns(e.ColumnIndex) Is DataGridViewButtonColumn) Then
+        If (e.RowIndex >= 0 AndAlso TypeOf DataGridViewer.Columns(e.ColumnIndex) Is DataGridViewButtonColumn) Then
             Me.Cursor = Cursors.WaitCursor
 
             Dim modelNumber As String = Me.cmbModel.Text
@@ -349,6 +361,7 @@ Public Class frmShipUtility
             Me.CreateListViewGroups(frm.lvResults)
             ' This blocks until the viewer is closed, then the status bar and cursor are reset.
             frm.ShowDialog()
+            frm.Dispose()
 
             Me.StatusLabel.Text = "Ready"
             Me.ProgressBar.Visible = False
