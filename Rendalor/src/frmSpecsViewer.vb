@@ -212,6 +212,8 @@ Public Class frmSpecsViewer
             DataGridViewer.AutoResizeColumns()
 
             lblModelNumber.Text = m_ModelNumber
+            testFilterString = ""
+            groupFilterString = ""
             chkAllTest.Checked = True
             chkAllTestGroup.Checked = True
             ' Runs last so the binding source ends with no filter, whatever the check-list
@@ -301,6 +303,18 @@ Public Class frmSpecsViewer
                 ' other items keep their checks.
                 chkAllTest.CheckState = CheckState.Indeterminate
             End If
+        End If
+    End Sub
+
+    Private Sub chkLst_ItemCheck(ByVal sender As Object, ByVal e As ItemCheckEventArgs) Handles chkLstTestDesc.ItemCheck, chkLstGroupDesc.ItemCheck
+        ' ItemCheck fires before the check state changes, so the rebuild is queued until after it.
+        ' Only the selected item's toggle is handled; items checked while a list is filled or by
+        ' the select-all boxes are rebuilt elsewhere.
+        If e.Index <> CType(sender, CheckedListBox).SelectedIndex Then Return
+        If sender Is chkLstTestDesc Then
+            Me.BeginInvoke(New EventHandler(AddressOf chkLstTestDesc_SelectedValueChanged), sender, EventArgs.Empty)
+        Else
+            Me.BeginInvoke(New EventHandler(AddressOf chkLstGroupDesc_SelectedValueChanged), sender, EventArgs.Empty)
         End If
     End Sub
 
@@ -406,7 +420,7 @@ Public Class frmSpecsViewer
             ToolStripButtonApply.Checked = True
             ToolStripButtonApply_Click(sender, e)
         ElseIf ToolStripButtonApply.Checked Then
-            ToolStripButtonApply_Click(sender, e)
+            Me.BeginInvoke(New EventHandler(AddressOf ToolStripButtonApply_Click), sender, EventArgs.Empty)
         End If
     End Sub
 
