@@ -24,6 +24,7 @@ Public Class frmVNAKitData
 
         ' Files in a folder are checked before its subfolders; the first match found depth-first
         ' is returned.
+        Try
         Dim successFiles As String() = Directory.GetFiles(folder, filename)
         If (successFiles.Length > 0) Then
             Return successFiles(0)
@@ -37,10 +38,13 @@ Public Class frmVNAKitData
             End If
         Next
 
+        Catch ex As UnauthorizedAccessException
+        End Try
+
         Return String.Empty
     End Function
     Private Sub btnBrowse_Click(sender As Object, e As EventArgs) Handles btnBrowse.Click
-        Dim openFileDlg As New OpenFileDialog
+        Using openFileDlg As New OpenFileDialog
 
         openFileDlg.Filter = "Verification Kit |VerKitInfo.ini|INI File |*.ini|All files (*.*)|*.*"
         openFileDlg.InitialDirectory = lastDirectory
@@ -55,6 +59,7 @@ Public Class frmVNAKitData
         End If
 
         txtPath.Text = openFileDlg.FileName
+        End Using
     End Sub
 
 End Class
