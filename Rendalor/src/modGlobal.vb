@@ -216,7 +216,7 @@ Public Module modGlobal
                      "For example: enter '172.26.200.1::9001' for unit at IP Address 172.26.200.1, port 9001."
         Return False
       End If
-      Dim rgx As New Regex("^(\d{1,3})\.(\d{1,3})\.(\d{1,3})\.(\d{1,3})::(\d{1,4})$")
+      Dim rgx As New Regex("^(25[0-5]|2[0-4]\d|[01]?\d?\d)\.(25[0-5]|2[0-4]\d|[01]?\d?\d)\.(25[0-5]|2[0-4]\d|[01]?\d?\d)\.(25[0-5]|2[0-4]\d|[01]?\d?\d)::(6553[0-5]|655[0-2]\d|65[0-4]\d\d|6[0-4]\d{3}|[0-5]?\d{1,4})$")
       Dim found As Boolean = rgx.IsMatch(address)
       If Not found Then
         failReason = "Please enter a valid IP Address followed by a valid port number." + vbCrLf + vbCrLf + _
