@@ -72,13 +72,13 @@ Public Class Rendalor_Handheld_SH
                                           New ArgumentException("Frequency: " & freqInHz, "frequency"))
         End If
 
-        Write(":SENSe:FREQuency:CENTer " & freqInHz.ToString)
+        Write(":SENSe:FREQuency:CENTer " & freqInHz.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         Threading.Thread.Sleep(LONG_EMPIRICAL_DELAY)
     End Sub
 
     Public Overrides Sub SetPower(ByVal powerInDBm As Double)
-        Write(":SENSe:SIGNal:POWer " & powerInDBm.ToString)
+        Write(":SENSe:SIGNal:POWer " & powerInDBm.ToString(System.Globalization.CultureInfo.InvariantCulture))
         Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 

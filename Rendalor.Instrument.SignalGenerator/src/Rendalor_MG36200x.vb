@@ -373,14 +373,14 @@ Partial Public Class Rendalor_MG36200x
    Public Overrides Sub SetFreq(ByVal frequency As Decimal, Optional ByVal unit As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
       ' The number is read in the given unit, and the default unit is Hz, as in the base. For example,
       ' SetFreq(2.5, GHz) sends ":SOURce:FREQuency:CW 2.5 GHz".
-      WriteOPC(":SOURce:FREQuency:CW " & frequency.ToString & " " & unit.ToString, 60)
+      WriteOPC(":SOURce:FREQuency:CW " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
    End Sub
 
    ''' <summary>
    '''   The method is used to set the power level in dBm
    ''' </summary>
    Public Overrides Sub SetPower(ByVal powerInDBm As Double)
-      WriteOPC(":SOURce:POWer:LEVel:IMMediate:AMPLitude " & powerInDBm.ToString, 60)
+      WriteOPC(":SOURce:POWer:LEVel:IMMediate:AMPLitude " & powerInDBm.ToString(System.Globalization.CultureInfo.InvariantCulture), 60)
 
       ' This check runs only after WriteOPC has returned for the level change.
       ValidateQueryResponse(":SOURce:POWer:LEVel:IMMediate:AMPLitude", powerInDBm, "SetPower")

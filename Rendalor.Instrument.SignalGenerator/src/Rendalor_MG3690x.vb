@@ -174,7 +174,7 @@ Public Class Rendalor_MG3690x
         ' Renaming FrequencyUnit members therefore changes the command text sent.
         Dim tempUnit As String = UCase(unit.ToString)
         If tempUnit.Length > 2 Then tempUnit = tempUnit.Remove(2)
-        Dim commandToWrite As String = Convert.ToString(frequency) & " " & tempUnit
+        Dim commandToWrite As String = Convert.ToString(frequency, System.Globalization.CultureInfo.InvariantCulture) & " " & tempUnit
 
         ' Frequencies below 100 kHz, measured in Hz after unit conversion, are written to
         ' parameter CF1 instead of CF0. For example, 50 kHz goes to CF1 and 100 kHz to CF0.
@@ -191,7 +191,7 @@ Public Class Rendalor_MG3690x
     ''' <param name="powerInDBm"></param>
     ''' <remarks></remarks>
     Public Overrides Sub SetPower(ByVal powerInDBm As Double)
-        Me.Write(Rendalor_MG3690x.CMD_POWER & " " & Convert.ToString(powerInDBm) & " " & "DM")
+        Me.Write(Rendalor_MG3690x.CMD_POWER & " " & Convert.ToString(powerInDBm, System.Globalization.CultureInfo.InvariantCulture) & " " & "DM")
     End Sub
 
     ''' <summary>
@@ -406,7 +406,7 @@ Public Class Rendalor_MG3690x
     Public Overloads Sub SetPower(ByVal parameterNumber As ParameterNumber, _
                                   ByVal powerInDBm As Double)
         ' For example, ParameterNumber._2 with -10 writes "L2 -10 DB".
-        Me.Write("L" & parameterNumber & " " & Convert.ToString(powerInDBm) & " " & "DB")
+        Me.Write("L" & parameterNumber & " " & Convert.ToString(powerInDBm, System.Globalization.CultureInfo.InvariantCulture) & " " & "DB")
 
         Thread.Sleep(50)
     End Sub
@@ -467,7 +467,7 @@ Public Class Rendalor_MG3690x
         If tempUnit.Length > 2 Then tempUnit = tempUnit.Remove(2)
         ' Concatenating an enum with & inserts its numeric value, not its name. For example,
         ' ParameterNumber._3 with 2.5 GHz gives "CF3 2.5 GI" plus the unit letters.
-        Dim commandToWrite As String = "CF" & parameterNumber & " " & Convert.ToString(frequency) & " " & tempUnit
+        Dim commandToWrite As String = "CF" & parameterNumber & " " & Convert.ToString(frequency, System.Globalization.CultureInfo.InvariantCulture) & " " & tempUnit
 
         Me.Write(commandToWrite)
 
