@@ -396,13 +396,13 @@ Imports System.Threading
     End Function
 
     Public Overrides Sub SetFilterLowerLimit(ByVal lowerLimit As Decimal)
-        ' CStr follows the current culture, and HZ is appended. With a dot separator, 1000.5 sends
+        ' The invariant culture gives a dot separator, and HZ is appended. 1000.5 sends
         ' "LMTL 1000.5HZ".
-        WriteOPC("LMTL " & CStr(lowerLimit) & "HZ", 60)
+        WriteOPC("LMTL " & lowerLimit.ToString(System.Globalization.CultureInfo.InvariantCulture) & "HZ", 60)
     End Sub
 
     Public Overrides Sub SetFilterUpperLimit(ByVal upperLimit As Decimal)
-        WriteOPC("LMTU " & CStr(upperLimit) & "HZ", 60)
+        WriteOPC("LMTU " & upperLimit.ToString(System.Globalization.CultureInfo.InvariantCulture) & "HZ", 60)
     End Sub
 
     Public Overrides Sub SetStatisticFilterState(ByVal state As InstrumentObject.State)
