@@ -51,4 +51,38 @@ Public Class SignalGeneratorFactoryTests
             Assert.Contains("DMOD OFF;*OPC?", device.Received)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub FrequencyAndPowerGoOutWithDecimalPointUnderCommaCulture()
+        Using device As New FakeInstrument("Rendalor,MG3700A,SN1,V1.00")
+            Dim generator = VectorSignalGeneratorFactory.Create(VectorSignalGeneratorFactory.ModelNumber.Rendalor_MG3700x, InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port)
+            Dim oldCulture = Threading.Thread.CurrentThread.CurrentCulture
+            generator.OpenSession(2000)
+            Try
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                generator.SetFreq(1.5D, InstrumentObject.FrequencyUnit.MHz)
+                generator.SetPower(-10.5)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = oldCulture
+                generator.CloseSession()
+            End Try
+            Assert.Contains("FREQ 1.5MHz;*OPC?", device.Received)
+            Assert.Contains("OLVL -10.5DBM;*OPC?", device.Received)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HandheldSetsLmrPatternByName()
+        Using device As New FakeInstrument("Rendalor,S412E,SN1,V2.00")
+            device.Replies(":SOURce:DM:PATTern:LIST?") = "1: QPSK,2: 16QAM"
+            Dim generator As New Rendalor_Handheld_SH(InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port)
+            generator.OpenSession(2000)
+            Try
+                generator.LMR_SetModulationPattern("16QAM")
+            Finally
+                generator.CloseSession()
+            End Try
+            Assert.Contains(":SOURce:DM:PATTern 2", device.Received)
+        End Using
+    End Sub
 End Class
