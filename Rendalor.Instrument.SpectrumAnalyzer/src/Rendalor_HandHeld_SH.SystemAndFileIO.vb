@@ -444,7 +444,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
             Case Rendalor_HandHeld_SH.DeviceID.DEV_TG_FPGA
                 ' Hundredths with no offset, so "250" becomes "2.50".
-                response = CStr(Val(response) / 100.0)
+                response = (Val(response) / 100.0).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 response = Format(Val(response), "#.00")
 
             Case Rendalor_HandHeld_SH.DeviceID.DEV_MWVNA_FPGA
