@@ -422,10 +422,9 @@ Partial Public Class Rendalor_HandHeld_SH
 
         endTime = Now
         deltaTime = endTime.Subtract(startTime)
-        ' The result compares elapsed seconds with Me.Timeout, not TimeoutSecs, so a read cut off
-        ' by the TimeoutSecs limit can still return True; callers must also check Response for the
-        ' prompt.
-        If deltaTime.TotalSeconds > Me.Timeout Then
+        ' A read cut off by the TimeoutSecs limit returns False; callers also check Response for
+        ' the prompt.
+        If deltaTime.TotalSeconds > TimeoutSecs Then
             Return False
         Else
             Return True
