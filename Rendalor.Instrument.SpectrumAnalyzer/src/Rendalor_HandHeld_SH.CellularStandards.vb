@@ -304,7 +304,7 @@ Partial Public Class Rendalor_HandHeld_SH
     End Sub
 
     Public Overridable Sub WCDMA_SetRefLevel(ByVal refLevel As Single)
-        Write("DEBug:RLEVel " & refLevel)
+        Write("DEBug:RLEVel " & refLevel.ToString(System.Globalization.CultureInfo.InvariantCulture))
         Threading.Thread.Sleep(LONG_EMPIRICAL_DELAY)
     End Sub
 

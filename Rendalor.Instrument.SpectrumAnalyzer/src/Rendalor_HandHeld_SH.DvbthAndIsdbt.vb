@@ -149,7 +149,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
         ' Sent without a unit, so the instrument applies the unit entered last. The value is not
         ' checked against -130.0 to 30.0.
-        Dim idn As String = ":SENSe:RLEVel " & CStr(referenceLevel)
+        Dim idn As String = ":SENSe:RLEVel " & referenceLevel.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Write(idn)
         Threading.Thread.Sleep(EMPIRICAL_DELAY)
 
@@ -1086,7 +1086,7 @@ Partial Public Class Rendalor_HandHeld_SH
     Public Overridable Sub ISDBT_SetReferenceLevel(ByVal referenceLevel As Double)
 
 
-        Dim idn As String = ":SENSe:RLEVel " & CStr(referenceLevel)
+        Dim idn As String = ":SENSe:RLEVel " & referenceLevel.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Write(idn)
         Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub

@@ -452,7 +452,7 @@ Partial Public Class Rendalor_HandHeld_SH
     ''' <remarks></remarks>
     Public Overrides Sub SetRefLevel(ByVal refLevel As Single)
 
-        Me.Write(":DISP:WIND:TRAC:Y:RLEV " & refLevel.ToString)
+        Me.Write(":DISP:WIND:TRAC:Y:RLEV " & refLevel.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         ' The readback is taken only after EMPIRICAL_DELAY (500 ms).
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)

@@ -620,7 +620,7 @@ Public Class Rendalor_Handheld
     End Sub
 
     Public Overrides Sub SetRefLevel(ByVal refLevel As Single)
-        Write(":DISPlay:WINDow:TRACe:Y:SCALe:RLEVel " & refLevel.ToString)
+        Write(":DISPlay:WINDow:TRACe:Y:SCALe:RLEVel " & refLevel.ToString(System.Globalization.CultureInfo.InvariantCulture))
     End Sub
     Public Overrides Sub SetDataPoints(ByVal dataPoints As Integer)
         Write(":DISPlay:POINtcount " & dataPoints.ToString)

@@ -345,7 +345,7 @@ Public Class Rendalor_MS266xx
     ''' </summary>
     Public Overrides Sub SetRefLevel(ByVal refLevel As Single)
         ' A DBM suffix is always sent, so refLevel is taken as dBm.
-        WriteOPC(MS266xx_CMD_REF_LEVEL + " " + refLevel.ToString() + "DBM", 60)
+        WriteOPC(MS266xx_CMD_REF_LEVEL + " " + refLevel.ToString(System.Globalization.CultureInfo.InvariantCulture) + "DBM", 60)
     End Sub
 #End Region
 
