@@ -413,7 +413,7 @@ Public Class Rendalor_Handheld
         Dim response As String = String.Empty
         Dim occBW As Decimal
         Read(response)
-        If Split(response, ",").Length > 0 Then
+        If Not String.IsNullOrEmpty(response) AndAlso Split(response, ",")(0).Trim.Length > 0 Then
             occBW = ConvertStringToDecimal(Split(response, ",")(0))                                            'BW value is the first return param
         Else
             Throw New InstrumentException("No response received from DUT", ":FETCh:OBWidth?")
