@@ -15,3 +15,43 @@ Public Class SpectrumAnalyzerFactoryTests
         analyzer.CloseSession()
     End Sub
 End Class
+
+Public Class HandheldSpectrumAnalyzerTests
+    ''' <summary>A handheld whose queries are answered from a table and whose writes are kept.</summary>
+    Private Class ScriptedHandHeld
+        Inherits Rendalor_HandHeld_SH
+        Public ReadOnly Replies As New Dictionary(Of String, String)
+        Public ReadOnly Sent As New List(Of String)
+        Public Sub New()
+            MyBase.New(InstrumentObject.HWInterfaceType.Gpib, "18")
+        End Sub
+        Protected Overrides Sub Write(ByVal command As String)
+            Sent.Add(command)
+        End Sub
+        Protected Overrides Sub Query(ByVal command As String, ByRef responseString As String)
+            responseString = Replies(command)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub SimulatedTraceHasTheRequestedPointCount()
+        Dim analyzer As New Rendalor_Handheld(InstrumentObject.HWInterfaceType.Gpib, "18")
+        analyzer.OpenSession(simulate:=True)
+        Assert.Equal(5, analyzer.GetTraceDataParsed("TRACE1", 5).Length)
+        analyzer.CloseSession()
+    End Sub
+
+    <Fact>
+    Public Sub SpuriousEmissionReadsEveryEntry()
+        Dim analyzer As New ScriptedHandHeld()
+        Dim entries As New List(Of String)
+        For j As Integer = 0 To 7
+            entries.Add(String.Join(",", -50 - j, 1000 + j, 0, If(j = 5, "FAIL", "PASS")))
+        Next
+        analyzer.Replies(":FETCh:RF:EMISsion?") = String.Join(",", entries)
+        Dim result = analyzer.EVDO_GetSpuriousEmission()
+        Assert.Equal(-57D, result.Level(7))
+        Assert.Equal(1007D, result.Frequency(7))
+        Assert.False(result.OverallPass)
+    End Sub
+End Class
