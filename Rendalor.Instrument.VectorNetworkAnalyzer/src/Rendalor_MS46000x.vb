@@ -964,12 +964,16 @@ Public Class Rendalor_MS46000x
     End Sub
 
     ''' <summary>
-    ''' Setting goes through DisplayTypeToSCPI, but reading parses the raw reply as a DisplayType
-    ''' name. Only formats whose mnemonic matches a member name round-trip.
+    ''' Setting goes through DisplayTypeToSCPI, and reading maps the reply back through it.
     ''' </summary>
     Public Function GetTraceFormat(ByVal channel As Integer, ByVal traceNumber As Integer) As DisplayType
         Dim result As String = String.Empty
         QueryOPC(":CALCulate" & channel & ":PARameter" & traceNumber & ":FORMat?", result, 20)
+        For Each dt As DisplayType In [Enum].GetValues(GetType(DisplayType))
+            If DisplayTypeToSCPI(dt) = result.Trim().ToUpper() Then
+                Return dt
+            End If
+        Next
         Return DirectCast([Enum].Parse(GetType(DisplayType), result), DisplayType)
     End Function
 
