@@ -81,7 +81,7 @@
 
         ' The unit enum name is appended as the suffix: SetStartFreq(40000000) sends "SRT 40000000
         ' Hz".
-        WriteOPC("SRT " & frequency.ToString() & " " & unit.ToString(), 60)
+        WriteOPC("SRT " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
 
     End Sub
 
@@ -93,7 +93,7 @@
     ''' <remarks></remarks>
     Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal unit As VectorNetworkAnalyzer_Base.FrequencyUnit = VectorNetworkAnalyzer_Base.FrequencyUnit.Hz)
 
-        WriteOPC("STP " & frequency.ToString() & " " & unit.ToString(), 60)
+        WriteOPC("STP " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
 
     End Sub
 
@@ -105,7 +105,7 @@
     ''' <remarks></remarks>
     Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal unit As VectorNetworkAnalyzer_Base.FrequencyUnit = VectorNetworkAnalyzer_Base.FrequencyUnit.Hz)
 
-        WriteOPC("SPAN " & frequency.ToString() & " " & unit.ToString(), 60)
+        WriteOPC("SPAN " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
 
     End Sub
 

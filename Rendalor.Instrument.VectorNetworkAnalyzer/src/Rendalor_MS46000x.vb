@@ -126,7 +126,7 @@ Public Class Rendalor_MS46000x
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
     Public Overloads Sub SetStopFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
-        WriteOPC(":SENSe" & channel & ":FREQuency:STOP" & " " & frequency.ToString & " " & unit.ToString, 60)
+        WriteOPC(":SENSe" & channel & ":FREQuency:STOP" & " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
     ''' <summary>
@@ -248,7 +248,7 @@ Public Class Rendalor_MS46000x
         Return ConvertStringToLong(result)
     End Function
     Public Sub SetCwFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
-        WriteOPC(":SENSe" & channel & ":FREQuency:CW" & " " & frequency.ToString & " " & unit.ToString, 60)
+        WriteOPC(":SENSe" & channel & ":FREQuency:CW" & " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
         System.Threading.Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
     Public Function GetCwFreq(ByVal channel As Integer) As Decimal
@@ -695,7 +695,7 @@ Public Class Rendalor_MS46000x
     End Sub
 
     Public Sub SetMultipleSourceStartFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
-        WriteOPC(":SENSe" & channel.ToString & ":OFFSet:STARt" & " " & frequency.ToString & " " & unit.ToString, 60)
+        WriteOPC(":SENSe" & channel.ToString & ":OFFSet:STARt" & " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
     End Sub
 
     Public Function GetMultipleSourceStartFreq(ByVal channel As Integer) As Double
@@ -705,7 +705,7 @@ Public Class Rendalor_MS46000x
     End Function
 
     Public Sub SetMultipleSourceStopFreq(ByVal channel As Integer, ByVal frequency As Decimal, Optional ByVal unit As FrequencyUnit = FrequencyUnit.Hz)
-        WriteOPC(":SENSe" & channel.ToString & ":OFFSet:STOP" & " " & frequency.ToString & " " & unit.ToString, 60)
+        WriteOPC(":SENSe" & channel.ToString & ":OFFSet:STOP" & " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
     End Sub
 
     Public Function GetMultipleSourceStopFreq(ByVal channel As Integer) As Double

@@ -3229,7 +3229,7 @@ Public Class Rendalor_MS4640x
         Dim commandString As String = ":SENSe" & channel & ":FREQuency:CW"
         ' The FrequencyUnit member name follows the number. Example: channel 1, 1000000 and the
         ' default unit give ':SENSe1:FREQuency:CW 1000000 Hz'.
-        Me.SendWriteCommand(commandString & " " & cwFrequency.ToString & " " & unit.ToString)
+        Me.SendWriteCommand(commandString & " " & cwFrequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString)
 
         System.Threading.Thread.Sleep(500)
     End Sub

@@ -796,7 +796,7 @@ Public Class VectorNetworkAnalyzer_Base
 
 
     Public Overridable Sub SetStartFreq(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetStartFreq
-        Me.WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString() & " " & unit.ToString(), 60)
+        Me.WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
 
     End Sub
 
@@ -808,7 +808,7 @@ Public Class VectorNetworkAnalyzer_Base
 
     Public Overridable Sub SetStopFreq(frequency As Decimal, _
                                        Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetStopFreq
-        Me.WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString() & " " & unit.ToString(), 60)
+        Me.WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
 
 
     End Sub
@@ -820,7 +820,7 @@ Public Class VectorNetworkAnalyzer_Base
     End Function
 
     Public Overridable Sub SetFreqSpan(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetFreqSpan
-        Me.WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString() & " " & unit.ToString(), 60)
+        Me.WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
 
     End Sub
 
@@ -832,7 +832,7 @@ Public Class VectorNetworkAnalyzer_Base
 
 
     Public Overridable Sub SetCenterFreq(frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetCenterFreq
-        Me.WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString() & " " & unit.ToString(), 60)
+        Me.WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString(), 60)
 
     End Sub
 
@@ -1632,7 +1632,7 @@ Public Class VectorNetworkAnalyzer_Base
     Public Overridable Sub SetCwFreq(channel As Integer, frequency As Decimal, Optional ByVal unit As Rendalor.Instrument.InstrumentObject.FrequencyUnit = FrequencyUnit.Hz) Implements IVectorNetworkAnalyzer.SetCwFreq
         Dim partialCmd As String = ":SENSe" & channel.ToString() & ":FREQuency:CW"
 
-        SendWriteOPCCommand(partialCmd & " " & frequency.ToString() & " " & unit.ToString())
+        SendWriteOPCCommand(partialCmd & " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString())
         Thread.Sleep(EMPIRICAL_DELAY)
     End Sub
 
