@@ -382,7 +382,7 @@ Public Class Rendalor_Handheld_SH
     Public Overridable Function GetBatterySN() As String
         Dim serialString As String = String.Empty
 
-        Query(":BASe:BATTery:SERialnumber", serialString)
+        Query(":BASe:BATTery:SERialnumber?", serialString)
         Return serialString.Trim
     End Function
 
