@@ -878,9 +878,9 @@ Public Class Rendalor_Handheld_SH
                 Query(bufferByte, inputData)
                 ' The instrument must answer with exactly one byte, 49, which is ASCII "1". Any
                 ' other answer ends the transfer with the stream closed.
-                If inputData.Length <> 1 Or inputData(0) <> 49 Then
+                If inputData.Length <> 1 OrElse inputData(0) <> 49 Then
                     memStream.Close()
-                    Throw New InstrumentException("Invalid byte received (" & inputData(0) & ") after sending data", "BASe:FILe:PUT")
+                    Throw New InstrumentException("Invalid byte received (" & If(inputData.Length > 0, CStr(inputData(0)), "") & ") after sending data", "BASe:FILe:PUT")
                 End If
             Catch ex As Exception
                 memStream.Close()
