@@ -1147,7 +1147,7 @@ Public Class Rendalor_Handheld
         Dim parentFolder As String = "/"
         If pathParts.Length > 1 Then
             For strIndex As Integer = 1 To pathParts.Length - 2
-                parentFolder = Path.Combine(parentFolder, pathParts(strIndex))
+                parentFolder = parentFolder.TrimEnd("/"c) & "/" & pathParts(strIndex)
             Next
         End If
         Dim response As String = GetStorageDeviceDirectory(parentFolder, device)
