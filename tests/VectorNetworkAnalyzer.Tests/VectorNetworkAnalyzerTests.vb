@@ -49,4 +49,13 @@ Public Class VectorNetworkAnalyzerTests
             End Try
         End Using
     End Sub
+
+    ' An S331L is a handheld whose firmware picks the driver: before 1.04 the pre-1.04 one.
+    <Fact>
+    Public Sub FactoryPicksTheS331LDriverByItsFirmware()
+        Using device As New FakeInstrument("Rendalor,S331L,SN1,V1.03")
+            Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
+            Assert.IsType(Of Rendalor_HandHeld_L_Pre1_04)(factory.CreateIInstrument("S331L", InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port))
+        End Using
+    End Sub
 End Class
