@@ -58,4 +58,22 @@ Public Class VectorNetworkAnalyzerTests
             Assert.IsType(Of Rendalor_HandHeld_L_Pre1_04)(factory.CreateIInstrument("S331L", InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port))
         End Using
     End Sub
+
+    ' The analyser answers a format query with the short code it is set with (MLOG for log magnitude).
+    <Fact>
+    Public Sub TraceFormatIsReadBackFromTheShortCode()
+        Using device As New FakeInstrument("Rendalor,MS46122B,SN1,1.0")
+            Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
+            Dim vna = Assert.IsType(Of Rendalor_MS46000x)(factory.CreateIInstrument("MS46122B", InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port))
+            vna.OpenSession(2000)
+            Try
+                device.Replies(":CALC1:FORM?") = "MLOG"
+                Assert.Equal(VectorNetworkAnalyzer_Base.DisplayType.LogMag, DirectCast(vna, IVectorNetworkAnalyzer).GetTraceFormat(1))
+                device.Replies(":CALCulate1:PARameter2:FORMat?") = "MLOG"
+                Assert.Equal(VectorNetworkAnalyzer_Base.DisplayType.LogMag, vna.GetTraceFormat(1, 2))
+            Finally
+                vna.CloseSession()
+            End Try
+        End Using
+    End Sub
 End Class
