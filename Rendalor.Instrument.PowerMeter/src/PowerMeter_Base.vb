@@ -637,7 +637,7 @@ Public Class PowerMeter_Base
     Public Overridable Sub SetTriggerLevel(channelNumber As ChannelNumber, level As Double) Implements IPowerMeter.SetTriggerLevel
         ' The level is passed unchecked, so a value outside -40 to +33 dBm reaches the
         ' instrument as given.
-        WriteOPC("TRGLVL " & channelNumber & ", " & level, 30)
+        WriteOPC("TRGLVL " & channelNumber & ", " & level.ToString(System.Globalization.CultureInfo.InvariantCulture), 30)
     End Sub
 
     ''' <summary>
@@ -667,7 +667,7 @@ Public Class PowerMeter_Base
     Public Overridable Sub SetTriggerDelay(channelNumber As ChannelNumber, delayInSec As Double) Implements IPowerMeter.SetTriggerDelay
         ' This overload takes seconds directly, with no conversion, unlike the single-channel
         ' overload that takes milliseconds.
-        WriteOPC("TRGDLY " & channelNumber & ", " & delayInSec, 30)
+        WriteOPC("TRGDLY " & channelNumber & ", " & delayInSec.ToString(System.Globalization.CultureInfo.InvariantCulture), 30)
     End Sub
 
     ''' <summary>
@@ -1162,7 +1162,7 @@ Public Class PowerMeter_Base
     ''' <remarks></remarks>
     Public Overridable Sub SetTriggerLevel(level As Double) Implements IPowerMeter.SetTriggerLevel
         ' Always addresses channel 1 and, like the channel overload, does no range check.
-        WriteOPC("TRGLVL 1, " & level, 30)
+        WriteOPC("TRGLVL 1, " & level.ToString(System.Globalization.CultureInfo.InvariantCulture), 30)
     End Sub
 
 
@@ -1174,7 +1174,7 @@ Public Class PowerMeter_Base
     Public Overridable Sub SetTriggerDelay(delayInMilliSec As Double) Implements IPowerMeter.SetTriggerDelay
         ' The instrument value is in seconds, so milliseconds are divided by 1000. For
         ' example, 250 gives "TRGDLY 1 , 0.25". This overload always targets channel 1.
-        WriteOPC("TRGDLY 1 , " & (delayInMilliSec / 1000), 30)
+        WriteOPC("TRGDLY 1 , " & (delayInMilliSec / 1000).ToString(System.Globalization.CultureInfo.InvariantCulture), 30)
     End Sub
 
     ''' <summary>

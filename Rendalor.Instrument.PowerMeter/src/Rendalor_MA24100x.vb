@@ -204,7 +204,7 @@ Public Class Rendalor_MA24100x
     Public Overrides Sub SetApertureTime(ByVal apertureTimeInMs As Double)
         ' The value is sent as given with no range check; the sensor's reply alone decides
         ' whether it is accepted.
-        Me.Write("CHAPERT " & apertureTimeInMs & "\n")
+        Me.Write("CHAPERT " & apertureTimeInMs.ToString(System.Globalization.CultureInfo.InvariantCulture) & "\n")
 
         If Not IsResponseOK() Then
             Throw New InstrumentException("Failed to set Aperture time for the Power sensor")

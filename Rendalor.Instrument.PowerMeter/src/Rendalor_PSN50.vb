@@ -192,8 +192,8 @@ Public Class Rendalor_PSN50
 
     Public Overrides Sub SetCalFactorFreq(ByVal frequencyInHz As Long)
         ' Hz is sent as GHz, e.g. 2,400,000,000 Hz becomes "CFFREQ 2.4". The quotient is
-        ' formatted with the current culture.
-        Write("CFFREQ " & frequencyInHz / 1.0E+09 & "\n")
+        ' formatted with the invariant culture.
+        Write("CFFREQ " & (frequencyInHz / 1.0E+09).ToString(System.Globalization.CultureInfo.InvariantCulture) & "\n")
         If Not IsResponseOK() Then
             Throw New InstrumentException("Failed to set CF frequency to " & frequencyInHz & " Hz")
         End If

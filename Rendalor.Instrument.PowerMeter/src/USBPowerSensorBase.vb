@@ -501,10 +501,9 @@ Imports System.Runtime.InteropServices
     Public Overridable Sub SetCalFactorFreq(ByVal frequencyInHz As Long) Implements IUSBSensor.SetCalFactorFreq
         Dim freqInGHz As Double
 
-        ' 2450000000 Hz is sent as 2.45. CStr formats with the current culture, so the decimal
-        ' separator follows the machine settings.
+        ' 2450000000 Hz is sent as 2.45, formatted with the invariant culture.
         freqInGHz = frequencyInHz / 1000000000.0
-        Me.Write("FREQ " & CStr(freqInGHz) & "\n")
+        Me.Write("FREQ " & freqInGHz.ToString(System.Globalization.CultureInfo.InvariantCulture) & "\n")
 
         If Not Me.IsResponseOK Then
             Throw New InstrumentException("Failed to set CF frequency to " & CStr(frequencyInHz) & " Hz")
