@@ -916,7 +916,7 @@ Public Class PowerMeter_Base
             ' The duty cycle is taken from the second comma-separated field. A missing field
             ' or a non-numeric value is reported as InstrumentException, with the raw reply in
             ' its message.
-            dutyCycle = Convert.ToDouble(response.Split(","c)(1))
+            dutyCycle = Convert.ToDouble(response.Split(","c)(1), System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             Throw New InstrumentException("Failed to get Duty Cycle: " + response, ex)
         End Try

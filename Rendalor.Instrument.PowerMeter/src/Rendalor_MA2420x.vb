@@ -561,7 +561,7 @@ Public Class Rendalor_MA24200x
 
     ''' <summary>
     ''' A leading "e" in the reply is removed before conversion. Convert.ToDecimal uses the
-    ''' current culture, and an empty or non-numeric reply throws FormatException.
+    ''' invariant culture, and an empty or non-numeric reply throws FormatException.
     ''' </summary>
     Overrides Function TriggerImmediate() As Decimal
         Write("TRGIMM\n")
@@ -572,7 +572,7 @@ Public Class Rendalor_MA24200x
             ' remove the leading character
             readValue = readValue.Substring(1)
         End If
-        value = Convert.ToDecimal(readValue.ToString())
+        value = Convert.ToDecimal(readValue.ToString(), System.Globalization.CultureInfo.InvariantCulture)
         Return value
     End Function
 #End Region

@@ -80,7 +80,7 @@ Public Class Rendalor_PSN50
             Read(respStr)
             ' A non-numeric reply throws FormatException here, and the sum gathered so far is
             ' lost.
-            powerReading = powerReading + Convert.ToDecimal(respStr)
+            powerReading = powerReading + Convert.ToDecimal(respStr, System.Globalization.CultureInfo.InvariantCulture)
         Next
         averageResult = powerReading / noOfReadings
         Return averageResult
@@ -108,8 +108,8 @@ Public Class Rendalor_PSN50
         respStr = ""
         Read(respStr)
         ' The overridden Read has already stripped NUL characters. The conversion uses the
-        ' current culture.
-        temperature = Convert.ToDouble(respStr)
+        ' invariant culture.
+        temperature = Convert.ToDouble(respStr, System.Globalization.CultureInfo.InvariantCulture)
         Return temperature
 
     End Function
@@ -132,7 +132,7 @@ Public Class Rendalor_PSN50
         Write(queryCmd)
         respStr = ""
         Read(respStr)
-        detectorVoltage = Convert.ToDouble(respStr)
+        detectorVoltage = Convert.ToDouble(respStr, System.Globalization.CultureInfo.InvariantCulture)
         Return detectorVoltage
     End Function
     Public Overrides Sub IdentityQuery(ByRef response As String)

@@ -350,10 +350,10 @@ Imports System.Runtime.InteropServices
             If tmpString.GetUpperBound(0) = 3 Then
                 ' The ByRef outputs are assigned only on success; on any failure the caller's
                 ' values stay as they were.
-                avgPower = Convert.ToDouble(tmpString(0))
-                peakPower = Convert.ToDouble(tmpString(1))
-                minPower = Convert.ToDouble(tmpString(2))
-                crestPower = Convert.ToDouble(tmpString(3))
+                avgPower = Convert.ToDouble(tmpString(0), System.Globalization.CultureInfo.InvariantCulture)
+                peakPower = Convert.ToDouble(tmpString(1), System.Globalization.CultureInfo.InvariantCulture)
+                minPower = Convert.ToDouble(tmpString(2), System.Globalization.CultureInfo.InvariantCulture)
+                crestPower = Convert.ToDouble(tmpString(3), System.Globalization.CultureInfo.InvariantCulture)
 
                 Return True
             Else
@@ -661,7 +661,7 @@ Imports System.Runtime.InteropServices
         Try
             ' Parsed as Double and passed through Decimal before returning, so a reply outside the
             ' Decimal range fails here.
-            mDutyCycle = CType(Convert.ToDouble(mReadBack), Decimal)
+            mDutyCycle = CType(Convert.ToDouble(mReadBack, System.Globalization.CultureInfo.InvariantCulture), Decimal)
         Catch ex As Exception
             Throw New InstrumentException("Failed to get CW Duty Cycle: " & mReadBack, ex)
         End Try
