@@ -407,8 +407,8 @@ Public Class Rendalor_MA24200x
         Process_StringToAscii(sensorFirmwareRev, SensorInfoByteOffset.FWVerOffset, InsertAsciiCharacterMode.InsertNothing, asciiNull)
         ' Frequencies fill 4-character fields with leading zeros, e.g. 0.01 gives "0.01" and 8
         ' gives "0008". Text longer than four characters throws.
-        Process_StringToAscii(minFreqInGHz.ToString(), SensorInfoByteOffset.MinFreqGHzOffset, InsertAsciiCharacterMode.InsertAtFront, asciiZero)
-        Process_StringToAscii(maxFreqInGHz.ToString(), SensorInfoByteOffset.MaxFreqGHzOffset, InsertAsciiCharacterMode.InsertAtFront, asciiZero)
+        Process_StringToAscii(minFreqInGHz.ToString(System.Globalization.CultureInfo.InvariantCulture), SensorInfoByteOffset.MinFreqGHzOffset, InsertAsciiCharacterMode.InsertAtFront, asciiZero)
+        Process_StringToAscii(maxFreqInGHz.ToString(System.Globalization.CultureInfo.InvariantCulture), SensorInfoByteOffset.MaxFreqGHzOffset, InsertAsciiCharacterMode.InsertAtFront, asciiZero)
         Process_MfgDate(sensorMfgDate)
         ' The serial, module serial and model are left-aligned. Text longer than 16, 16 or 28
         ' characters throws.
