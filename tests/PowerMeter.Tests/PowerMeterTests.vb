@@ -32,4 +32,31 @@ Public Class PowerMeterTests
         Assert.IsType(Of Rendalor_MA24340A)(factory.CreateIInstrument("mps1040", InstrumentObject.HWInterfaceType.Usb, "1"))
         Assert.IsType(Of RS_NRP_Z5x)(factory.CreateIInstrument("NRP-Z57", InstrumentObject.HWInterfaceType.Usb, "1"))
     End Sub
+
+    <Fact>
+    Public Sub ElvaMeterReadsDotDecimalRepliesUnderCommaCulture()
+        Dim culture = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("de-DE")
+        Try
+            Dim meter As New ELVA_DPM(InstrumentObject.HWInterfaceType.Gpib, "13")
+            meter.OpenSession(60000, True)
+            meter.SimulationStringResponse = "-12.5 dBm"
+            Assert.Equal(-12.5D, meter.GetChannelReading())
+            meter.SimulationStringResponse = "1.5"
+            Assert.Equal(1500000000L, meter.GetCalFactorFreq())
+            meter.CloseSession()
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UsbSensorOpensAgainAfterClose()
+        Dim sensor As IUSBSensor = New USBSensorFactory().CreateIInstrument("MA24106A", InstrumentObject.HWInterfaceType.Usb, "USB0::0x0B5B::0xFFF9::1234::0::INSTR")
+        sensor.OpenSession(60000, True)
+        sensor.CloseSession()
+        sensor.OpenSession(60000, True)
+        Assert.True(sensor.IsSessionOpen)
+        sensor.CloseSession()
+    End Sub
 End Class
