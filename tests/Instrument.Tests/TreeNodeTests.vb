@@ -41,4 +41,14 @@ Public Class TreeNodeTests
         a.Status = TreeNode.StatusType.Fail
         Assert.Equal(TreeNode.StatusType.Fail, CType(parent.Parent, TreeNode).Status)
     End Sub
+
+    <Fact>
+    Public Sub EnablingAnOnlyChildLeavesItsParentEnabled()
+        Dim parent As New TreeNode("parent")
+        Dim child As New TreeNode("child")
+        child.Enabled = False
+        parent.Nodes.Add(child)
+        child.Enabled = True
+        Assert.True(parent.Enabled)
+    End Sub
 End Class
