@@ -471,7 +471,7 @@ Partial Public Class frmMain
                     Try
                         For Each r As DataRow In dt.Rows
                             If Convert.ToString(r("Revision")).Length > 0 Then
-                                If Convert.ToInt32(tempMdlRev) < Convert.ToInt32(r("Revision")) Then
+                                If String.IsNullOrEmpty(tempMdlRev) OrElse Convert.ToInt32(tempMdlRev) < Convert.ToInt32(r("Revision")) Then
                                     tempMdlRev = r("Revision")
                                 End If
                             End If
