@@ -265,6 +265,26 @@ Public Class TestingJobsTests
     End Sub
 
     <Fact>
+    Public Sub RunTest_ATestRowWithoutItsClassEndsTheRunAndHandsTheButtonsBack()
+        Using dut As New FakeDut(DutAnswers())
+            RunningProgram.Run(
+                Sub(program)
+                    OpenSessionWithVersionCheck(program, dut, "", "Service")
+                    Dim trans = CType(RunningProgram.FieldOf(program.Form.GetAdapter(), "trans"), Transaction)
+                    Assert.True(trans.RunInTransaction(New List(Of String) From {"UPDATE Tests SET ClassName = NULL WHERE TestID = 1"}))
+
+                    program.Invoke("btnRunTest_Click", Nothing, EventArgs.Empty)
+                    WaitForTestThread(program)
+
+                    Dim log As String = Activity(program)
+                    Assert.DoesNotContain("Test PASSED", log)
+                    Assert.True(CType(program.Field("btnRunTest"), ToolStripItem).Enabled, log)
+                    Assert.False(CType(program.Field("btnAbortTest"), ToolStripItem).Enabled)
+                End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AbortTest_StopsATestWaitingOnTheDut()
         Dim db As String = PackageDb()
         Dim answers = DutAnswers()
