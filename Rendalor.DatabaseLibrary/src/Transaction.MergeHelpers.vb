@@ -248,7 +248,7 @@ Partial Public Class Transaction
         Dim attributeRow As DataRow
         Dim destReport As DataTable
         Dim reportRow As DataRow
-        query = "select ExtReportDetail.* from (select * from TestAttributes  where testkey = 'ExtReportID' and ModelID=" & srcModelID & "and testid=" & srcTestID.ToString() & ") as ta inner join ExtReportDetail on ta.TestValue=ExtReportDetail.ExtReportID"
+        query = "select ExtReportDetail.* from (select * from TestAttributes  where testkey = 'ExtReportID' and ModelID=" & srcModelID & " and testid=" & srcTestID.ToString() & ") as ta inner join ExtReportDetail on ta.TestValue=ExtReportDetail.ExtReportID"
         srcTran.QueryRecordFromTable(srcReports, query, CommandBehavior.Default)
         For Each attributeRow In srcAttributes.Rows
             ' These rows belong to the local copy of the source data. Retargeting them only
