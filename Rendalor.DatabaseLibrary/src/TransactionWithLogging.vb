@@ -224,14 +224,14 @@ Public Class TransactionWithLogging
                     ElseIf TypeOf (rowInstance(dc)) Is Array Then
                         ' form parameterized query for BCP
                         ' First build up the parameter and add it to the query string
-                        value_created = value_created + "@Image" & cnt & ","
+                        value_created = value_created + "@Image" & cnt & "_" & dc & ","
                         Dim paramImage As DbParameter
                         ' generate and add the paramater to the query
-                        paramImage = New SqlParameter("@Image" & cnt, SqlDbType.Image, rowInstance(dc).Length)
+                        paramImage = New SqlParameter("@Image" & cnt & "_" & dc, SqlDbType.Image, rowInstance(dc).Length)
                         paramImage.Value = rowInstance(dc)
                         cmd.Parameters.Add(paramImage)
                     Else
-                        value_created &= rowInstance(dc) & ","
+                        value_created &= Convert.ToString(rowInstance(dc), System.Globalization.CultureInfo.InvariantCulture) & ","
                     End If
 
                 Next
