@@ -249,16 +249,16 @@ Partial Public Class Transaction
                                 strSQLValues = strSQLValues & "'" & datevalue.ToString("G") & "',"
                             ElseIf TypeOf (Line(n2)) Is Array Then
                                 ' Byte arrays are sent as parameters rather than literals. The
-                                ' name uses cntr2, the row's position within this table, and cntr2
-                                ' is not reset between batches, so names do not repeat within a
-                                ' table.
-                                strSQLValues = strSQLValues & "@Image" & CStr(cntr2) & ","
+                                ' name uses cntr2, the row's position within this table, and the
+                                ' column number n2. cntr2 is not reset between batches, so names do
+                                ' not repeat within a table.
+                                strSQLValues = strSQLValues & "@Image" & CStr(cntr2) & "_" & CStr(n2) & ","
                                 Dim param As Common.DbParameter
                                 If transType = TransactionType.MSAccess Then
-                                    param = New OleDb.OleDbParameter("@Image" & CStr(cntr2), OleDb.OleDbType.VarBinary, CInt(Line(n2).Length))
+                                    param = New OleDb.OleDbParameter("@Image" & CStr(cntr2) & "_" & CStr(n2), OleDb.OleDbType.VarBinary, CInt(Line(n2).Length))
                                     param.Value = Line(n2)
                                 ElseIf transType = TransactionType.SQL Then
-                                    param = New SqlClient.SqlParameter("@Image" & CStr(cntr2), SqlDbType.Image, CInt(Line(n2).Length))
+                                    param = New SqlClient.SqlParameter("@Image" & CStr(cntr2) & "_" & CStr(n2), SqlDbType.Image, CInt(Line(n2).Length))
                                     param.Value = Line(n2)
                                 Else
                                     strSQLColumns = strSQLColumns.Replace(SrcTable.Columns(n2).ColumnName & ",", "")
@@ -266,9 +266,9 @@ Partial Public Class Transaction
                                 End If
                                 cmd.Parameters.Add(param)
                             Else
-                                ' Any other type is written with its default string conversion,
+                                ' Any other type is written in its invariant-culture form,
                                 ' unquoted.
-                                strSQLValues &= Line(n2) & ","
+                                strSQLValues &= Convert.ToString(Line(n2), System.Globalization.CultureInfo.InvariantCulture) & ","
                             End If
                         Next n2
 
@@ -282,6 +282,7 @@ Partial Public Class Transaction
                             cmd.Connection = cnn
                             cmd.CommandText = strSqlStatement
                             cmd.ExecuteNonQuery()
+                            cmd.Parameters.Clear()
                         ElseIf transType = TransactionType.SQL Then
                             ' For SQL Server, rows are collected into one INSERT ... SELECT ...
                             ' UNION ALL SELECT ... statement. Access inserts each row immediately
