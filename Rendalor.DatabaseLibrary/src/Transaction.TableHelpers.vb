@@ -94,7 +94,9 @@ Partial Public Class Transaction
     Private Function GetSetValue(ByVal column As String, ByVal obj As Object) As String
         If IsDBNull(obj) Then
             Return column & "= null"
-        ElseIf obj.GetType Is GetType(String) Or obj.GetType Is GetType(DateTime) Then
+        ElseIf obj.GetType Is GetType(DateTime) Then
+            Return column & "= '" & CType(obj, DateTime).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'"
+        ElseIf obj.GetType Is GetType(String) Then
             Return column & "= '" & obj.ToString.Replace("'", "''") & "'"
         ElseIf obj.GetType Is GetType(Boolean) Then
             If CType(obj, Boolean) = True Then
@@ -103,7 +105,7 @@ Partial Public Class Transaction
                 Return column & "= 0"
             End If
         End If
-        Return column & "=" & obj.ToString
+        Return column & "=" & Convert.ToString(obj, CultureInfo.InvariantCulture)
     End Function
 
     Public Shared Function AreTablesSame(ByVal table1 As DataTable, ByVal table2 As DataTable, ByVal ignoreFields As List(Of String), Optional ByRef diffString As String = "") As Boolean
