@@ -510,7 +510,9 @@ Optional ByVal binInd As Integer = 0 _
 
                 commandText += colName + ", "
 
-                If row.Item(i).GetType() Is GetType(String) Or row.Item(i).GetType() Is GetType(Date) Then
+                If row.Item(i).GetType() Is GetType(Date) Then
+                    commandValueText += " '" + CType(row.Item(colName), Date).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) + "', "
+                ElseIf row.Item(i).GetType() Is GetType(String) Then
                     commandValueText += " '" + row.Item(colName).ToString().Replace("'", "''") + "', "
 
                 ElseIf (row.Item(i).GetType() Is GetType(Boolean)) Then
@@ -526,7 +528,7 @@ Optional ByVal binInd As Integer = 0 _
                     commandValueText += ParaName + ", "
                     parameter = CreateDBParameter(ParaName, row.Item(i))
                 Else
-                    commandValueText += row.Item(colName).ToString() + ", "
+                    commandValueText += Convert.ToString(row.Item(colName), Globalization.CultureInfo.InvariantCulture) + ", "
                 End If
             End If
         Next
