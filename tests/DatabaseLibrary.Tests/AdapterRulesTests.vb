@@ -62,6 +62,7 @@ Public Class AdapterRulesTests
         Assert.Equal("12.35", _adapter.FormatResultToUncertaintyPrecision(12.3456, "0.02"))
         Assert.Equal("1230", _adapter.FormatResultToUncertaintyPrecision(1234, "300"))
         Assert.Equal("1.23", _adapter.FormatResultToUncertaintyPrecision(1.23, "0"))
+        Assert.Equal("12.35", _adapter.FormatResultToUncertaintyPrecision(12.3456, "2e-02"))
     End Sub
 
     ''' <summary>The option-code rules (Friend module), as the spec filters call them.</summary>
