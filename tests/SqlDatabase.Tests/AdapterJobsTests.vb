@@ -119,6 +119,11 @@ Public Class AdapterJobsTests
         Assert.Equal({"First", "Second"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Test"))).ToArray())
         Assert.Equal(first, CLng(table.Rows(0)("SpecsID")))
         Assert.Equal(-10.0, CDbl(table.Rows(0)("TestSpecUpperLimit")))
+        ' The report-titles variant with its default fields, which hold no TestID.
+        Dim titled As New DataTable
+        Assert.True(_adapter.GetAllProductTestSpecificationsWithReportTitles(titled, model.Name, Adapter.StationType.Production),
+                    String.Join(vbLf, _errors))
+        Assert.Equal({"First", "Second"}, titled.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Test"))).ToArray())
     End Sub
 
     <Fact>
