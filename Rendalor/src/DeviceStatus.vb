@@ -194,7 +194,7 @@ Public Class DeviceStatus
             ' unchanged.
             If scaleText <> "" Then
                 If IsNumeric(scaleText) Then
-                    chartResult.ChartAreas.Item(0).AxisX.Minimum = Val(scaleText)
+                    chartResult.ChartAreas.Item(0).AxisX.Minimum = CDbl(scaleText)
                 End If
             End If
         End If
@@ -207,7 +207,7 @@ Public Class DeviceStatus
             scaleText = InputBox("Enter Maximum X Scale: ", "X-Axis Scale", chartResult.ChartAreas.Item(0).AxisX.Maximum.ToString)
             If scaleText <> "" Then
                 If IsNumeric(scaleText) Then
-                    chartResult.ChartAreas.Item(0).AxisX.Maximum = Val(scaleText)
+                    chartResult.ChartAreas.Item(0).AxisX.Maximum = CDbl(scaleText)
                 End If
             End If
         End If
@@ -220,7 +220,7 @@ Public Class DeviceStatus
             scaleText = InputBox("Enter Maximum Y Scale (Top): ", "Y-Axis Scale", chartResult.ChartAreas.Item(0).AxisY.Maximum.ToString)
             If scaleText <> "" Then
                 If IsNumeric(scaleText) Then
-                    chartResult.ChartAreas.Item(0).AxisY.Maximum = Val(scaleText)
+                    chartResult.ChartAreas.Item(0).AxisY.Maximum = CDbl(scaleText)
                 End If
             End If
         End If
@@ -233,7 +233,7 @@ Public Class DeviceStatus
             scaleText = InputBox("Enter Minimum Y Scale (Bottom): ", "Y-Axis Scale", chartResult.ChartAreas.Item(0).AxisY.Minimum.ToString)
             If scaleText <> "" Then
                 If IsNumeric(scaleText) Then
-                    chartResult.ChartAreas.Item(0).AxisY.Minimum = Val(scaleText)
+                    chartResult.ChartAreas.Item(0).AxisY.Minimum = CDbl(scaleText)
                 End If
             End If
         End If
