@@ -681,7 +681,7 @@ Friend Class ReportManager
                 For Each assetNumStr As String In assetNumArray
 
                     ' Check to see if this asset is already in the assetUsedTable table - if it is, then don't add it again
-                    Dim rowArray() As DataRow = assetUsedTable.Select("GroupTitle = '" & dailyCheckGroupId & "' AND AssetNumber = '" & assetNumStr & "'")
+                    Dim rowArray() As DataRow = assetUsedTable.Select("GroupTitle = '" & dailyCheckGroupId.Replace("'", "''") & "' AND AssetNumber = '" & assetNumStr.Replace("'", "''") & "'")
 
                     ' if no row has been found in the assetUsedTable table for this asset
                     ' then add the asset to the table using the data retrieved from the met database
