@@ -243,7 +243,9 @@ Public Class Charting
         For i = startLoop To endLoop Step stepIncrement
             '--  make sure data is numeric and add value to the series
             If IsNumeric(xValue(i)) And IsNumeric(yValue(i)) Then
-                m_ListViewData.Items.Add(i.ToString, FormatFrequency(Math.Round(Val(xValue(i)), X_ROUNDED_DIGITS)), "")
+                If Not m_ListViewData.Items.ContainsKey(i.ToString) Then
+                    m_ListViewData.Items.Add(i.ToString, FormatFrequency(Math.Round(Val(xValue(i)), X_ROUNDED_DIGITS)), "")
+                End If
                 m_ListViewData.Items.Item(i.ToString).SubItems.Add(Math.Round(Val(yValue(i)), Y_ROUNDED_DIGITS).ToString)
                 j = m_Chart.Series.Item(dataSeriesName).Points.AddXY(Math.Round(Val(xValue(i)), X_ROUNDED_DIGITS), Math.Round(Val(yValue(i)), Y_ROUNDED_DIGITS))
 
@@ -285,7 +287,9 @@ Public Class Charting
         For i = startLoop To endLoop Step stepIncrement
             '  make sure data is numeric and add value to the series
             If IsNumeric(xValue(i)) And IsNumeric(yValue(i)) Then
-                m_ListViewData.Items.Add(i.ToString, FormatFrequency(Math.Round(Val(xValue(i)), X_ROUNDED_DIGITS)), "")
+                If Not m_ListViewData.Items.ContainsKey(i.ToString) Then
+                    m_ListViewData.Items.Add(i.ToString, FormatFrequency(Math.Round(Val(xValue(i)), X_ROUNDED_DIGITS)), "")
+                End If
                 m_ListViewData.Items.Item(i.ToString).SubItems.Add(Math.Round(Val(yValue(i)), Y_ROUNDED_DIGITS).ToString)
                 j = m_Chart.Series.Item(dataSeriesName).Points.AddXY(Math.Round(Val(xValue(i)), X_ROUNDED_DIGITS), Math.Round(Val(yValue(i)), Y_ROUNDED_DIGITS))
 
