@@ -1111,10 +1111,11 @@ Public Class frmDataViewerService
             Else
                 Dim filter As String
                 ' A text filter replaces the list filters on both sources. A row matches when its
-                ' group, test or measurement contains the text, with apostrophes doubled.
-                filter = "[Test Group] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%'" & _
-                         " OR [Test] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%'" & _
-                         " OR [Measurement] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%'"
+                ' group, test or measurement contains the text, with apostrophes doubled and
+                ' brackets, * and % matched as typed.
+                filter = "[Test Group] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%'" & _
+                         " OR [Test] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%'" & _
+                         " OR [Measurement] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%'"
 
                 bndSrcLatestResults.Filter = filter
                 bndSrcAllResults.Filter = filter
@@ -1148,6 +1149,21 @@ Public Class frmDataViewerService
             End If
         End If
     End Sub
+
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
 #End Region ' Filters for All Results Group
 

@@ -395,9 +395,9 @@ Public Class frmSpecsViewer
             ' E.g. the text 50'C gives "[Test Group] LIKE '%50''C%' OR ..." across three columns.
             ' This also discards the check-list filters.
             fn = _
-                "[Test Group] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%' OR " & _
-                "[Test] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%' OR " & _
-                "[Measurement] LIKE '%" & ToolStripTextBoxFilter.Text.Trim.Replace("'", "''") & "%'"
+                "[Test Group] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%' OR " & _
+                "[Test] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%' OR " & _
+                "[Measurement] LIKE '%" & EscapeLikeValue(ToolStripTextBoxFilter.Text.Trim) & "%'"
 
             bndSrcSpecifications.Filter = fn
         End If
@@ -423,5 +423,20 @@ Public Class frmSpecsViewer
             Me.BeginInvoke(New EventHandler(AddressOf ToolStripButtonApply_Click), sender, EventArgs.Empty)
         End If
     End Sub
+
+    Private Function EscapeLikeValue(ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case "'"c
+                    sb.Append("''")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
 End Class
