@@ -743,6 +743,7 @@ Public Class frmDataViewerService
         llString = Nothing
         initial = True
 
+        Try
         Do
             s = mySR.ReadLine
             If Not s Is Nothing Then
@@ -780,7 +781,7 @@ Public Class frmDataViewerService
                             ' holds limits. It must contain SPEC or LIMIT, in any case.
                             If Trim(temp(2)).ToUpper.Contains("SPEC") Or Trim(temp(2)).ToUpper.Contains("LIMIT") Then
                                 ' Determine Upper and Lower limit
-                                If Trim(Split(s, ",")(2)).ToUpper.Contains("LOWER") Then
+                                If Trim(temp(2)).ToUpper.Contains("LOWER") Then
                                     ReDim Preserve llString(rowCnt)
                                     llString(rowCnt) = Trim(Split(s, ",")(2))
                                 Else
@@ -797,9 +798,9 @@ Public Class frmDataViewerService
                                 ' Determine Upper and Lower limit
                                 ReDim Preserve llString(rowCnt)
                                 ReDim Preserve ulString(rowCnt)
-                                ' A third field containing LOWER means field 3 is the lower limit
-                                ' and field 4 the upper. Otherwise the order is reversed.
-                                If Trim(Split(s, ",")(2)).ToUpper.Contains("LOWER") Then
+                                ' A third header field containing LOWER means field 3 is the lower
+                                ' limit and field 4 the upper. Otherwise the order is reversed.
+                                If Trim(temp(2)).ToUpper.Contains("LOWER") Then
                                     llString(rowCnt) = Trim(Split(s, ",")(2))
                                     ulString(rowCnt) = Trim(Split(s, ",")(3))
                                 Else
@@ -822,7 +823,9 @@ Public Class frmDataViewerService
                 rowCnt = rowCnt + 1
             End If
         Loop Until s Is Nothing
-        mySR.Close()
+        Finally
+            mySR.Close()
+        End Try
 
         ' --------------------
         ' Show the chart for the number of columns in the file
