@@ -1146,9 +1146,10 @@ Public Class frmDataViewerService
             ToolStripButtonApply.Checked = True
             ToolStripButtonApply_Click(sender, e)
         Else
-            ' While Apply is on, each key press reapplies the filter.
+            ' While Apply is on, each key press reapplies the filter once the key has reached the
+            ' text.
             If ToolStripButtonApply.Checked = True Then
-                ToolStripButtonApply_Click(sender, e)
+                Me.BeginInvoke(New EventHandler(AddressOf ToolStripButtonApply_Click), sender, EventArgs.Empty)
             End If
         End If
     End Sub
