@@ -1022,6 +1022,18 @@ Public Class frmDataViewer
 
     End Sub
 
+    Private Sub chkLst_ItemCheck(ByVal sender As Object, ByVal e As ItemCheckEventArgs) Handles chkLstTestDesc.ItemCheck, chkLstGroupDesc.ItemCheck
+        ' ItemCheck fires before the check state changes, so the rebuild is queued until after it.
+        ' Only the selected item's toggle is handled; items checked while a list is filled or by
+        ' the select-all boxes are rebuilt elsewhere.
+        If e.Index <> CType(sender, CheckedListBox).SelectedIndex Then Return
+        If sender Is chkLstTestDesc Then
+            Me.BeginInvoke(New EventHandler(AddressOf chkLstTestDesc_SelectedValueChanged), sender, EventArgs.Empty)
+        Else
+            Me.BeginInvoke(New EventHandler(AddressOf chkLstGroupDesc_SelectedValueChanged), sender, EventArgs.Empty)
+        End If
+    End Sub
+
     Private Sub chkLstGroupDesc_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkLstGroupDesc.SelectedValueChanged
         Dim checkedList As String
 
