@@ -582,6 +582,7 @@ Public Class Charting
 
             m_Chart.SaveImage(fileDialog.FileName, imageType)
         End If
+        fileDialog.Dispose()
     End Sub
 
     '--Save Data as CSV Format
@@ -636,6 +637,7 @@ Public Class Charting
                 csvFile = Nothing
             End Try
         End If
+        fileDialog.Dispose()
     End Sub
 
     '--Clear all markers

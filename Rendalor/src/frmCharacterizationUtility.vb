@@ -192,6 +192,7 @@ Friend Class frmCharacterizationUtility
             column.SortMode = DataGridViewColumnSortMode.NotSortable
         Next
         viewer.ShowDialog()
+        viewer.Dispose()
     End Sub
 
     ''' <summary>
