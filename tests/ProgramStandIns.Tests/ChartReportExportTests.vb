@@ -108,6 +108,40 @@ Public Class ChartReportExportTests
     End Sub
 
     <Fact>
+    Public Sub DataViewer_PlotsEachColumnOfAMultiColumnFileAndALimitNamedByItsHeader()
+        Dim file = Path.GetTempFileName()
+        Dim viewer As New frmDataViewer(Nothing)
+        Try
+            ' x and four y columns: one series a column.
+            System.IO.File.WriteAllText(file, "1000,-1,-2,-3,-4" & vbCrLf & "2000,-1.5,-2.5,-3.5,-4.5" & vbCrLf)
+            Invoke(viewer, "PlotMeasurementFile", file, "Gain", "S21")
+            Dim window = Application.OpenForms.OfType(Of frmChart)().Single()
+            Try
+                Dim chart = CType(Member(window, "chartResult"), Chart)
+                Assert.Equal({"Data Series 0", "Data Series 1", "Data Series 2", "Data Series 3"}, chart.Series.Select(Function(x) x.Name).ToArray())
+                Assert.Equal({-4.0, -4.5}, chart.Series("Data Series 3").Points.Select(Function(p) p.YValues(0)).ToArray())
+            Finally
+                window.Close()
+            End Try
+
+            ' A third column whose header names the lower limit.
+            System.IO.File.WriteAllText(file, "Frequency,Gain,Lower Limit" & vbCrLf & "1000,-1.5,-10" & vbCrLf & "2000,-2.5,-12" & vbCrLf)
+            Invoke(viewer, "PlotMeasurementFile", file, "Gain", "S21")
+            window = Application.OpenForms.OfType(Of frmChart)().Single()
+            Try
+                Dim chart = CType(Member(window, "chartResult"), Chart)
+                Assert.Equal({"Y", "Lower Limit"}, chart.Series.Select(Function(x) x.Name).ToArray())
+                Assert.Equal({-10.0, -12.0}, chart.Series("Lower Limit").Points.Select(Function(p) p.YValues(0)).ToArray())
+            Finally
+                window.Close()
+            End Try
+        Finally
+            viewer.Dispose()
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ReportManager_ManufacturingReportShowsItsDataInTheViewer()
         Dim latest As New DataTable("Measurements")
         latest.Columns.Add("TestDescription")
