@@ -129,24 +129,23 @@ Partial Public Class Rendalor_MG36200x
     End Sub
 
     Public Overridable Sub SetCWFreq(ByVal frequency As Decimal, ByVal unit As FrequencyUnit)
-        ' Decimal.ToString follows the current thread culture. The decimal separator written
-        ' into the command therefore depends on that culture, and so does parsing in the Get
-        ' methods.
-        WriteOPC(":SOURce:FREQuency:CW " & frequency.ToString & " " & unit.ToString, 60)
+        ' The number is written with a decimal point whatever the culture. Parsing in the Get
+        ' methods follows the current culture.
+        WriteOPC(":SOURce:FREQuency:CW " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
     End Sub
 
     Public Overridable Sub SetCWFreqNoOPC(ByVal frequency As Decimal, ByVal unit As FrequencyUnit)
         ' Returns without waiting for completion. Poll IsOperationComplete before relying on
         ' the new frequency.
-        Write(":SOURce:FREQuency:CW " & frequency.ToString & " " & unit.ToString)
+        Write(":SOURce:FREQuency:CW " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString)
     End Sub
 
     Public Overridable Sub SetStartFreq(ByVal frequency As Decimal, ByVal unit As FrequencyUnit)
-        WriteOPC(":SOURce:FREQuency:STARt " & frequency.ToString & " " & unit.ToString, 60)
+        WriteOPC(":SOURce:FREQuency:STARt " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
     End Sub
 
     Public Overridable Sub SetStopFreq(ByVal frequency As Decimal, ByVal unit As FrequencyUnit)
-        WriteOPC(":SOURce:FREQuency:STOP " & frequency.ToString & " " & unit.ToString, 60)
+        WriteOPC(":SOURce:FREQuency:STOP " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & unit.ToString, 60)
     End Sub
 
     Public Overridable Sub SetStartStopSweepFreqs(ByVal StartFrequency As Decimal, ByVal StartFreqUnits As InstrumentObject.FrequencyUnit, _

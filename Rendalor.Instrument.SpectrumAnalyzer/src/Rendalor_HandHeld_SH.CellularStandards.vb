@@ -298,7 +298,7 @@ Partial Public Class Rendalor_HandHeld_SH
     ''' after the number.
     ''' </summary>
     Public Overridable Sub WCDMA_SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = 0)
-        Write(":SENSe:FREQuency:CENTer " & frequency.ToString & " " & units.ToString)
+        Write(":SENSe:FREQuency:CENTer " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString)
         ' A centre-frequency change gets a 5 s pause, longer than the other setters.
         Threading.Thread.Sleep(5000)
     End Sub

@@ -85,7 +85,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
         ' The value is sent in the caller's unit, but the readback is compared in Hz, so the
         ' requested value is converted before validation.
-        Me.Write(":SENSe:FREQuency:STARt " & frequency.ToString & " " & units.ToString)
+        Me.Write(":SENSe:FREQuency:STARt " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString)
 
         Dim freqVal As Decimal = ConvertToHertz(frequency, units)
         ValidateQueryResponse(CMD_START_FREQ, freqVal, "Set Start Frequency")
@@ -117,7 +117,7 @@ Partial Public Class Rendalor_HandHeld_SH
     Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz)
 
         ' The value is sent in the caller's unit, but the readback is compared in Hz.
-        Me.Write(":SENSe:FREQuency:STOP " & frequency.ToString & " " & units.ToString)
+        Me.Write(":SENSe:FREQuency:STOP " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString)
 
         Dim freqVal As Decimal = ConvertToHertz(frequency, units)
         ValidateQueryResponse(CMD_STOP_FREQ, freqVal, "Set Stop Frequency")
@@ -149,7 +149,7 @@ Partial Public Class Rendalor_HandHeld_SH
     Public Overrides Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz)
 
         ' The value is sent in the caller's unit, but the readback is compared in Hz.
-        Me.Write(":SENSe:FREQuency:CENTer " & frequency.ToString & " " & units.ToString)
+        Me.Write(":SENSe:FREQuency:CENTer " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString)
 
         Dim freqVal As Decimal = ConvertToHertz(frequency, units)
         ValidateQueryResponse(CMD_CENTER_FREQ, freqVal, "Set Center Frequency")
@@ -181,7 +181,7 @@ Partial Public Class Rendalor_HandHeld_SH
     Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz)
 
         ' The value is sent in the caller's unit, but the readback is compared in Hz.
-        Me.Write(":SENSe:FREQuency:SPAN " & frequency.ToString & " " & units.ToString)
+        Me.Write(":SENSe:FREQuency:SPAN " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString)
 
         Dim freqVal As Decimal = ConvertToHertz(frequency, units)
         ValidateQueryResponse(CMD_FREQ_SPAN, freqVal, "Set Frequency Span")

@@ -1476,7 +1476,7 @@ Public Class Rendalor_Handheld
         ValidateQueryResponse("SENSe:CPRI:BANDwidth", bandWidth, "CPRI Set Bandwidth")
     End Sub
     Public Overridable Sub CPRI_SetFrequencyOffset(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz)
-        Write("SENSe:FREQ:OFFSET " & frequency.ToString & " " & units.ToString)
+        Write("SENSe:FREQ:OFFSET " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString)
         Threading.Thread.Sleep(EMPIRICAL_DELAY)
         ValidateQueryResponse("SENSe:FREQ:OFFSET", frequency, "CPRI Set Frequency offset")
     End Sub

@@ -284,16 +284,16 @@ Public Class Rendalor_MS266xx
     ''' space between them.
     ''' </summary>
     Public Overrides Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(MS266xx_CMD_START_FREQ + " " & frequency.ToString & units.ToString(), 60)
+        WriteOPC(MS266xx_CMD_START_FREQ + " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString(), 60)
     End Sub
     Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(MS266xx_CMD_STOP_FREQ + " " & frequency.ToString & units.ToString(), 60)
+        WriteOPC(MS266xx_CMD_STOP_FREQ + " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString(), 60)
     End Sub
     Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(MS266xx_CMD_FREQ_SPAN + " " & frequency.ToString & units.ToString(), 60)
+        WriteOPC(MS266xx_CMD_FREQ_SPAN + " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString(), 60)
     End Sub
     Public Overrides Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(MS266xx_CMD_CENTER_FREQ + " " & frequency.ToString & units.ToString(), 60)
+        WriteOPC(MS266xx_CMD_CENTER_FREQ + " " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString(), 60)
     End Sub
 #End Region
 
@@ -713,7 +713,7 @@ Public Class Rendalor_MS2830x
 #Region "Frequency Span"
 
     Public Overrides Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString & units.ToString, 60)
+        WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString, 60)
     End Sub
 
 #End Region
@@ -724,7 +724,7 @@ Public Class Rendalor_MS2830x
     ''' Sets the center frequency
     ''' </summary>
     Public Overrides Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString & units.ToString(), 60)
+        WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString(), 60)
     End Sub
 
 #End Region
@@ -751,11 +751,11 @@ Public Class Rendalor_MS2830x
 #Region "Start and Stop Freq"
 
     Public Overrides Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString & units.ToString, 60)
+        WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString, 60)
     End Sub
 
     Public Overrides Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As InstrumentObject.FrequencyUnit = InstrumentObject.FrequencyUnit.Hz)
-        WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString & units.ToString, 60)
+        WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & units.ToString, 60)
     End Sub
 
 #End Region

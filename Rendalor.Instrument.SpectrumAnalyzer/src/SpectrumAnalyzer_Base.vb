@@ -208,7 +208,7 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
     Public Overridable Sub SetStartFreq(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz) Implements ISpectrumAnalyzer.SetStartFreq
         ' The FrequencyUnit name is appended as the suffix. For example,
         ' SetStartFreq(2400000000) sends ":SENSe:FREQuency:STARt 2400000000 Hz".
-        WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString() & " " & units.ToString(), 60)
+        WriteOPC(":SENSe:FREQuency:STARt " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString(), 60)
     End Sub
 
     ' Implements ISpectrumAnalyzer.GetStartFreq
@@ -226,7 +226,7 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
 
     'Implements ISpectrumAnalyzer.SetStopFreq
     Public Overridable Sub SetStopFreq(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz) Implements ISpectrumAnalyzer.SetStopFreq
-        WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString() & " " & units.ToString(), 60)
+        WriteOPC(":SENSe:FREQuency:STOP " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString(), 60)
     End Sub
 
     'Implements ISpectrumAnalyzer.GetStopFreq
@@ -243,7 +243,7 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
 
     'Implements ISpectrumAnalyzer.SetFreqSpan
     Public Overridable Sub SetFreqSpan(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz) Implements ISpectrumAnalyzer.SetFreqSpan
-        WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString() & " " & units.ToString(), 60)
+        WriteOPC(":SENSe:FREQuency:SPAN " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString(), 60)
     End Sub
 
     'Implements ISpectrumAnalyzer.GetFreqSpan
@@ -260,7 +260,7 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
 
     'Implements ISpectrumAnalyzer.SetCenterFreq
     Public Overridable Sub SetCenterFreq(ByVal frequency As Decimal, Optional ByVal units As FrequencyUnit = FrequencyUnit.Hz) Implements ISpectrumAnalyzer.SetCenterFreq
-        WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString() & " " & units.ToString(), 60)
+        WriteOPC(":SENSe:FREQuency:CENTer " & frequency.ToString(System.Globalization.CultureInfo.InvariantCulture) & " " & units.ToString(), 60)
     End Sub
 
     'Implements ISpectrumAnalyzer.GetCenterFreq
