@@ -1,5 +1,4 @@
 Imports System.Data.Common
-Imports System.Globalization
 
 Partial Public Class Transaction
 
@@ -35,7 +34,7 @@ Partial Public Class Transaction
                 If IsDBNull(row.Item(fieldName)) Then
                     where &= " IS NULL "
                 ElseIf row(i).GetType Is GetType(DateTime) Then
-                    where &= " = '" & CType(row.Item(fieldName), DateTime).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'"
+                    where &= " = '" & CType(row.Item(fieldName), DateTime).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
                 ElseIf row(i).GetType Is GetType(String) Then
                     where &= " = '" & row.Item(fieldName).Replace("'", "''") & "'"
                 ElseIf row(i).GetType Is GetType(Boolean) Then
@@ -47,7 +46,7 @@ Partial Public Class Transaction
                 ElseIf row(i).GetType Is GetType(Byte()) Then
                     where &= " is not null "
                 Else
-                    where &= " = " & Convert.ToString(row.Item(fieldName), CultureInfo.InvariantCulture)
+                    where &= " = " & Convert.ToString(row.Item(fieldName), System.Globalization.CultureInfo.InvariantCulture)
                 End If
             End If
         Next
@@ -95,7 +94,7 @@ Partial Public Class Transaction
         If IsDBNull(obj) Then
             Return column & "= null"
         ElseIf obj.GetType Is GetType(DateTime) Then
-            Return column & "= '" & CType(obj, DateTime).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'"
+            Return column & "= '" & CType(obj, DateTime).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
         ElseIf obj.GetType Is GetType(String) Then
             Return column & "= '" & obj.ToString.Replace("'", "''") & "'"
         ElseIf obj.GetType Is GetType(Boolean) Then
@@ -105,7 +104,7 @@ Partial Public Class Transaction
                 Return column & "= 0"
             End If
         End If
-        Return column & "=" & Convert.ToString(obj, CultureInfo.InvariantCulture)
+        Return column & "=" & Convert.ToString(obj, System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
     Public Shared Function AreTablesSame(ByVal table1 As DataTable, ByVal table2 As DataTable, ByVal ignoreFields As List(Of String), Optional ByRef diffString As String = "") As Boolean

@@ -1,6 +1,5 @@
 Imports Rendalor.Instrument
 Imports System.Threading
-Imports System.Globalization
 Partial Public Class Rendalor_HandHeld_SH
     Inherits SpectrumAnalyzer_Base
 
@@ -262,7 +261,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
         ' The frequency is formatted with the invariant culture, so a period is always sent
         ' as the decimal separator.
-        Write("DEBug:TG:NCO:FREQuency " & freqInHz.ToString(CultureInfo.InvariantCulture))
+        Write("DEBug:TG:NCO:FREQuency " & freqInHz.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         ValidateQueryResponse("DEBug:TG:NCO:FREQuency", freqInHz, "Set TG NCO Frequency")
 
