@@ -1173,19 +1173,4 @@ Public Class frmDataViewer
         End If
     End Sub
 
-    Private Function EscapeLikeValue(ByVal value As String) As String
-        Dim sb As New StringBuilder()
-        For Each c As Char In value
-            Select Case c
-                Case "["c, "]"c, "*"c, "%"c
-                    sb.Append("[").Append(c).Append("]")
-                Case "'"c
-                    sb.Append("''")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
 End Class

@@ -1166,21 +1166,6 @@ Public Class frmDataViewerService
         End If
     End Sub
 
-    Private Function EscapeLikeValue(ByVal value As String) As String
-        Dim sb As New System.Text.StringBuilder()
-        For Each c As Char In value
-            Select Case c
-                Case "["c, "]"c, "*"c, "%"c
-                    sb.Append("[").Append(c).Append("]")
-                Case "'"c
-                    sb.Append("''")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
 #End Region ' Filters for All Results Group
 
 End Class

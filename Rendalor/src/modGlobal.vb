@@ -630,4 +630,20 @@ Public Module modGlobal
 
 #End Region
 
+  ''' <summary>Escapes a value for a DataView LIKE filter: [ ] * % are bracketed, quotes doubled.</summary>
+  Friend Function EscapeLikeValue(ByVal value As String) As String
+    Dim sb As New System.Text.StringBuilder()
+    For Each c As Char In value
+      Select Case c
+        Case "["c, "]"c, "*"c, "%"c
+          sb.Append("[").Append(c).Append("]")
+        Case "'"c
+          sb.Append("''")
+        Case Else
+          sb.Append(c)
+      End Select
+    Next
+    Return sb.ToString()
+  End Function
+
 End Module
