@@ -1587,7 +1587,7 @@ Public Class InstrumentObject
                 Exit Sub
             Else
                 Read(responseString)
-                responseNumeric = CDbl(responseString)
+                responseNumeric = Convert.ToDouble(responseString, System.Globalization.CultureInfo.InvariantCulture)
             End If
         Catch ex As Exception
             Throw New InstrumentException("Failed to convert response string (" &
@@ -1823,7 +1823,7 @@ Public Class InstrumentObject
                 Exit Sub
             Else
                 Query(command, responseString)
-                responseNumeric = CDbl(responseString)
+                responseNumeric = Convert.ToDouble(responseString, System.Globalization.CultureInfo.InvariantCulture)
             End If
         Catch ex As Exception
             Throw New InstrumentException("Failed to convert response string (" &
@@ -2036,7 +2036,7 @@ Public Class InstrumentObject
             Else
                 Dim sResponseString As String = String.Empty
                 QueryOPC(command, sResponseString, timeoutInSeconds)
-                responseNumeric = CDbl(sResponseString)
+                responseNumeric = Convert.ToDouble(sResponseString, System.Globalization.CultureInfo.InvariantCulture)
             End If
         Catch ex As Exception
             Throw
@@ -2259,7 +2259,7 @@ Public Class InstrumentObject
         Dim got As Boolean
         Dim returnValue As Double
 
-        got = Double.TryParse(inputString, System.Globalization.NumberStyles.Any, Nothing, returnValue)
+        got = Double.TryParse(inputString, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, returnValue)
 
         If got Then
             Return returnValue
@@ -2279,11 +2279,10 @@ Public Class InstrumentObject
         Dim got As Boolean
         Dim returnValue As Decimal
 
-        ' NumberStyles.Any with no provider parses in the current culture and accepts
-        ' exponents, signs, currency symbols and parenthesised negatives. For example,
-        ' "+1.00000E+01" gives 10 and "(5)" gives -5. With a comma decimal separator, "1.5" is
-        ' read with "." as a group separator and gives 15.
-        got = Decimal.TryParse(inputString, System.Globalization.NumberStyles.Any, Nothing, returnValue)
+        ' NumberStyles.Any with the invariant culture accepts exponents, signs, currency symbols
+        ' and parenthesised negatives, and reads "." as the decimal point whatever the PC's
+        ' culture. For example, "+1.00000E+01" gives 10 and "(5)" gives -5.
+        got = Decimal.TryParse(inputString, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, returnValue)
 
         If got Then
             Return returnValue
@@ -2305,7 +2304,7 @@ Public Class InstrumentObject
 
         ' Integral parsing with AllowDecimalPoint only succeeds when the fraction is zero. For
         ' example, "1.0" gives 1 while "1.5" fails.
-        got = Long.TryParse(inputString, System.Globalization.NumberStyles.Any, Nothing, returnValue)
+        got = Long.TryParse(inputString, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, returnValue)
 
         If got Then
             Return returnValue
@@ -2326,7 +2325,7 @@ Public Class InstrumentObject
         End If
         Dim Result As Integer
         Dim Parameters As String
-        If Not Integer.TryParse(stringResult, System.Globalization.NumberStyles.Any, Nothing, Result) Then
+        If Not Integer.TryParse(stringResult, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Result) Then
             Throw New InstrumentException("Failed to " + methodDescription + " (Invalid response received: " + stringResult + ")", scpiCommand)
         End If
         If Result <> expectedResult Then
@@ -2345,7 +2344,7 @@ Public Class InstrumentObject
         End If
         Dim Result As Long
         Dim Parameters As String
-        If Not Long.TryParse(stringResult, System.Globalization.NumberStyles.Any, Nothing, Result) Then
+        If Not Long.TryParse(stringResult, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Result) Then
             Throw New InstrumentException("Failed to " + methodDescription + " (Invalid response received: " + stringResult + ")", scpiCommand)
         End If
         If Result <> expectedResult Then
@@ -2363,7 +2362,7 @@ Public Class InstrumentObject
         End If
         Dim Result As Decimal
         Dim Parameters As String
-        If Not Decimal.TryParse(stringResult, System.Globalization.NumberStyles.Any, Nothing, Result) Then
+        If Not Decimal.TryParse(stringResult, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Result) Then
             Throw New InstrumentException("Failed to " + methodDescription + " (Invalid response received: " + stringResult + ")", scpiCommand)
         End If
         If Result <> expectedResult Then
@@ -2382,7 +2381,7 @@ Public Class InstrumentObject
         End If
         Dim Result As Single
         Dim Parameters As String
-        If Not Single.TryParse(stringResult, System.Globalization.NumberStyles.Any, Nothing, Result) Then
+        If Not Single.TryParse(stringResult, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Result) Then
             Throw New InstrumentException("Failed to " + methodDescription + " (Invalid response received: " + stringResult + ")", scpiCommand)
         End If
         ' Floating values must match exactly after parsing, with no tolerance.
@@ -2401,7 +2400,7 @@ Public Class InstrumentObject
         End If
         Dim Result As Double
         Dim Parameters As String
-        If Not Double.TryParse(stringResult, System.Globalization.NumberStyles.Any, Nothing, Result) Then
+        If Not Double.TryParse(stringResult, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Result) Then
             Throw New InstrumentException("Failed to " + methodDescription + " (Invalid response received: " + stringResult + ")", scpiCommand)
         End If
         If Result <> expectedResult Then
