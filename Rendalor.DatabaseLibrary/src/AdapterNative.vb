@@ -901,17 +901,20 @@ Partial Public Class Adapter
         Dim moveDecimal As Integer
 
         Dim uncertaintyToStr As String = uncertainty.Trim
-        ' An empty or zero uncertainty returns the result unformatted. OrElse keeps an empty
-        ' string from reaching Decimal.Parse. Text that is not a decimal number throws out
-        ' of this function.
-        If uncertaintyToStr = String.Empty OrElse Decimal.Parse(uncertaintyToStr, Globalization.NumberStyles.Number Or Globalization.NumberStyles.AllowExponent) = 0 Then
+        ' An empty or zero uncertainty returns the result unformatted. Text that is not a
+        ' decimal number throws out of this function.
+        If uncertaintyToStr = String.Empty Then
+            Return result.ToString
+        End If
+        Dim uncertaintyValue As Decimal = Decimal.Parse(uncertaintyToStr, Globalization.NumberStyles.Number Or Globalization.NumberStyles.AllowExponent)
+        If uncertaintyValue = 0 Then
             Return result.ToString
         End If
 
         ' Uncertainty Format EXP.VALUE
         ' 1.0 3... 4.2e-03... 6.7987e01
-        moveDecimal = CInt(Math.Floor(Math.Log10(Convert.ToDouble(Decimal.Parse(uncertaintyToStr, Globalization.NumberStyles.Number Or Globalization.NumberStyles.AllowExponent)))))
-        Dim uncertaintyText As String = Decimal.Parse(uncertaintyToStr, Globalization.NumberStyles.Number Or Globalization.NumberStyles.AllowExponent).ToString(Globalization.CultureInfo.InvariantCulture)
+        moveDecimal = CInt(Math.Floor(Math.Log10(Convert.ToDouble(uncertaintyValue))))
+        Dim uncertaintyText As String = uncertaintyValue.ToString(Globalization.CultureInfo.InvariantCulture)
         moveDecimal = -(moveDecimal - 1)
 
         ' The uncertainty value defines the result's required precision 
