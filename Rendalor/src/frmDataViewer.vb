@@ -1153,9 +1153,9 @@ Public Class frmDataViewer
     End Sub
 
     Private Sub ToolStripTextBoxFilter_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ToolStripTextBoxFilter.KeyPress
-        ' KeyPress is raised before the typed character reaches the text box, so a re-filter here
-        ' uses the text as it was before this key; TextChanged below filters again on the full
-        ' text. Enter (character 13) turns the Apply toggle on and filters. Any
+        ' KeyPress is raised before the typed character reaches the text box, so a re-filter is
+        ' queued until the key has reached the text. Enter (character 13) turns the Apply toggle
+        ' on and filters. Any
         ' other key re-filters only while the toggle is already on.
         If Asc(e.KeyChar) = 13 Then
             ToolStripButtonApply.Checked = True
@@ -1163,13 +1163,7 @@ Public Class frmDataViewer
             Call ToolStripButtonApply_Click(sender, e)
         ElseIf ToolStripButtonApply.Checked = True Then
 
-            Call ToolStripButtonApply_Click(sender, e)
-        End If
-    End Sub
-
-    Private Sub ToolStripTextBoxFilter_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripTextBoxFilter.TextChanged
-        If ToolStripButtonApply.Checked = True Then
-            Call ToolStripButtonApply_Click(sender, e)
+            Me.BeginInvoke(New EventHandler(AddressOf ToolStripButtonApply_Click), sender, EventArgs.Empty)
         End If
     End Sub
 
