@@ -470,7 +470,7 @@ Partial Public Class Transaction
             Disconnect(cnn)
         End Try
 
-        Return True
+        Return bSuccess
     End Function
 
 End Class

@@ -369,4 +369,20 @@ Public Class BuilderJobsTests
         Assert.Contains("INSERT INTO  Specifications", File.ReadAllText(log))
         File.Delete(log)
     End Sub
+
+    <Fact>
+    Public Sub ReSequenceTestsAsInATE_FailsWhenServiceTestsLackTheirType()
+        Dim db = Seed(withProduct:=False)
+        Dim answer As New Timer With {.Interval = 50}
+        AddHandler answer.Tick, Sub()
+                                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                        box.DialogResult = DialogResult.OK
+                                    Next
+                                End Sub
+        answer.Start()
+
+        Assert.False(_server.NewTransaction(db).ReSequenceTestsAsInATE("MS46A", Adapter.StationType.Service))
+
+        answer.Dispose()
+    End Sub
 End Class
