@@ -313,6 +313,17 @@ Public Class BuilderJobsTests
     End Sub
 
     <Fact>
+    Public Sub FixTestSequenceSQLToSQL_KeepsTheOrderWhenTheSourceHasNoTestsForTheStation()
+        Dim db = Seed(withProduct:=False)
+        _server.NewTransaction(db).UpdateRecordInTable("ModelSpecsJoin", "ProductionTest=0", "ModelID=2")
+
+        Assert.True(_builder.FixTestSequenceSQLToSQL(_server.Source, db, _server.Source, db, "MS46B", "MS46A", True, False, False, False, _user, _password),
+                    String.Join(vbLf, _errors))
+
+        Assert.Equal({"Return Loss|0|True|1", "Insertion Loss|-10|True|2"}, Rows(db, String.Format(SpecsOfModel, "MS46A")))
+    End Sub
+
+    <Fact>
     Public Sub MergeTestsSQLToSQL_CopiesUnmatchedTestsIntoAFreshModel()
         Dim source = Seed(withProduct:=False)
         Dim dest = Seed(withProduct:=False)
