@@ -248,4 +248,13 @@ Public Class AdapterJobsTests
         Assert.False(_adapter.GetTableColumnSchema(table, "NoSuchTable"))
         Assert.Contains(_errors, Function(e) e.Contains("NoSuchTable"))
     End Sub
+
+    <Fact>
+    Public Sub TransactionWithLogging_InsertReturnsZeroWhenTheServerIsGone()
+        Dim server As New StandInServer()
+        Dim logging As New TransactionWithLogging(server.Source, StandInServer.Database, StandInServer.User, StandInServer.Password)
+        server.Dispose()
+
+        Assert.Equal(0, logging.InsertRecordToTable("Models", "ModelDescription", "'MS46A'"))
+    End Sub
 End Class
