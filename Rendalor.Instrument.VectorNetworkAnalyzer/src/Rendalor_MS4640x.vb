@@ -12,14 +12,13 @@ Public Class Rendalor_MS4640x
 #Region " CONST "
 
     ''' <summary>
-    ''' IEEE 488.2 status byte bit 4, Message Available. SendQueryMAVCommand polls for it before
-    ''' reading.
+    ''' IEEE 488.2 status byte bit 4, Message Available. SendQueryMAVCommand and SendQueryOPCCommand
+    ''' poll for it before reading.
     ''' </summary>
     Private Const MAV_BIT As Integer = 16
     ''' <summary>
     ''' Mask for bit 0. SendWriteOPCCommand tests it against the Standard Event Status Register,
-    ''' where IEEE 488.2 places Operation Complete. SendQueryOPCCommand tests it against the status
-    ''' byte.
+    ''' where IEEE 488.2 places Operation Complete.
     ''' </summary>
     Private Const OPC_BIT As Integer = 1
 
@@ -961,15 +960,15 @@ Public Class Rendalor_MS4640x
     End Sub
 
     ''' <summary>
-    ''' Sends ASCII command to the device and waits for the response, using OPC to synch.
+    ''' Sends ASCII command to the device and waits for the response, on GPIB waiting for the status byte's MAV bit.
     ''' </summary>
     ''' <param name="command">Specifies a command to be sent to the instrument.</param>
     ''' <param name="responseString">Specifies response message from the instrument after sending a query command.</param>
     ''' <remarks></remarks>
     ''' <exception cref="InstrumentException">Thrown when communication errors occured.</exception>
     Public Sub SendQueryOPCCommand(ByVal command As String, ByRef responseString As String) Implements IInstrument.SendQueryOPCCommand
-        ' On GPIB this writes the command, polls the status byte, and reads only once bit 0
-        ' (OPC_BIT, value 1) of the status byte is set. Every other interface type skips the
+        ' On GPIB this writes the command, polls the status byte, and reads only once bit 4
+        ' (MAV_BIT, value 16, Message Available) of the status byte is set. Every other interface type skips the
         ' polling and does a plain write then read, so no completion wait happens there.
         Dim statusByte As Integer
         responseString = String.Empty
@@ -981,12 +980,12 @@ Public Class Rendalor_MS4640x
 
         Call Me.SendWriteCommand(command)
 
-        'Loop until OPC bit is detected
+        'Loop until MAV bit is detected: the reply is queued (bit 0 of the status byte is not Operation Complete)
         Do
             ' The poll has no delay and no count limit, and the method returns only after the bit
             ' is seen. The read below never starts before that.
             Call Me.GetStatusByte(statusByte)
-        Loop Until (statusByte And OPC_BIT) = OPC_BIT
+        Loop Until (statusByte And MAV_BIT) = MAV_BIT
 
         Call Me.SendReadCommand(responseString)
 
