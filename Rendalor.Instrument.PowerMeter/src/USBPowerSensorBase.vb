@@ -50,7 +50,8 @@ Imports System.Runtime.InteropServices
         Dim mReadBack As String = String.Empty
 
         Try
-            mReadBack = CStr(Me.GetChannelReading())
+            Me.Write("PWR?\n")
+            Me.Read(mReadBack)
             Dim vals() As String = Split(mReadBack, ",")
             Dim pwr As Decimal = ConvertStringToDecimal(vals(0).Trim())
             Return pwr
@@ -454,9 +455,10 @@ Imports System.Runtime.InteropServices
         Dim mReadBack As String = String.Empty
 
         Try
-            mReadBack = CStr(Me.GetChannelReading())
+            Me.Write("PWR?\n")
+            Me.Read(mReadBack)
             Dim vals() As String = Split(mReadBack, ",")
-            ' Takes the second comma-separated field of the reading text; with no comma the index
+            ' Takes the second comma-separated field of the PWR? reply; with no comma the index
             ' error is rethrown as the reverse-reading failure.
             Dim pwr As Decimal = ConvertStringToDecimal(vals(1).Trim())
             Return pwr

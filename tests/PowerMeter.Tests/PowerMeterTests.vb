@@ -50,6 +50,17 @@ Public Class PowerMeterTests
         End Try
     End Sub
 
+    ' A two-channel reading is one reply, "forward,reverse".
+    <Fact>
+    Public Sub UsbSensorSplitsForwardAndReverseFromOneReading()
+        Dim sensor As New Rendalor_MA24208A(InstrumentObject.HWInterfaceType.Usb, "USB0::0x0B5B::0xFFF9::1234::0::INSTR")
+        sensor.OpenSession(60000, True)
+        sensor.SimulationStringResponse = "-12.5,-30.25"
+        Assert.Equal(-30.25D, sensor.GetReverseChannelReading())
+        Assert.Equal(-12.5D, sensor.GetForwardChannelReading())
+        sensor.CloseSession()
+    End Sub
+
     <Fact>
     Public Sub UsbSensorOpensAgainAfterClose()
         Dim sensor As IUSBSensor = New USBSensorFactory().CreateIInstrument("MA24106A", InstrumentObject.HWInterfaceType.Usb, "USB0::0x0B5B::0xFFF9::1234::0::INSTR")
