@@ -134,7 +134,8 @@ Public Class VectorSignalGenerator_Base
 
     ''' <summary>
     ''' Switches to the load-pattern screen and asks about the pattern. The reply then decides
-    ''' what happens. EXIST selects the pattern. ENABLE loads it and then selects it.
+    ''' what happens. EXIST selects the pattern. ENABLE loads it, waits up to the session timeout
+    ''' for EXIST (else throws InstrumentTimeoutException) and then selects it.
     ''' DELETE_PATTERN clears all patterns and asks again. Any other reply throws. The screen
     ''' goes back to BB_TOP only when no exception is thrown.
     ''' </summary>
@@ -158,12 +159,16 @@ Public Class VectorSignalGenerator_Base
             Me.WriteOPC("PAT " & param.MemorySource & ",'" & param.PackageName & "','" & param.PatternName & "'", 60)
         ElseIf (strResponse.ToUpper.Trim = "ENABLE") Then
             Me.WriteOPC("LDPAT " & param.MemorySource & ",'" & param.PackageName & "','" & param.PatternName & "'", 20)
-            ' Polls every 2 s and leaves the loop only when the reply is EXIST.
+            ' Polls every 2 s until the reply is EXIST, for at most the session timeout.
+            Dim timer As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
             Do
                 System.Threading.Thread.Sleep(2000)
                 strResponse = ""
                 Me.QueryOPC("LDPAT? " & param.MemorySource & ",'" & param.PackageName & "','" & param.PatternName & "'", strResponse, 20)
-            Loop Until strResponse.ToUpper.Trim = "EXIST"
+            Loop Until strResponse.ToUpper.Trim = "EXIST" Or timer.ElapsedMilliseconds > Me.Timeout
+            If strResponse.ToUpper.Trim <> "EXIST" Then
+                Throw New InstrumentTimeoutException(param.PatternName & " pattern load timed out." & vbCrLf & "Response = " & strResponse, "LDPAT?")
+            End If
             Me.WriteOPC("PAT " & param.MemorySource & ",'" & param.PackageName & "','" & param.PatternName & "'", 60)
         ElseIf strResponse.ToUpper.Trim = "NO_PATTERN_HDD" Then
             ' The raw reply is included in the exception message. The command name is passed

@@ -71,6 +71,20 @@ Public Class SignalGeneratorFactoryTests
         End Using
     End Sub
 
+    ' A pattern whose load never reports EXIST ends in a timeout after the session timeout.
+    <Fact>
+    Public Sub PatternLoadThatNeverExistsTimesOut()
+        Using device As New FakeInstrument("Rendalor,MG3700A,SN1,V1.00")
+            device.Replies("LDPAT? WMA,'PKG','PAT'") = "ENABLE"
+            Dim generator = VectorSignalGeneratorFactory.Create(VectorSignalGeneratorFactory.ModelNumber.Rendalor_MG3700x, InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port)
+            generator.OpenSession(2000)
+            Dim load = Threading.Tasks.Task.Run(Sub() generator.SetModulationPattern(New VectorSignalGenerator_Base.PatternParameter With {.MemorySource = "WMA", .PackageName = "PKG", .PatternName = "PAT"}))
+            Dim ex = Assert.Throws(Of AggregateException)(Function() load.Wait(20000))
+            Assert.IsType(Of InstrumentTimeoutException)(ex.InnerException)
+            generator.CloseSession()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub HandheldSetsLmrPatternByName()
         Using device As New FakeInstrument("Rendalor,S412E,SN1,V2.00")
