@@ -501,7 +501,7 @@ Partial Public Class Rendalor_HandHeld_SH
             info.Batt1Installed = CType(responseArray(1), Integer)
             info.Batt1Fault = CType(responseArray(2), Integer)
             info.Batt1Charging = CType(responseArray(3), Integer)
-            info.PercentChargeRemaining2 = CType(responseArray(4), Integer)
+            info.PercentChargeRemaining1 = CType(responseArray(4), Integer)
 
             info.Batt2Installed = CType(responseArray(5), Integer)
             info.Batt2Fault = CType(responseArray(6), Integer)

@@ -54,4 +54,14 @@ Public Class HandheldSpectrumAnalyzerTests
         Assert.Equal(1007D, result.Frequency(7))
         Assert.False(result.OverallPass)
     End Sub
+
+    <Fact>
+    Public Sub BatteryInfoReportsEachBatterysCharge()
+        Dim analyzer As New ScriptedHandHeld()
+        analyzer.Replies(":SENSe:BASe:BATTeryinfo?") = "<PW> 1, 1, 0, 0, 80, 1, 0, 0, 40"
+        Dim info As New Rendalor_HandHeld_SH.BatteryInformationSonic()
+        Assert.True(analyzer.GetBatteryInfoSonic(info))
+        Assert.Equal(80, info.PercentChargeRemaining1)
+        Assert.Equal(40, info.PercentChargeRemaining2)
+    End Sub
 End Class
