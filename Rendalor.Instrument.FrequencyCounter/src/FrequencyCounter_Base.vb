@@ -343,15 +343,22 @@ Public Class FrequencyCounter_Base
         ' here.
         Write(":INIT:CONT ON")
         Dim strStatByteVal As String = String.Empty
+        Dim readAttempts As Integer = 0
         Do
             ' DoEvents keeps a Windows Forms caller responsive during the 500 ms polls. Val
-            ' turns a non-numeric reply into 0, which keeps the loop going.
+            ' turns a non-numeric reply into 0, which keeps the loop going. After 121 polls,
+            ' about 60.5 s, the call throws, as the MF2400x statistics getters do.
             System.Threading.Thread.Sleep(500)
             System.Windows.Forms.Application.DoEvents()
             ' 192 = 128 (operation summary, enabled by *SRE 128) + 64 (the IEEE 488.2 request
-            ' service summary bit).
+            ' service summary bit); other status bits set alongside them are ignored.
             Query("*STB?", strStatByteVal)
-        Loop Until (Val(strStatByteVal) = 192.0#)
+            readAttempts = readAttempts + 1
+        Loop Until ((CInt(Val(strStatByteVal)) And 192) = 192) Or readAttempts > 120
+
+        If (CInt(Val(strStatByteVal)) And 192) <> 192 Then
+            Throw New InstrumentException("Statistic measurement did not complete", "*STB?")
+        End If
     End Sub
 #End Region
 

@@ -14,4 +14,19 @@ Public Class FrequencyCounterTests
         Assert.InRange(freq, 10D, 20000000000D)
         counter.CloseSession()
     End Sub
+
+    ' The statistics wait ends on the operation summary bits even when another status bit is set.
+    <Fact>
+    Public Sub StatisticWaitIgnoresOtherStatusBits()
+        Using device As New FakeInstrument("Agilent,53181A,SN1,1.0")
+            device.Replies("*STB?") = "196"
+            device.Replies(":CALC3:DATA?") = "1000.5"
+            Dim counter = FrequencyCounterFactory.Create(FrequencyCounterFactory.ModelNumber.Agilent_53181x, Rendalor.Instrument.InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port)
+            counter.OpenSession(2000)
+            Dim read = Threading.Tasks.Task.Run(Function() counter.GetStatisticalMax())
+            Assert.True(read.Wait(10000))
+            Assert.Equal(1000.5D, read.Result)
+            counter.CloseSession()
+        End Using
+    End Sub
 End Class
