@@ -421,4 +421,24 @@ Public Class TestingJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UpdateChart_AnUpperLimitOf999WithALowerLimitDrawsNoUpperLimitLine()
+        Using dut As New FakeDut(DutAnswers())
+            RunningProgram.Run(
+                Sub(program)
+                    SetMode("Service")
+                    AddServiceTest(program, "VersionCheck", "SWVersionCheck", "")
+                    StartSession(program, dut)
+                    Dim devStatus = CType(program.Field("tabDevices"), TabControl).SelectedTab.Controls(0)
+                    Dim chart = CType(RunningProgram.FieldOf(devStatus, "chartResult"), DataVisualization.Charting.Chart)
+
+                    ' 999 is the "no upper limit" value; the lower limit is real.
+                    Call New ExecutiveInteraction().UpdateChart(DutKey, "S21", {1000000.0, 2000000.0}, {-20.0, -25.0}, {999.0, 999.0}, {-30.0, -30.0})
+
+                    Assert.Null(chart.Series.FindByName("Upper Limit"))
+                    Assert.Equal(-30.0, chart.Series("Lower Limit").Points(1).YValues(0))
+                End Sub)
+        End Using
+    End Sub
+
 End Class

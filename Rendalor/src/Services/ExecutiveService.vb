@@ -212,7 +212,8 @@ Namespace Services
                 argsToUpdateChart(3) = "Upper Limit"
                 If xValue.Length = 1 And yValue.Length = 1 And upperLimit.Length > 0 Then
                     argsToUpdateChart(4) = upperLimit(0)
-                Else
+                ElseIf upperLimit.Length = 0 OrElse upperLimit(0) <> 999 Then
+                    ' A 999 array (no upper limit) leaves the slot Nothing, so no limit line is drawn.
                     argsToUpdateChart(4) = upperLimit
                 End If
             End If
@@ -266,7 +267,8 @@ Namespace Services
                 argsToUpdateChart(3) = "Upper Limit"
                 If xValue.Length = 1 And yValue.Length = 1 And upperLimit.Length > 0 Then
                     argsToUpdateChart(4) = upperLimit(0)
-                Else
+                ElseIf upperLimit.Length = 0 OrElse upperLimit(0) <> 999 Then
+                    ' A 999 array (no upper limit) leaves the slot Nothing, so no limit line is drawn.
                     argsToUpdateChart(4) = upperLimit
                 End If
             End If
