@@ -3551,10 +3551,10 @@ namespace InstrumentDrivers
             public static extern int SetShortXStandardSerialNumber(System.Runtime.InteropServices.HandleRef Instrument_Handle, int Channel, int Sel_Port, int Short_Standard, string Serial_Number);
 
             [System.Runtime.InteropServices.DllImport("nornelia_32.dll", EntryPoint = "nornelia_GetThruLineImpedance", CallingConvention = System.Runtime.InteropServices.CallingConvention.StdCall)]
-            public static extern int GetThruLineImpedance(System.Runtime.InteropServices.HandleRef Instrument_Handle, int Channel, int Sel_Port, double Impedance);
+            public static extern int GetThruLineImpedance(System.Runtime.InteropServices.HandleRef Instrument_Handle, int Channel, int Sel_Port, out double Impedance);
 
             [System.Runtime.InteropServices.DllImport("nornelia_32.dll", EntryPoint = "nornelia_SetThruLineImpedance", CallingConvention = System.Runtime.InteropServices.CallingConvention.StdCall)]
-            public static extern int SetThruLineImpedance(System.Runtime.InteropServices.HandleRef Instrument_Handle, int Channel, int Sel_Port, out double Impedance);
+            public static extern int SetThruLineImpedance(System.Runtime.InteropServices.HandleRef Instrument_Handle, int Channel, int Sel_Port, double Impedance);
 
             [System.Runtime.InteropServices.DllImport("nornelia_32.dll", EntryPoint = "nornelia_GetThruLineReciprocalState", CallingConvention = System.Runtime.InteropServices.CallingConvention.StdCall)]
             public static extern int GetThruLineReciprocalState(System.Runtime.InteropServices.HandleRef Instrument_Handle, int Channel, int Sel_Port, out int State);

@@ -838,16 +838,16 @@ namespace InstrumentDrivers
       return retval;
     }
 
-    public int GetThruLineImpedance(int Channel, int Sel_Port, double Impedance)
+    public int GetThruLineImpedance(int Channel, int Sel_Port, out double Impedance)
     {
-      int retval = PInvoke.GetThruLineImpedance(_handle, Channel, Sel_Port, Impedance);
+      int retval = PInvoke.GetThruLineImpedance(_handle, Channel, Sel_Port, out Impedance);
       PInvoke.TestForError(_handle, retval);
       return retval;
     }
 
-    public int SetThruLineImpedance(int Channel, int Sel_Port, out double Impedance)
+    public int SetThruLineImpedance(int Channel, int Sel_Port, double Impedance)
     {
-      int retval = PInvoke.SetThruLineImpedance(_handle, Channel, Sel_Port, out Impedance);
+      int retval = PInvoke.SetThruLineImpedance(_handle, Channel, Sel_Port, Impedance);
       PInvoke.TestForError(_handle, retval);
       return retval;
     }
