@@ -4595,7 +4595,7 @@ namespace InstrumentDrivers
             public static extern int writeArbitraryBlock(System.Runtime.InteropServices.HandleRef Instrument_Handle, string Cmd, string Buf, int Element_Size, int Count, ushort Ascii, out int Num_Bytes_Written);
 
             [System.Runtime.InteropServices.DllImport("nornelia_32.dll", EntryPoint = "nornelia_readArbitraryBlock", CallingConvention = System.Runtime.InteropServices.CallingConvention.StdCall)]
-            public static extern int readArbitraryBlock(System.Runtime.InteropServices.HandleRef Instrument_Handle, string Buf, int Element_Size, int Count, ushort Ascii, out int Num_Bytes_Read);
+            public static extern int readArbitraryBlock(System.Runtime.InteropServices.HandleRef Instrument_Handle, [System.Runtime.InteropServices.Out] byte[] Buf, int Element_Size, int Count, ushort Ascii, out int Num_Bytes_Read);
 
             [System.Runtime.InteropServices.DllImport("nornelia_32.dll", EntryPoint = "nornelia_writeArbitraryBlockFromFile", CallingConvention = System.Runtime.InteropServices.CallingConvention.StdCall)]
             public static extern int writeArbitraryBlockFromFile(System.Runtime.InteropServices.HandleRef Instrument_Handle, string Cmd, string Filename, ushort Ascii, out int Num_Bytes_Written);

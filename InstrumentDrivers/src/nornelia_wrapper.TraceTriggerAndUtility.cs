@@ -554,11 +554,10 @@ namespace InstrumentDrivers
 		}
 
 		/// <summary>
-		/// Buf is a string here, and .NET strings are immutable, so data read into it by the native
-		/// call cannot be relied on to reach the caller; the returned byte count is the dependable
-		/// output.
+		/// Buf must already hold at least Element_Size * Count bytes; the native call writes the
+		/// block into it, and Num_Bytes_Read says how many bytes it wrote.
 		/// </summary>
-		public int readArbitraryBlock(string Buf, int Element_Size, int Count, bool Ascii, out int Num_Bytes_Read)
+		public int readArbitraryBlock(byte[] Buf, int Element_Size, int Count, bool Ascii, out int Num_Bytes_Read)
 		{
 			int rc = PInvoke.readArbitraryBlock(_handle, Buf, Element_Size, Count, Convert.ToUInt16(Ascii), out Num_Bytes_Read);
 			PInvoke.TestForError(_handle, rc);
