@@ -92,15 +92,15 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
 
                     assetData = new DataTable();
                     QueryRecordFromTable(ref assetData, SQL_assetInfo, CommandBehavior.Default);
+                }
 
-                    foreach (DataRow temp in assetData.Rows)
-                    {
-                        valuesArray = new string[3];
-                        valuesArray[0] = temp["Frequency"].ToString();
-                        valuesArray[1] = temp["Magnitude"].ToString();
-                        valuesArray[2] = temp["CalibrationFactor"].ToString();
-                        stepAttnUncList.Add(valuesArray);
-                    }
+                foreach (DataRow temp in assetData.Rows)
+                {
+                    valuesArray = new string[3];
+                    valuesArray[0] = temp["Frequency"].ToString();
+                    valuesArray[1] = temp["Magnitude"].ToString();
+                    valuesArray[2] = temp["CalibrationFactor"].ToString();
+                    stepAttnUncList.Add(valuesArray);
                 }
             }
 
@@ -140,17 +140,17 @@ namespace Rendalor.TestLibrary.BenchtopVNACommonTestLibrary
 
                     assetData = new DataTable();
                     QueryRecordFromTable(ref assetData, SQL_assetInfo, CommandBehavior.Default);
+                }
 
-                    foreach (DataRow temp in assetData.Rows)
-                    {
-                        valuesArray = new string[5];
-                        valuesArray[0] = temp["Frequency"].ToString();
-                        valuesArray[1] = temp["Magnitude"].ToString();
-                        valuesArray[2] = temp["EffectiveEfficiency"].ToString();
-                        valuesArray[3] = temp["CalibrationFactor"].ToString();
-                        valuesArray[4] = temp["Phase"].ToString();
-                        sourceCalValuesList.Add(valuesArray);
-                    }
+                foreach (DataRow temp in assetData.Rows)
+                {
+                    valuesArray = new string[5];
+                    valuesArray[0] = temp["Frequency"].ToString();
+                    valuesArray[1] = temp["Magnitude"].ToString();
+                    valuesArray[2] = temp["EffectiveEfficiency"].ToString();
+                    valuesArray[3] = temp["CalibrationFactor"].ToString();
+                    valuesArray[4] = temp["Phase"].ToString();
+                    sourceCalValuesList.Add(valuesArray);
                 }
             }
 

@@ -88,5 +88,32 @@ namespace TestLibraries.Tests
             Assert.True(SWVersionCheck("2.4.0", ",Pkg,True", out string forward) == -1, forward);  // PASS
             Assert.Contains("Test version(s) = 2.4.0", forward);
         }
+
+        [Fact]
+        public void CharacterizationHelper_ListsAllValuesAfterALookupHasLoadedTheTable()
+        {
+            string file = Path.GetTempFileName();
+            try
+            {
+                Executive.Execute(file,
+                    "CREATE TABLE Assets (AssetID LONG, AssetNumber TEXT(50), ModelNumber TEXT(50))",
+                    "CREATE TABLE CharDataInfo (InfoID LONG, AssetID LONG)",
+                    "CREATE TABLE CharData (InfoID LONG, Frequency DOUBLE, Magnitude DOUBLE, CalibrationFactor DOUBLE)",
+                    "INSERT INTO Assets VALUES (1, 'A7', 'M1')",
+                    "INSERT INTO CharDataInfo VALUES (2, 1)",
+                    "INSERT INTO CharData VALUES (2, 1000, 0.5, 98)",
+                    "INSERT INTO CharData VALUES (2, 2000, 0.7, 97)");
+                var helper = new Rendalor.TestLibrary.BenchtopVNACommonTestLibrary.CharacterizationHelper(file, "A7");
+                Assert.Equal(0.5m, helper.LookupValue("Magnitude", 1000));
+                var rows = new List<string[]>();
+
+                Assert.True(helper.LookupAllValues(ref rows));
+                Assert.Equal(new[] { "1000", "2000" }, rows.ConvertAll(r => r[0]));
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
     }
 }
