@@ -701,7 +701,6 @@ namespace Rendalor.TestLibrary.BenchtopVNACorrectionsTestLibrary
 
         ReportActivity("Set SmartCal orientation = " + fourportorientation_ports12 + "," + fourportorientation_ports34 + "...");
         VNA.SetCorrectionEcalPortOrientation4PortCal(1, (Rendalor_MS46000x.EcalPortOrientationType)Enum.Parse(typeof(Rendalor_MS46000x.EcalPortOrientationType), fourportorientation_ports12), (Rendalor_MS46000x.EcalPortOrientationType)Enum.Parse(typeof(Rendalor_MS46000x.EcalPortOrientationType), fourportorientation_ports34));
-        VNA.SetCorrectionEcalPortOrientation4PortCal(1, Rendalor_MS46000x.EcalPortOrientationType.A1B2, Rendalor_MS46000x.EcalPortOrientationType.C3D4);
         string smartCalOri = string.Empty;
         smartCalOri = VNA.GetCorrectionEcalPortOrientation4PortCal(1);
         // The readback is compared as the text "ports12,ports34" taken from the stimulus fields.

@@ -65,6 +65,22 @@ namespace CorrectionsAndCustomerVerification.Tests
         }
 
         [Fact]
+        public void Corrections_SmartCalibration4Port_KeepsTheStimulusOrientation()
+        {
+            _station.Dut.Answers[":SENSe1:CORRection:COLLect:METHod?"] = q => "SMAR4";
+            _station.Dut.Answers[":SENSe1:CORRection:COLLect:METHod:TYPE?"] = q => "FULL4";
+            _station.Dut.Answers[":SENSe1:CORRection:COLLect:ECAL:ORI?"] = q => "A2B1,D3C4";
+            _station.Dut.Answers[":SENSe1:CORRection:COLLect:ECAL:STATus?"] = q => "4";   // module lost: the cal ends
+            long test = AddTest(402, "SmartCal", @"3,1000,0,0,A2B1,D3C4,False,C:\Cal,REPLACEME.chx,0,0", 0, 0, "Connect the SmartCal module");
+            _station.Executive.Assets[test * 10].Add(new AssetDetails { ModelNumber = "MS46524B", InterfaceType = 6, Address = "127.0.0.1" });
+
+            _station.Invoke(Corrections + ".dll", Corrections + ".CalibrationAutoBot", "SmartCalibration_4Port", test);
+
+            Assert.Equal(":SENSe1:CORRection:COLLect:ECAL:ORI A2B1,D3C4",
+                _station.Dut.Commands.Last(c => c.StartsWith(":SENSe1:CORRection:COLLect:ECAL:ORI ")));
+        }
+
+        [Fact]
         public void CustomerVerification_DeviceMeasurement_RecordsTheLargestTraceValue()
         {
             _station.Dut.Answers[":SENSe1:CORRection:STATe?"] = q => "1";
