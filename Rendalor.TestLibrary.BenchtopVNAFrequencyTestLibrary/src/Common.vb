@@ -435,8 +435,8 @@ Friend Class Calibration
     Public Function ReceiverCal() As Integer
 
         ' Reads every setting from the spec row, deletes the old cal file on the VNA, triggers
-        ' a receiver calibration, saves the new file and records the stamp checked by
-        ' ValidateReceiverCalibrationDate.
+        ' a receiver calibration, saves the new file and, on a pass, records the stamp checked
+        ' by ValidateReceiverCalibrationDate.
         Dim rc As ReturnCode = ReturnCode.Abort
         Dim vna As Rendalor_MS46000x = Nothing
         Dim testDescription As String
@@ -613,7 +613,7 @@ Friend Class Calibration
             End If
 
             ReportActivity("Disabling IF Gain Cal ...")
-            ' IF gain cal stays off until it is re-enabled after the stamp is saved. An
+            ' IF gain cal stays off until it is re-enabled after the stamp step. An
             ' exception in between skips the re-enable, because the finally block only turns
             ' the VNA off.
             vna.SetIfCalState(InstrumentObject.State.OFF)
@@ -631,9 +631,9 @@ Friend Class Calibration
 
             ' Joins numerator and denominator, so each pair keeps its own stamp file.
             Dim labelMessage As String = trackingState & "_" & paramDenominatorValue
-            ' The stamp is written once the file is saved, whatever triggerReceiverCalStatus
-            ' is. A Fail or Abort result therefore also resets the calibration age.
-            If SetReceiverCalibrationDate(labelMessage) = False Then
+            ' The stamp is written once the file is saved, and only when triggerReceiverCalStatus
+            ' is 0 (Pass). A Fail or Abort result keeps the previous calibration age.
+            If triggerReceiverCalStatus = 0 AndAlso SetReceiverCalibrationDate(labelMessage) = False Then
                 Throw New OperationCanceledException("Requires a VNA Receiver_" & labelMessage & " calibration...")
             End If
 

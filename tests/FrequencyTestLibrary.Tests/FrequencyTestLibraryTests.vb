@@ -29,4 +29,20 @@ Public Class FrequencyTestLibraryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ReceiverCal_KeepsTheOldStampWhenTheCalibrationFails()
+        Using station As New PowerRFAux.Tests.Station()
+            station.Dut.Answers(":SENSe1:REC:CAL?") = Function(q) "1"   ' Fail
+            ' points, ref pos, ref level, Y scale, IFBW, power, type, numerator, denominator, port, cal folder, cal file
+            Dim test As Long = station.AddTest(TEST_ID, "", "", "", "201,5,0,10,1000,0,USR,B1,A1,PORT1,C:\Cal,Rcv.chx",
+                                               "300,'kHz',8,'GHz','S21'", "Connect the receiver")
+
+            Dim result As Integer = station.Invoke("Rendalor.TestLibrary.BenchtopVNAFrequencyTestLibrary.dll",
+                "Rendalor.TestLibrary.BenchtopVNAFrequencyTestLibrary.Calibration", "ReceiverCal", test)
+
+            Assert.True(result = 0, station.Executive.ActivityText)   ' FAIL
+            Assert.False(System.IO.File.Exists(System.IO.Path.Combine(station.Executive.DataFolder, "ReceiverCal_B1_A1_CalDate.txt")))
+        End Using
+    End Sub
+
 End Class
