@@ -2463,6 +2463,7 @@ Public Class GenericTestClass
 
                 tempRow = GetSpecsRow()
                 If (tempRow Is Nothing) Then
+                    retCode = ReturnCode.EXCEPTION
                     Exit Try
                 End If
 
