@@ -1889,13 +1889,19 @@ Public Class InstrumentObject
             Write(command)
             EnableSRQ()
             Dim copy = WaitForMAV(timeoutInSeconds)
-            DisableSRQ()
 
+            ' The reply is read before DisableSRQ writes "*SRE 0": a new message while a reply
+            ' is pending would interrupt the query and clear the output queue.
             If copy Then
                 returnStringBuffer = String.Empty
-                Read(returnStringBuffer)
+                Try
+                    Read(returnStringBuffer)
+                Finally
+                    DisableSRQ()
+                End Try
                 responseString = returnStringBuffer
             Else
+                DisableSRQ()
                 ' The command could otherwise fail to read the respective value and return the previous one,
                 ' so the session is reopened and the command is sent again
                 CloseSession()
@@ -1903,12 +1909,16 @@ Public Class InstrumentObject
                 Write(command)
                 EnableSRQ()
                 copy = WaitForMAV(timeoutInSeconds)
-                DisableSRQ()
                 If copy Then
                     returnStringBuffer = String.Empty
-                    Read(returnStringBuffer)
+                    Try
+                        Read(returnStringBuffer)
+                    Finally
+                        DisableSRQ()
+                    End Try
                     responseString = returnStringBuffer
                 Else
+                    DisableSRQ()
                     Throw New InstrumentException("MAV timed out after " & CStr(timeoutInSeconds) & " seconds", command)
                 End If
             End If
