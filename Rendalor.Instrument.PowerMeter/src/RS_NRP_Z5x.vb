@@ -759,6 +759,8 @@ Public Class RS_NRP_Z5x
 	' This code added by Visual Basic to correctly implement the disposable pattern.
 	Protected Overridable Overloads Sub Dispose(disposing As Boolean)
 		If Not Me.disposedValue Then
+			' As InstrumentObject does, an open session is closed, so the driver session is released.
+			If disposing AndAlso sessionOpened Then CloseSession()
 		End If
 		Me.disposedValue = True
 	End Sub
