@@ -257,4 +257,69 @@ Public Class AdapterJobsTests
 
         Assert.Equal(0, logging.InsertRecordToTable("Models", "ModelDescription", "'MS46A'"))
     End Sub
+
+    ''' <summary>A measurement of the spec for the product, saved through the Adapter with its session.</summary>
+    Private Sub AddMeasurement(productID As Long, specsID As Long, revised As Date, Optional moreTesting As Boolean = False)
+        Dim measurements As New DataTable
+        Assert.True(_adapter.GetTableColumnSchema(measurements, "Measurements"))
+        Dim row = measurements.NewRow()
+        row("ProductID") = productID
+        row("SpecsID") = specsID
+        row("DateRevised") = revised
+        row("Passed") = Not moreTesting
+        row("MoreTesting") = moreTesting
+        row("Result") = -21.5
+        row("Station") = "Station 1"
+        measurements.Rows.Add(row)
+        Assert.True(_adapter.AddMeasurements(measurements, New DataTable), String.Join(vbLf, _errors))
+    End Sub
+
+    <Fact>
+    Public Sub GetMeasurementResultBaseOnOptionsSelectedSN_KeepsTheProductsWithTheOptionWithTheDefaultFields()
+        Dim model = NewModel()
+        Dim specsID = NewSpec(model.ID, "Directivity", 1)
+        For Each serial In {"SN6001", "SN6002"}
+            AddMeasurement(NewProduct(model.ID, serial), specsID, New Date(2024, 8, 1))
+        Next
+        _server.NewTransaction().UpdateRecordInTable("Products", "Options='Opt1,Opt2'", "SerialNumber='SN6001'")
+        _server.NewTransaction().UpdateRecordInTable("ModelSpecsJoin", "DateEffective='2024-01-01'", "SpecsID=" & specsID)
+
+        Dim table As New DataTable
+        Assert.True(_adapter.GetMeasurementResultBaseOnOptionsSelectedSN(table, model.Name, "Group", "Directivity", "Return Loss", "Opt2", "SN6001,SN6002"),
+                    String.Join(vbLf, _errors))
+
+        Assert.Equal({"SN6001"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("SerialNumber"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub GetMeasurementResultBasedOnOptionsSelectedSNNoDuplicateSN_KeepsTheProductsWithTheOptionWithTheDefaultFields()
+        Dim model = NewModel()
+        Dim specsID = NewSpec(model.ID, "Source Match", 1)
+        For Each serial In {"SN6101", "SN6102"}
+            AddMeasurement(NewProduct(model.ID, serial), specsID, New Date(2024, 8, 1))
+        Next
+        _server.NewTransaction().UpdateRecordInTable("Products", "Options='Opt2'", "SerialNumber='SN6101'")
+
+        Dim table As New DataTable
+        Assert.True(_adapter.GetMeasurementResultBasedOnOptionsSelectedSNNoDuplicateSN(table, model.Name, "Group", "Source Match", "Return Loss", "Opt2", "SN6101,SN6102", True),
+                    String.Join(vbLf, _errors))
+
+        Assert.Equal({"SN6101"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("SerialNumber"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub GetYieldData_CountsAProductWhoseFirstRunWasFlaggedForMoreTesting()
+        Dim model = NewModel()
+        Dim specsID = NewSpec(model.ID, "Load Match", 1)
+        Dim productID = NewProduct(model.ID, "SN6201")
+        AddMeasurement(productID, specsID, New Date(2024, 8, 1), moreTesting:=True)
+        AddMeasurement(productID, specsID, New Date(2024, 8, 2))
+
+        Dim table As New DataTable
+        Assert.True(_adapter.GetYieldData(table, 1, True, "Models.ModelDescription='" & model.Name & "'"), String.Join(vbLf, _errors))
+
+        Assert.Equal(1, table.Rows.Count)
+        Assert.Equal(1, CInt(table.Rows(0)("Sample")))
+        Assert.Equal(1, CInt(table.Rows(0)("Passed")))
+    End Sub
 End Class
