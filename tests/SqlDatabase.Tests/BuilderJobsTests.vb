@@ -396,4 +396,18 @@ Public Class BuilderJobsTests
 
         answer.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub MergeTestsSQLToSQL_UpdatesAnEditedTestThatHasNoServiceGroup()
+        Dim source = Seed(withProduct:=False)
+        Dim dest = Seed(withProduct:=False)
+        _server.NewTransaction(source).UpdateRecordInTable("Tests", "MethodName='ReturnLoss'", "TestID=1")
+        Dim failed As DataTable = Nothing
+
+        Assert.True(_builder.MergeTestsSQLToSQL(_server.Source, source, _server.Source, dest, "MS46A", "MS46A", New List(Of String) From {"1"},
+                                                {"TestSpecUpperLimit"}, {"MethodName"}, {"TestDescription", "MeasurementDescription"},
+                                                True, False, False, False, "", True, False, False, failed, _user, _password), String.Join(vbLf, _errors))
+
+        Assert.Equal({"ReturnLoss"}, Rows(dest, "SELECT MethodName FROM Tests WHERE TestID=1"))
+    End Sub
 End Class
