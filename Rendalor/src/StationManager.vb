@@ -578,6 +578,7 @@ Public Class StationManager
                         ' Every group found through the AssetGroup column needs a tracking
                         ' expression in assetGroups. If it has none, Item throws.
                         If Me.Evaluate(assetGroups.Item(asset), asset) = 0 Then
+                            availAssets.RemoveRange(availAssets.Count - assetByPattern.Count, assetByPattern.Count)
                             stationAssets.Remove(asset)
                             stationAssets.Add(asset, Nothing)
                         End If

@@ -499,6 +499,29 @@ Public Class AssetJobsTests
     End Sub
 
     <Fact>
+    Public Sub AllocateAssets_RefusesAGroupWhoseTrackingExpressionNeedsMoreAssetsThanItHas()
+        Dim asset = NewAssetNumber(), group = "GRP-" & asset
+        RunningProgram.Run(
+            Sub(program)
+                AddRow(New Transaction(GeStationDataMdbPath()), "Assets", Nothing, "AssetNumber", asset, "ModelNumber", "SG-" & asset, "AssetGroup", group, "Manufacturer", "Maker",
+                       "Description", "Signal generator", "SerialNumber", asset, "IsCalRequired", False, "IsCharacterized", False, "RemoteInterfaceType", "None", "CertificateType", CertNameNone())
+                Dim manager = CType(program.Field("stationMgr"), StationManager)
+                ' The group's tracking expression (from the AssetGroups table) needs two of its assets; the station has one.
+                CType(RunningProgram.FieldOf(manager, "assetGroups"), Dictionary(Of String, String))(group) = "SG1;SG2"
+                Try
+                    Dim allocated As Dictionary(Of Long, List(Of List(Of Object))) = Nothing
+                    Dim reason As String = ""
+                    Assert.False(manager.AllocateAssets(New Dictionary(Of Long, String) From {{7, group}}, allocated, reason))
+                    Assert.False(manager.IsAssetInUse(asset))
+                Finally
+                    manager.ReleaseAssets()
+                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                End Try
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AssetUtility_ImportsVerificationKitDataOnce()
         Dim sn = NewAssetNumber()
         Dim ini = Path.Combine(Path.GetTempPath(), "VerKit-" & sn, "VerKitInfo.ini")
