@@ -275,7 +275,7 @@ Public Class AdapterJobsTests
     End Sub
 
     <Fact>
-    Public Sub GetMeasurementResultBaseOnOptionsSelectedSN_KeepsTheProductsWithTheOptionWithTheDefaultFields()
+    Public Sub OptionsFilteredMeasurementQueries_KeepTheProductsWithTheOptionWithTheDefaultFields()
         Dim model = NewModel()
         Dim specsID = NewSpec(model.ID, "Directivity", 1)
         For Each serial In {"SN6001", "SN6002"}
@@ -287,24 +287,12 @@ Public Class AdapterJobsTests
         Dim table As New DataTable
         Assert.True(_adapter.GetMeasurementResultBaseOnOptionsSelectedSN(table, model.Name, "Group", "Directivity", "Return Loss", "Opt2", "SN6001,SN6002"),
                     String.Join(vbLf, _errors))
-
         Assert.Equal({"SN6001"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("SerialNumber"))).ToArray())
-    End Sub
 
-    <Fact>
-    Public Sub GetMeasurementResultBasedOnOptionsSelectedSNNoDuplicateSN_KeepsTheProductsWithTheOptionWithTheDefaultFields()
-        Dim model = NewModel()
-        Dim specsID = NewSpec(model.ID, "Source Match", 1)
-        For Each serial In {"SN6101", "SN6102"}
-            AddMeasurement(NewProduct(model.ID, serial), specsID, New Date(2024, 8, 1))
-        Next
-        _server.NewTransaction().UpdateRecordInTable("Products", "Options='Opt2'", "SerialNumber='SN6101'")
-
-        Dim table As New DataTable
-        Assert.True(_adapter.GetMeasurementResultBasedOnOptionsSelectedSNNoDuplicateSN(table, model.Name, "Group", "Source Match", "Return Loss", "Opt2", "SN6101,SN6102", True),
+        table = New DataTable
+        Assert.True(_adapter.GetMeasurementResultBasedOnOptionsSelectedSNNoDuplicateSN(table, model.Name, "Group", "Directivity", "Return Loss", "Opt2", "SN6001,SN6002", True),
                     String.Join(vbLf, _errors))
-
-        Assert.Equal({"SN6101"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("SerialNumber"))).ToArray())
+        Assert.Equal({"SN6001"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("SerialNumber"))).ToArray())
     End Sub
 
     <Fact>
