@@ -70,6 +70,18 @@ Public Class BuilderJobsTests
         Return _server.Insert(table, fields, values, id, db)
     End Function
 
+    ''' <summary>A timer that answers every modal message box the job shows with the given button; dispose it after the job.</summary>
+    Private Shared Function AnswerMessageBoxes(answer As DialogResult) As Timer
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                       box.DialogResult = answer
+                                   Next
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
     Private Function Rows(db As String, sql As String) As List(Of String)
         Return _server.Query(sql, db).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray)).ToList()
     End Function
@@ -365,13 +377,7 @@ Public Class BuilderJobsTests
         Dim db = Seed(withProduct:=False)
         _server.NewTransaction(db).UpdateRecordInTable("ModelSpecsJoin", "ProductionTest=0, ServiceTest=0", "SpecsID=2")
         Dim log = Path.GetTempFileName()
-        Dim answer As New Timer With {.Interval = 50}
-        AddHandler answer.Tick, Sub()
-                                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-                                        box.DialogResult = DialogResult.Yes
-                                    Next
-                                End Sub
-        answer.Start()
+        Dim answer = AnswerMessageBoxes(DialogResult.Yes)
 
         Assert.True(_builder.CleanUpNonTested(_server.Source, db, "MS46A", log, _user, _password))
 
@@ -384,13 +390,7 @@ Public Class BuilderJobsTests
     <Fact>
     Public Sub ReSequenceTestsAsInATE_FailsWhenServiceTestsLackTheirType()
         Dim db = Seed(withProduct:=False)
-        Dim answer As New Timer With {.Interval = 50}
-        AddHandler answer.Tick, Sub()
-                                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-                                        box.DialogResult = DialogResult.OK
-                                    Next
-                                End Sub
-        answer.Start()
+        Dim answer = AnswerMessageBoxes(DialogResult.OK)
 
         Assert.False(_server.NewTransaction(db).ReSequenceTestsAsInATE("MS46A", Adapter.StationType.Service))
 
