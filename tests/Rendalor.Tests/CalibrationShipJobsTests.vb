@@ -360,7 +360,8 @@ Public Class CalibrationShipJobsTests
                                 Return True
                             End If
                             Dim ship = CType(f, frmShipUtility)
-                            If ship.cmbModel.Items.Count = 0 Then Return False
+                            ' Its Load pumps messages after filling the models; it is done once the cursor is back.
+                            If ship.cmbModel.Items.Count = 0 OrElse ship.Cursor Is Cursors.WaitCursor Then Return False
                             ' Search all fully tested units of the model.
                             ship.cmbModel.SelectedItem = Model
                             ship.btnStart.PerformClick()
