@@ -2508,7 +2508,7 @@ Public Class Rendalor_MS4640x
     End Function
 
     Public Sub PerformReceiverCal(ByVal userDefinedReceiver As VectorNetworkAnalyzer_Base.TraceUserDefined, ByVal drivePort As Integer) Implements IVectorNetworkAnalyzer.PerformReceiverCal
-        Call MyBase.PerformReceiverCalibration(userDefinedReceiver, 1)
+        Call MyBase.PerformReceiverCalibration(userDefinedReceiver, drivePort)
     End Sub
 
     Public Sub SetFlatPowerState(ByVal port As Integer, ByVal state As InstrumentObject.State) Implements IVectorNetworkAnalyzer.SetFlatPowerState
