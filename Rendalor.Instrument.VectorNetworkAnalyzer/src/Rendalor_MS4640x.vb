@@ -2553,8 +2553,8 @@ Public Class Rendalor_MS4640x
 
     Public Function PerformFlatPower(ByVal port As Integer, ByVal waitBeforeCheckingStatusSec As Integer) As Integer
         ' Starts the flat power collection on the active channel for port, then sleeps
-        ' waitBeforeCheckingStatusSec seconds on the calling thread. After that it reads a reply
-        ' without sending a query first. Zero reads at once. Any negative number of seconds gives
+        ' waitBeforeCheckingStatusSec seconds on the calling thread. After that it queries *OPC?,
+        ' as WaitOperationComplete does. Zero queries at once. Any negative number of seconds gives
         ' a negative millisecond count, and Thread.Sleep throws ArgumentOutOfRangeException.
         Dim chanNumber As Integer
         Dim responseInteger As Integer
@@ -2573,12 +2573,10 @@ Public Class Rendalor_MS4640x
         responseString = String.Empty
 
         ' Get Status
-        Me.SendReadCommand(responseString)
+        Me.SendQueryCommand("*OPC?", responseString)
 
-        responseInteger = -1
-        ' Integer.TryParse sets responseInteger to 0 whenever the reply is not an integer, so that
-        ' case returns 0.
-        Integer.TryParse(responseString, responseInteger)
+        ' A reply that is not an integer returns -1.
+        If Not Integer.TryParse(responseString, responseInteger) Then responseInteger = -1
 
 
         'Return the actual status of doing the flatpower operation
