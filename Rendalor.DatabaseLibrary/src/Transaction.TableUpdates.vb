@@ -243,10 +243,9 @@ Partial Public Class Transaction
                                 End If
                             ElseIf TypeOf (Line(n2)) Is Date Then
                                 Dim datevalue As Date = CDate(Line(n2))
-                                ' "G" uses the current culture's general date and long time
-                                ' pattern, so the database must parse dates in that culture's
-                                ' format.
-                                strSQLValues = strSQLValues & "'" & datevalue.ToString("G") & "',"
+                                ' Written in the database's own culture-free form, so the PC's
+                                ' date format does not change the value stored.
+                                strSQLValues = strSQLValues & "'" & ConvertDateToStringNonRegional(datevalue) & "',"
                             ElseIf TypeOf (Line(n2)) Is Array Then
                                 ' Byte arrays are sent as parameters rather than literals. The
                                 ' name uses cntr2, the row's position within this table, and the

@@ -270,6 +270,22 @@ Public Class BuilderJobsTests
     End Sub
 
     <Fact>
+    Public Sub CopySQLSpecificationsForTables_KeepsTheDatesOnADayFirstPC()
+        Dim source = Seed(withProduct:=False)
+        Dim dest = NewName()
+        _server.NewTransaction(source).UpdateRecordInTable("ModelSpecsJoin", "DateEffective='2024-05-06T07:08:09'", "ModelID=2")
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Assert.True(WindowHeld(Function() _builder.CopySQLSpecificationsForTables(_server.Source, source, _server.Source, dest, "'ModelSpecsJoin'", _user, _password)), String.Join(vbLf, _errors))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+
+        Assert.Equal(Rows(source, "SELECT DateEffective FROM ModelSpecsJoin WHERE ModelID=2"), Rows(dest, "SELECT DateEffective FROM ModelSpecsJoin WHERE ModelID=2"))
+    End Sub
+
+    <Fact>
     Public Sub UpdateSpecsFromAnotherSQL_UpdatesChangedRowsAndAddsNewOnes()
         Dim source = Seed(withProduct:=False)
         Dim dest = Seed(withProduct:=False)
