@@ -875,8 +875,8 @@ Public Class StationManager
                 End If
 
                 asset.InterfaceType = GetInterfaceType(CStr(row.Item("RemoteInterfaceType")))
-                ' An address is read for every interface type except None.
-                If Not Object.Equals(GetInterfaceType("None"), asset.InterfaceType) Then
+                ' An address, when one is stored, is read for every interface type except None.
+                If Not Object.Equals(GetInterfaceType("None"), asset.InterfaceType) AndAlso Not row.IsNull("InterfaceAddress") Then
                     asset.Address = CStr(row.Item("InterfaceAddress"))
                 End If
                 If Not row.IsNull("IsCharacterized") Then

@@ -522,6 +522,27 @@ Public Class AssetJobsTests
     End Sub
 
     <Fact>
+    Public Sub AllocateAssets_AllocatesAnAssetOfInterfaceOtherThatHasNoAddress()
+        Dim asset = NewAssetNumber(), model = "FX-" & asset
+        RunningProgram.Run(
+            Sub(program)
+                AddRow(New Transaction(GeStationDataMdbPath()), "Assets", Nothing, "AssetNumber", asset, "ModelNumber", model, "Manufacturer", "Maker",
+                       "Description", "Fixture", "SerialNumber", asset, "IsCalRequired", False, "IsCharacterized", False, "RemoteInterfaceType", "Other", "CertificateType", CertNameNone())
+                Dim manager = CType(program.Field("stationMgr"), StationManager)
+                Try
+                    Dim allocated As Dictionary(Of Long, List(Of List(Of Object))) = Nothing
+                    Dim reason As String = ""
+                    Assert.True(manager.AllocateAssets(New Dictionary(Of Long, String) From {{7, model}}, allocated, reason), reason)
+                    Assert.Equal(asset, allocated(7).Single()(3))
+                Finally
+                    manager.ReleaseAssets()
+                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                End Try
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AssetUtility_ImportsVerificationKitDataOnce()
         Dim sn = NewAssetNumber()
         Dim ini = Path.Combine(Path.GetTempPath(), "VerKit-" & sn, "VerKitInfo.ini")
