@@ -543,6 +543,35 @@ Public Class AssetJobsTests
     End Sub
 
     <Fact>
+    Public Sub AllocateAssets_WithAssetTrackingUnderAHijriDateFormatRefusesAnAssetPastItsCalibration()
+        Dim asset = NewAssetNumber(), model = "SG-" & asset
+        RunningProgram.Run(
+            Sub(program)
+                AddRow(New Transaction(GeStationDataMdbPath()), "Assets", Nothing, "AssetNumber", asset, "ModelNumber", model, "Manufacturer", "Maker", "Description", "Signal generator",
+                       "SerialNumber", asset, "IsCalRequired", True, "IsCharacterized", False, "CalDueDate", Date.Today.AddDays(-1), "RemoteInterfaceType", "None", "CertificateType", CertNameNone())
+                Dim manager = CType(program.Field("stationMgr"), StationManager)
+                Dim mode = appMode, culture = Threading.Thread.CurrentThread.CurrentCulture
+                ' A station in normal mode whose regional format writes today in the Hijri calendar, year first.
+                Dim regional = New Globalization.CultureInfo("ar-SA")
+                regional.DateTimeFormat.ShortDatePattern = "yyyy/MM/dd"
+                appMode = Services.ApplicationModeEnum.Normal
+                Threading.Thread.CurrentThread.CurrentCulture = regional
+                Try
+                    Dim allocated As Dictionary(Of Long, List(Of List(Of Object))) = Nothing
+                    Dim reason As String = ""
+                    WithAssetSettings(False, Sub() Assert.False(manager.AllocateAssets(New Dictionary(Of Long, String) From {{7, model}}, allocated, reason)), assetTracking:=True)
+                    Assert.False(manager.IsAssetInUse(asset))
+                Finally
+                    Threading.Thread.CurrentThread.CurrentCulture = culture
+                    appMode = mode
+                    manager.ReleaseAssets()
+                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                End Try
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AssetUtility_ImportsVerificationKitDataOnce()
         Dim sn = NewAssetNumber()
         Dim ini = Path.Combine(Path.GetTempPath(), "VerKit-" & sn, "VerKitInfo.ini")
