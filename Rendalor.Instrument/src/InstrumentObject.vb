@@ -2657,9 +2657,9 @@ Public Class InstrumentObject
                        CompareMethod.Binary) > 0 Then
 
             interfaceType = HWInterfaceType.Serial
-            ' Only the single character after "ASRL" is taken. For example, "ASRL3::INSTR"
-            ' gives "3".
-            address = Mid(resourceName, 5, 1)
+            ' The port number after "ASRL" is taken. For example, "ASRL3::INSTR" gives "3" and
+            ' "ASRL12::INSTR" gives "12".
+            address = Mid(rsName(0), 5)
         ElseIf InStr(resourceName, "SOCKET",
                        CompareMethod.Binary) > 0 Then
             interfaceType = HWInterfaceType.TcpipSocket

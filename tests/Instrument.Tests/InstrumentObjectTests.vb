@@ -80,7 +80,8 @@ Public Class InstrumentObjectTests
         Dim cases = {(HW.Gpib, "10", "GPIB0::10::INSTR"),
                      (HW.TcpipSocket, "host::5025", "TCPIP0::host::5025::SOCKET"),
                      (HW.Usb, "0x1::0x2::SN1", "USB0::0x1::0x2::SN1::INSTR"),
-                     (HW.Serial, "3", "ASRL3::INSTR")}
+                     (HW.Serial, "3", "ASRL3::INSTR"),
+                     (HW.Serial, "12", "ASRL12::INSTR")}
         For Each c In cases
             Assert.Equal(c.Item3, InstrumentObject.ConstructResourceName(c.Item1, c.Item2))
             Dim type As HW
