@@ -285,6 +285,28 @@ Public Class TestingJobsTests
     End Sub
 
     <Fact>
+    Public Sub RunTest_ACategoryTickedWithNoMeasurementTickedHandsTheButtonsBack()
+        Using dut As New FakeDut(DutAnswers())
+            RunningProgram.Run(
+                Sub(program)
+                    SetMode("Service")
+                    AddServiceTest(program, "VersionCheck", "SWVersionCheck", "")
+                    StartSession(program, dut)
+                    Dim tree = CType(RunningProgram.FieldOf(CType(program.Field("tabDevices"), TabControl).SelectedTab.Controls(0), "tvTestStatus"), TreeView)
+                    ' The test ticked, its measurement not: the category shows ticked.
+                    CType(tree.Nodes(0).Nodes(0), Rendalor.Forms.TreeNode).Checked = True
+                    Assert.Equal("CheckedNormal", tree.Nodes(0).StateImageKey)
+
+                    program.Invoke("btnRunTest_Click", Nothing, EventArgs.Empty)
+                    WaitForTestThread(program)
+
+                    Assert.True(CType(program.Field("btnRunTest"), ToolStripItem).Enabled, Activity(program))
+                    Assert.False(CType(program.Field("btnAbortTest"), ToolStripItem).Enabled)
+                End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AbortTest_StopsATestWaitingOnTheDut()
         Dim db As String = PackageDb()
         Dim answers = DutAnswers()
