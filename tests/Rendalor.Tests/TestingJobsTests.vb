@@ -307,6 +307,38 @@ Public Class TestingJobsTests
     End Sub
 
     <Fact>
+    Public Sub RunTest_ASetupLookupFailingAfterAPassedTestLightsRed()
+        Dim db As String = PackageDb()
+        Using dut As New FakeDut(DutAnswers())
+            RunningProgram.Run(
+                Sub(program)
+                    OpenSessionWithVersionCheck(program, dut, db, "Service")
+                    ' A second measurement, run after the passing one, joined to a setup that has no row.
+                    Insert(program, "Tests", "Test", "Version", "Measurement", "Software2", "TestDescription", "Version", "MeasurementDescription", "Software2",
+                           "GroupID", 1, "ServiceGroupID", 1, "TestListModID", 1, "TestFlowID", 1, "ResultTypeID", 1, "TestType", 2,
+                           "LibraryName", CommonLibrary & ".dll", "ClassName", CommonLibrary & ".VersionCheck", "MethodName", "SWVersionCheck", "Stimulas", db & ",Pkg")
+                    Insert(program, "Specifications", "TestID", 2, "TestSpecUpperLimit", 1.0, "TestSpecLowerLimit", 0.0, "SpecUnits", "", "SpecDescription", "Software version")
+                    Insert(program, "ModelSpecsJoin", "ModelID", 1, "SpecsID", 2, "Revision", 1, "FilterID", 1,
+                           "ProductionTest", True, "ProductionSequence", 2, "ServiceTest", True, "ServiceSequence", 2)
+                    Insert(program, "TestSetupJoin", "TestID", 2, "SetupID", 99, "SetupSequence", 1)
+                    Dim devStatus = CType(CType(program.Field("tabDevices"), TabControl).SelectedTab.Controls(0), DeviceStatus)
+                    program.Form.ReloadTreeView(devStatus)
+                    CType(devStatus.tvTestStatus.Nodes(0).Nodes(0).Nodes("Software2"), Rendalor.Forms.TreeNode).Checked = True
+
+                    program.Invoke("btnRunTest_Click", Nothing, EventArgs.Empty)
+                    WaitForTestThread(program)
+
+                    Dim log As String = Activity(program)
+                    Assert.Contains("Test PASSED", log)
+                    Assert.Contains("Adapter failed to get setup IDs", log)
+                    Dim light = CType(program.Field("busylight"), Busylight.SDK).CurrentColor
+                    Assert.True(light.RedRgbValue = 100 And light.GreenRgbValue = 0, log)
+                End Sub)
+        End Using
+        File.Delete(db)
+    End Sub
+
+    <Fact>
     Public Sub AbortTest_StopsATestWaitingOnTheDut()
         Dim db As String = PackageDb()
         Dim answers = DutAnswers()
