@@ -654,7 +654,7 @@ Partial Public Class Rendalor_HandHeld_SH
 
     Public Overridable Function PIM_GetSensorTemperature(ByVal sensor As Integer) As Double
         Dim retStr As String = String.Empty
-        Me.Query("SENSe:PIManalyzer:TEMPerature:SENSor" & " " & sensor.ToString, retStr)
+        Me.Query("SENSe:PIManalyzer:TEMPerature:SENSor?" & " " & sensor.ToString, retStr)
         Return Convert.ToDouble(retStr)
     End Function
 

@@ -64,4 +64,11 @@ Public Class HandheldSpectrumAnalyzerTests
         Assert.Equal(80, info.PercentChargeRemaining1)
         Assert.Equal(40, info.PercentChargeRemaining2)
     End Sub
+
+    <Fact>
+    Public Sub PimSensorTemperatureIsQueried()
+        Dim analyzer As New ScriptedHandHeld()
+        analyzer.Replies("SENSe:PIManalyzer:TEMPerature:SENSor? 2") = "31.5"
+        Assert.Equal(31.5, analyzer.PIM_GetSensorTemperature(2))
+    End Sub
 End Class
