@@ -337,9 +337,10 @@ Partial Public MustInherit Class SpectrumAnalyzer_Base
 
     ' Implements ISpectrumAnalyzer.TriggerSweep
     Public Overridable Sub TriggerSweep() Implements ISpectrumAnalyzer.TriggerSweep
-        ' This only selects the immediate trigger source. No INIT or other sweep-start command
-        ' is sent here.
+        ' Selects the immediate trigger source, then starts a sweep with INITiate, as
+        ' ResetSweep does.
         WriteOPC("TRIG:SOUR IMM", 60)
+        WriteOPC(":INITiate:IMMediate", 60)
     End Sub
 
     ' Implements ISpectrumAnalyzer.IsSweepComplete

@@ -14,6 +14,26 @@ Public Class SpectrumAnalyzerFactoryTests
         Assert.InRange(startFreq, 3D, 50000000000D)
         analyzer.CloseSession()
     End Sub
+
+    ''' <summary>An MS266xx whose completion-waited writes are kept.</summary>
+    Private Class RecordingMS266xx
+        Inherits Rendalor_MS266xx
+        Public ReadOnly Sent As New List(Of String)
+        Public Sub New()
+            MyBase.New(InstrumentObject.HWInterfaceType.Gpib, "18")
+        End Sub
+        Protected Overrides Sub WriteOPC(ByVal command As String, Optional ByVal timeoutInSeconds As Integer = 60)
+            Sent.Add(command)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub TriggerSweepStartsASingleSweep()
+        Dim analyzer As New RecordingMS266xx()
+        analyzer.SetSweepMode(SpectrumAnalyzer_Base.SweepModeEnum.Single_Sweep)
+        analyzer.TriggerSweep()
+        Assert.Equal(":INITiate:IMMediate", analyzer.Sent.Last())
+    End Sub
 End Class
 
 Public Class HandheldSpectrumAnalyzerTests
