@@ -70,7 +70,7 @@ Public Class Builder
             Return False
         End If
 
-        Dim trans As New Transaction(server, database, Nothing, Nothing)
+        Dim trans As New Transaction(server, database, username, password)
         Dim tables As New DataTable
         Dim dbSchema As New DataSet
         Dim query As String = ""
@@ -576,7 +576,7 @@ Public Class Builder
             Dim tmp As DataRow() = destCountTable.Select("TableName='" + row("TableName").ToString + "'")
             If (tmp.Length = 0) Then
                 ' Maybe the table itself is missing in Dest
-                Dim destDb = New Transaction(destServer, destDatabase, Nothing, Nothing)
+                Dim destDb = New Transaction(destServer, destDatabase, username, password)
                 Dim dt = New DataTable
                 destDb.GetSchemaForTable(dt, row("TableName"))
 
@@ -617,7 +617,7 @@ Public Class Builder
 
         Dim success As Boolean = True
         If (successIndexes.Count > 0) Then
-            Dim destDb = New Transaction(destServer, destDatabase, Nothing, Nothing)
+            Dim destDb = New Transaction(destServer, destDatabase, username, password)
             Dim sErrMsg As String = String.Empty
 
             ' All queued statements are handed to RunInTransaction together, and any failure text
@@ -648,7 +648,7 @@ Public Class Builder
             Dim addNonPrimaryIndexStr As String = GetInsertIndexQueryFromKeyRows(nonPrimaryIndexKeyRows)
             ' Each index gets its own Transaction and DDL call, so indexes created before a
             ' failure stay in place.
-            Dim nonPrimaryTrans As New Transaction(destServer, destDatabase, Nothing, Nothing)
+            Dim nonPrimaryTrans As New Transaction(destServer, destDatabase, username, password)
             nonPrimaryTrans.DDLCommand(addNonPrimaryIndexStr)
         Next
     End Sub

@@ -235,12 +235,50 @@ Public Class BuilderJobsTests
     End Sub
 
     <Fact>
-    Public Sub CreateSQLDatabaseFromAnotherSQL_ReadsTheKeysThenStopsAtItsWindowsLogin()
+    Public Sub CopyIndexes_AddsTheSourcesIndexToATableThatHasNone()
+        Dim source = NewName()
+        Dim dest = NewName()
+        For Each db In {source, dest}
+            _server.NewTransaction(db).RunInTransaction(New List(Of String) From {"CREATE TABLE [LbNotes] ([Note] varchar(50))"})
+        Next
+        _server.NewTransaction(source).RunInTransaction(New List(Of String) From {"CREATE NONCLUSTERED INDEX [IX_LbNotes_Note] ON [LbNotes] ( [Note] ASC )"})
+
+        Assert.True(_builder.CopyIndexes(_server.Source, source, _server.Source, dest, _user, _password), String.Join(vbLf, _errors))
+
+        Dim indexes As New DataTable
+        Assert.True(_builder.GetDatabaseIndexes(indexes, False, _server.Source, dest, _user, _password))
+        Assert.Equal("IX_LbNotes_Note", indexes.Select("TableName='LbNotes'").Single()("IndexName"))
+    End Sub
+
+    <Fact>
+    Public Sub AddNonPrimaryIndexes_AddsTheSourcesIndexesToTheDestination()
+        Dim source = NewName()
+        Dim dest = NewName()
+        _server.NewTransaction(source).RunInTransaction(New List(Of String) From {"CREATE NONCLUSTERED INDEX [IX_Tests_Test] ON [Tests] ( [Test] ASC )"})
+        Dim indexes As New DataTable
+        Assert.True(_builder.GetDatabaseIndexes(indexes, False, _server.Source, source, _user, _password))
+
+        _builder.AddNonPrimaryIndexes(indexes, _server.Source, dest, _user, _password)
+
+        Dim added As New DataTable
+        Assert.True(_builder.GetDatabaseIndexes(added, False, _server.Source, dest, _user, _password))
+        Assert.Equal("Tests|IX_Tests_Test", added.Select("is_primary_key=0").Select(Function(r) r("TableName") & "|" & r("IndexName")).Single())
+    End Sub
+
+    <Fact>
+    Public Sub CreateSQLDatabaseFromAnotherSQL_CopiesTheSchemaWithTheCallersLogin()
         Dim source = Seed(withProduct:=False)
+        Dim dest = NewName()
+        Assert.True(_builder.DropAllUserTablesSQL(_server.Source, dest, _user, _password))
 
-        Assert.False(_builder.CreateSQLDatabaseFromAnotherSQL(_server.Source, source, _server.Source, NewName(), _user, _password))
+        Assert.True(_builder.CreateSQLDatabaseFromAnotherSQL(_server.Source, source, _server.Source, dest, _user, _password), String.Join(vbLf, _errors))
 
-        Assert.Contains(_errors, Function(e) e.Contains("Trusted_Connection=True"))
+        Dim keys = Function(db As String)
+                       Dim indexes As New DataTable
+                       Assert.True(_builder.GetDatabaseIndexes(indexes, True, _server.Source, db, _user, _password))
+                       Return indexes.Rows.Cast(Of DataRow)().Select(Function(r) r("TableName") & "|" & r("ColumnName")).ToArray()
+                   End Function
+        Assert.Equal(keys(source), keys(dest))
     End Sub
 
     <Fact>
