@@ -654,14 +654,14 @@ Public Class Builder
     End Sub
 
     ''' <summary>
-    ''' At least one row is required, because row 0 supplies the type, index name and table. Key
-    ''' columns are listed in array order and always written ASC, and included columns go in a
+    ''' At least one row is required, because row 0 supplies the type, uniqueness, index name and
+    ''' table. Key columns are listed in array order and always written ASC, and included columns go in a
     ''' separate INCLUDE list. Example: key A and included B on T give CREATE NONCLUSTERED INDEX
     ''' [IX] ON [T] (  [A] ASC ) INCLUDE ( [B] ).
     ''' </summary>
     Public Function GetInsertIndexQueryFromKeyRows(ByVal srcIndexColumns As DataRow()) As String
         Dim addIndexStr As String = String.Empty
-        addIndexStr = "CREATE " + srcIndexColumns(0)("type_desc") + " INDEX [" + srcIndexColumns(0)("IndexName") + "] ON [" + srcIndexColumns(0)("TableName") + "] ( "
+        addIndexStr = "CREATE " + If(srcIndexColumns(0)("is_unique"), "UNIQUE ", "") + srcIndexColumns(0)("type_desc") + " INDEX [" + srcIndexColumns(0)("IndexName") + "] ON [" + srcIndexColumns(0)("TableName") + "] ( "
 
         Dim isIncludeCol As Boolean = False
 

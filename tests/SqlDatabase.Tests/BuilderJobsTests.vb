@@ -251,6 +251,19 @@ Public Class BuilderJobsTests
     End Sub
 
     <Fact>
+    Public Sub CopyIndexes_KeepsAUniqueIndexUnique()
+        Dim source = NewName()
+        Dim dest = NewName()
+        _server.NewTransaction(source).RunInTransaction(New List(Of String) From {"CREATE UNIQUE NONCLUSTERED INDEX [IX_Models_ModelDescription] ON [Models] ( [ModelDescription] ASC )"})
+
+        Assert.True(_builder.CopyIndexes(_server.Source, source, _server.Source, dest, _user, _password), String.Join(vbLf, _errors))
+
+        Dim indexes As New DataTable
+        Assert.True(_builder.GetDatabaseIndexes(indexes, False, _server.Source, dest, _user, _password))
+        Assert.True(CBool(indexes.Select("IndexName='IX_Models_ModelDescription'").Single()("is_unique")))
+    End Sub
+
+    <Fact>
     Public Sub AddNonPrimaryIndexes_AddsTheSourcesIndexesToTheDestination()
         Dim source = NewName()
         Dim dest = NewName()
