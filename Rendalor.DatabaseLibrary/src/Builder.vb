@@ -634,12 +634,11 @@ Public Class Builder
 
     Public Sub AddNonPrimaryIndexes(ByVal tblIndexes As DataTable, ByVal destServer As String, ByVal destDatabase As String, Optional ByVal username As String = Nothing, Optional ByVal password As String = Nothing)
         Dim queryView As DataView = tblIndexes.DefaultView
-        Dim distinctValues As DataTable = queryView.ToTable(True, "IndexName") ' This distincts the values.
+        Dim distinctValues As DataTable = queryView.ToTable(True, "TableName", "IndexName") ' This distincts the values.
 
         For Each row As DataRow In distinctValues.Rows
-            ' Rows are picked by index name alone, across all tables, and primary key rows are
-            ' left out.
-            Dim nonPrimaryIndexKeyRows As DataRow() = tblIndexes.Select("IndexName='" + row("IndexName").ToString + "' AND is_primary_key=0")
+            ' Rows are picked by table and index name, and primary key rows are left out.
+            Dim nonPrimaryIndexKeyRows As DataRow() = tblIndexes.Select("TableName='" + row("TableName").ToString + "' AND IndexName='" + row("IndexName").ToString + "' AND is_primary_key=0")
 
             If (nonPrimaryIndexKeyRows.Length = 0) Then
                 Continue For
