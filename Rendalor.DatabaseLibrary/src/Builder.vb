@@ -1345,12 +1345,16 @@ ErrHandler:
                 query = "SELECT * FROM " & tblName & " WHERE NULL=NULL"
 
                 ' SELECT INTO does not carry primary keys, so they are read from the source schema
-                ' and added afterwards, one ALTER per key column.
+                ' and added afterwards, one ALTER with all the key columns.
                 If trans.QueryRecordFromTable(schema, query, CommandBehavior.KeyInfo) = 0 Then
+                    Dim keyColumns As String = String.Empty
                     For Each ColumnName As DataColumn In schema.PrimaryKey
-                        cmd.CommandText = "ALTER TABLE " & tblName & " ADD PRIMARY KEY (" & ColumnName.ColumnName & ")"
-                        cmd.ExecuteNonQuery()
+                        keyColumns += ColumnName.ColumnName & ","
                     Next
+                    If keyColumns <> String.Empty Then
+                        cmd.CommandText = "ALTER TABLE " & tblName & " ADD PRIMARY KEY (" & keyColumns.TrimEnd(",") & ")"
+                        cmd.ExecuteNonQuery()
+                    End If
                 End If
             Next
         Catch ex As OleDbException

@@ -178,6 +178,28 @@ Public Class AccessJobsTests
     End Sub
 
     <Fact>
+    Public Sub ConvertAccessDatabaseToAccess_KeepsATwoColumnKey()
+        Dim required = {"Models", "TestGroup", "TestListModifiers", "TestFlow", "TestResultType", "ExtReportDetail", "TestSetup", "TestPoints", "Tests", "Specifications", "TestSetupJoin", "TestPointSet", "ModelSpecsFilter", "ProductStatus", "AssetGroups"}
+        Dim ds As New DataSet
+        For Each name In required
+            ds.Tables.Add(name).Columns.Add(Column(name & "ID", GetType(Integer), False, True))
+        Next
+        Dim join = ds.Tables.Add("ModelSpecsJoin")
+        join.PrimaryKey = {join.Columns.Add("ModelID", GetType(Integer)), join.Columns.Add("SpecsID", GetType(Integer))}
+        Dim source = FileIn("vnapvs.mdb")
+        Assert.True(_builder.CreateAccessDBFromDataset(ds, source))
+        Dim src As New Transaction(source)
+        src.InsertRecordToTable("ModelSpecsJoin", "ModelID,SpecsID", "1,1")
+        src.InsertRecordToTable("ModelSpecsJoin", "ModelID,SpecsID", "1,2")
+
+        Assert.True(_builder.ConvertAccessDatabaseToAccess(source, FileIn("Backup.mdb")), String.Join(vbCrLf, _errors))
+
+        Dim copied As New DataTable
+        Assert.Equal(2, New Transaction(FileIn("Backup.mdb")).QueryRecordFromTable(copied, "SELECT * FROM ModelSpecsJoin", CommandBehavior.KeyInfo))
+        Assert.Equal({"ModelID", "SpecsID"}, copied.PrimaryKey.Select(Function(c) c.ColumnName))
+    End Sub
+
+    <Fact>
     Public Sub BadSqlOrMissingFile_SurfaceAsTheLibrarysExceptions()
         Dim trans As New Transaction(NewStationDb())
         Dim table As New DataTable
