@@ -325,6 +325,9 @@ Public Class AssetJobsTests
                                 name.Text = file
                                 all.OfType(Of Button)().First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))).PerformClick()
                             End Sub)
+                   ' A dialog of another thread (a test library's) is let close before this thread paints
+                   ' again: Mono's X11 driver has crashed with both threads drawing at once.
+                   If d.InvokeRequired Then Threading.SpinWait.SpinUntil(Function() Not d.IsHandleCreated, 5000)
                    Return True
                End Function
     End Function

@@ -226,7 +226,7 @@ Public Class StationJobsTests
 
                 Dim updater = CType(program.Field("testLibUpdater"), AppLimit.NetSparkle.Sparkle)
                 Dim waited As Integer = 0
-                While updater.LatestVersion Is Nothing AndAlso waited < 30000
+                While Not updater.UpdateAvailable AndAlso waited < 30000
                     Threading.Thread.Sleep(50)
                     waited += 50
                 End While
