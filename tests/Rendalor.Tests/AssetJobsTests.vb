@@ -187,6 +187,15 @@ Public Class AssetJobsTests
         Return table.Select(If(assetNumber Is Nothing, "", "AssetNumber = '" & assetNumber & "'"))
     End Function
 
+    ''' <summary>Deletes the test's assets from the station file with the asset utility's own delete.</summary>
+    Private Shared Sub DeleteLocalAssets(ParamArray assets As String())
+        Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
+        Dim trans = Activator.CreateInstance(local, GeStationDataMdbPath())
+        For Each a In assets
+            local.GetMethod("DeleteLocalAsset").Invoke(trans, {a})
+        Next
+    End Sub
+
     Private Shared Function NewAssetNumber() As String
         Return "J" & Guid.NewGuid().ToString("N").Substring(0, 8).ToUpperInvariant()
     End Function
@@ -297,12 +306,9 @@ Public Class AssetJobsTests
                 End Sub)
         Finally
             ' The program's own delete clears the test's assets from the station file.
-            Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-            Dim trans = Activator.CreateInstance(local, GeStationDataMdbPath())
-            For Each a In {typed, tracked}.Concat(picked)
-                local.GetMethod("DeleteLocalAsset").Invoke(trans, {a})
-                Assert.Empty(StationAsset(a))
-            Next
+            Dim all = {typed, tracked}.Concat(picked).ToArray()
+            DeleteLocalAssets(all)
+            Assert.All(all, Sub(a) Assert.Empty(StationAsset(a)))
         End Try
         End Using
     End Sub
@@ -447,10 +453,7 @@ Public Class AssetJobsTests
                     For Each r In localInfo.Select("AssetID IN (" & String.Join(",", assetIDs) & ")")
                         charTrans.GetMethod("DeleteDataAndInfo").Invoke(charLocal, {CLng(r("InfoID"))})
                     Next
-                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    For Each a In {asset, documented}
-                        local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
-                    Next
+                    DeleteLocalAssets(asset, documented)
                 End Sub)
         End Using
     End Sub
@@ -492,10 +495,7 @@ Public Class AssetJobsTests
                         Assert.False(manager.IsAssetInUse(first))
                         manager.ReleaseAssets()
                     Finally
-                        Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                        For Each a In {first, second}
-                            local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
-                        Next
+                        DeleteLocalAssets(first, second)
                     End Try
                 End Sub)
         End Using
@@ -518,8 +518,7 @@ Public Class AssetJobsTests
                     Assert.False(manager.IsAssetInUse(asset))
                 Finally
                     manager.ReleaseAssets()
-                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                    DeleteLocalAssets(asset)
                 End Try
             End Sub)
     End Sub
@@ -539,8 +538,7 @@ Public Class AssetJobsTests
                     Assert.Equal(asset, allocated(7).Single()(3))
                 Finally
                     manager.ReleaseAssets()
-                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                    DeleteLocalAssets(asset)
                 End Try
             End Sub)
     End Sub
@@ -568,8 +566,7 @@ Public Class AssetJobsTests
                     Threading.Thread.CurrentThread.CurrentCulture = culture
                     appMode = mode
                     manager.ReleaseAssets()
-                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                    DeleteLocalAssets(asset)
                 End Try
             End Sub)
     End Sub
@@ -609,10 +606,7 @@ Public Class AssetJobsTests
                     Assert.Equal({"SC7", "Airline", sn & "B"}, {airline("ModelNumber"), airline("Description"), airline("SerialNumber")})
                     Assert.Equal({"Verification kit assets import is complete.", "Verification kit assets import is complete."}, boxes.Texts.Select(Function(t) t.Substring(t.IndexOf("Verification kit"), 43)))
 
-                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    For Each a In {sn, sn & "A", sn & "B"}
-                        local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
-                    Next
+                    DeleteLocalAssets(sn, sn & "A", sn & "B")
                     Directory.Delete(Path.GetDirectoryName(ini), True)
                 End Sub)
         End Using
@@ -659,10 +653,7 @@ Public Class AssetJobsTests
                     For Each r In infos.Rows.Cast(Of DataRow).Where(Function(x) ids.ContainsValue(CLng(x("AssetID"))))
                         charTrans.GetMethod("DeleteDataAndInfo").Invoke(Activator.CreateInstance(charTrans, GeStationDataMdbPath()), {CLng(r("InfoID"))})
                     Next
-                    Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                    For Each a In names
-                        local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {a})
-                    Next
+                    DeleteLocalAssets(names)
                 End Try
             End Sub)
     End Sub
@@ -711,8 +702,7 @@ Public Class AssetJobsTests
                         Assert.Single(StationAsset(asset))
                     End Sub)
             Finally
-                Dim local = GetType(frmAssetUtility).GetNestedType("AssetUtilityTransaction", RunningProgram.Any)
-                local.GetMethod("DeleteLocalAsset").Invoke(Activator.CreateInstance(local, GeStationDataMdbPath()), {asset})
+                DeleteLocalAssets(asset)
             End Try
         End Using
     End Sub

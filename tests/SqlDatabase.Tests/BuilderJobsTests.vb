@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 
 ''' <summary>
 ''' The Builder's SQL Server jobs on the stand-in, as an admin tool calls them: databases made from
@@ -91,6 +91,18 @@ Public Class BuilderJobsTests
     ''' points, report title) and "Insertion Loss", MS46B with "Return Loss", all for production and
     ''' service; withProduct, a product of MS46A with one measurement, its test point results and asset.
     ''' </summary>
+    ''' <summary>The database's indexes as GetDatabaseIndexes lists them: primary keys only, or all.</summary>
+    Private Function Indexes(db As String, primaryKeyOnly As Boolean) As DataTable
+        Dim table As New DataTable
+        Assert.True(_builder.GetDatabaseIndexes(table, primaryKeyOnly, _server.Source, db, _user, _password))
+        Return table
+    End Function
+
+    ''' <summary>The database's primary key columns, as "Table|Column".</summary>
+    Private Function KeyColumns(db As String) As String()
+        Return Indexes(db, True).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("TableName")) & "|" & CStr(r("ColumnName"))).ToArray()
+    End Function
+
     Private Function Seed(Optional withProduct As Boolean = True) As String
         Dim db = NewName()
         Dim group = Add(db, "TestGroup", "GroupDescription", "'RF'", "GroupID")
@@ -175,8 +187,7 @@ Public Class BuilderJobsTests
         parts.Columns.Add("FixtureID", GetType(Integer))
         parts.Columns.Add("PartName", GetType(String)).MaxLength = 50
         schema.Relations.Add(fixtures.Columns("FixtureID"), parts.Columns("FixtureID"))
-        Dim keys As New DataTable
-        Assert.True(_builder.GetDatabaseIndexes(keys, True, _server.Source, source, _user, _password))
+        Dim keys = Indexes(source, True)
         Dim dest = NewName()
         Assert.True(_builder.DropAllUserTablesSQL(_server.Source, dest, _user, _password))
 
@@ -185,10 +196,7 @@ Public Class BuilderJobsTests
         Dim testID = Add(dest, "Tests", "Test,Stimulas", "'Return Loss','" & New String("x"c, 9000) & "'", "TestID")
         Add(dest, "ModelSpecsJoin", "ModelID,SpecsID,ProductionTest", "1," & testID & ",'True'")
         Assert.Equal({"1|" & testID & "|True"}, Rows(dest, "SELECT ModelID, SpecsID, ProductionTest FROM ModelSpecsJoin"))
-        Dim indexes As New DataTable
-        Assert.True(_builder.GetDatabaseIndexes(indexes, True, _server.Source, dest, _user, _password))
-        Assert.Equal({"LbFixtureParts|PartID", "LbFixtures|FixtureID", "ModelSpecsJoin|ModelID", "ModelSpecsJoin|SpecsID", "Tests|TestID", "TestSetup|SetupID"},
-                     indexes.Rows.Cast(Of DataRow)().Select(Function(r) r("TableName") & "|" & r("ColumnName")).ToArray())
+        Assert.Equal({"LbFixtureParts|PartID", "LbFixtures|FixtureID", "ModelSpecsJoin|ModelID", "ModelSpecsJoin|SpecsID", "Tests|TestID", "TestSetup|SetupID"}, KeyColumns(dest))
         Add(dest, "LbFixtures", "FixtureID,Label,Loss,Active,Since", "1,'Port 1 cable',0.5,'True','2024-05-06'")
         Add(dest, "LbFixtureParts", "PartID,FixtureID,PartName", "1,1,'Adapter'")
         Assert.Equal({"Port 1 cable|0.5|True|Adapter"}, Rows(dest, "SELECT Label, Loss, Active, PartName FROM LbFixtures INNER JOIN LbFixtureParts ON LbFixtures.FixtureID=LbFixtureParts.FixtureID"))
@@ -201,10 +209,7 @@ Public Class BuilderJobsTests
     Public Sub GetDatabaseIndexes_ListsEachKeyColumnInOrder()
         Dim db = NewName()
 
-        Dim indexes As New DataTable
-        Assert.True(_builder.GetDatabaseIndexes(indexes, False, _server.Source, db, _user, _password))
-
-        Dim join = indexes.Select("TableName='ModelSpecsJoin'", "key_ordinal")
+        Dim join = Indexes(db, False).Select("TableName='ModelSpecsJoin'", "key_ordinal")
         Assert.Equal({"ModelID", "SpecsID"}, join.Select(Function(r) CStr(r("ColumnName"))).ToArray())
         Assert.True(CBool(join(0)("is_primary_key")))
         Assert.Equal("CLUSTERED", join(0)("type_desc"))
@@ -245,9 +250,7 @@ Public Class BuilderJobsTests
 
         Assert.True(_builder.CopyIndexes(_server.Source, source, _server.Source, dest, _user, _password), String.Join(vbLf, _errors))
 
-        Dim indexes As New DataTable
-        Assert.True(_builder.GetDatabaseIndexes(indexes, False, _server.Source, dest, _user, _password))
-        Assert.Equal("IX_LbNotes_Note", indexes.Select("TableName='LbNotes'").Single()("IndexName"))
+        Assert.Equal("IX_LbNotes_Note", Indexes(dest, False).Select("TableName='LbNotes'").Single()("IndexName"))
     End Sub
 
     <Fact>
@@ -258,9 +261,7 @@ Public Class BuilderJobsTests
 
         Assert.True(_builder.CopyIndexes(_server.Source, source, _server.Source, dest, _user, _password), String.Join(vbLf, _errors))
 
-        Dim indexes As New DataTable
-        Assert.True(_builder.GetDatabaseIndexes(indexes, False, _server.Source, dest, _user, _password))
-        Assert.True(CBool(indexes.Select("IndexName='IX_Models_ModelDescription'").Single()("is_unique")))
+        Assert.True(CBool(Indexes(dest, False).Select("IndexName='IX_Models_ModelDescription'").Single()("is_unique")))
     End Sub
 
     <Fact>
@@ -268,14 +269,10 @@ Public Class BuilderJobsTests
         Dim source = NewName()
         Dim dest = NewName()
         _server.NewTransaction(source).RunInTransaction(New List(Of String) From {"CREATE NONCLUSTERED INDEX [IX_Tests_Test] ON [Tests] ( [Test] ASC )"})
-        Dim indexes As New DataTable
-        Assert.True(_builder.GetDatabaseIndexes(indexes, False, _server.Source, source, _user, _password))
 
-        _builder.AddNonPrimaryIndexes(indexes, _server.Source, dest, _user, _password)
+        _builder.AddNonPrimaryIndexes(Indexes(source, False), _server.Source, dest, _user, _password)
 
-        Dim added As New DataTable
-        Assert.True(_builder.GetDatabaseIndexes(added, False, _server.Source, dest, _user, _password))
-        Assert.Equal("Tests|IX_Tests_Test", added.Select("is_primary_key=0").Select(Function(r) r("TableName") & "|" & r("IndexName")).Single())
+        Assert.Equal("Tests|IX_Tests_Test", Indexes(dest, False).Select("is_primary_key=0").Select(Function(r) r("TableName") & "|" & r("IndexName")).Single())
     End Sub
 
     <Fact>
@@ -286,12 +283,7 @@ Public Class BuilderJobsTests
 
         Assert.True(_builder.CreateSQLDatabaseFromAnotherSQL(_server.Source, source, _server.Source, dest, _user, _password), String.Join(vbLf, _errors))
 
-        Dim keys = Function(db As String)
-                       Dim indexes As New DataTable
-                       Assert.True(_builder.GetDatabaseIndexes(indexes, True, _server.Source, db, _user, _password))
-                       Return indexes.Rows.Cast(Of DataRow)().Select(Function(r) r("TableName") & "|" & r("ColumnName")).ToArray()
-                   End Function
-        Assert.Equal(keys(source), keys(dest))
+        Assert.Equal(KeyColumns(source), KeyColumns(dest))
     End Sub
 
     <Fact>
