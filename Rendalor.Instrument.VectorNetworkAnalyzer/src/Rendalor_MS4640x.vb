@@ -1673,7 +1673,7 @@ Public Class Rendalor_MS4640x
         ' Get the current active channel.
         Call MyBase.GetActiveChannel(chNr)
 
-        Call MyBase.SetCenterFrequency(chNr, frequency)
+        Call MyBase.SetCenterFrequency(chNr, InstrumentObject.ConvertToHertz(frequency, unit))
 
     End Sub
 
@@ -1701,7 +1701,7 @@ Public Class Rendalor_MS4640x
         ' Get the current active channel.
         Call MyBase.GetActiveChannel(chNr)
 
-        Call MyBase.SetSpanFrequency(chNr, frequency)
+        Call MyBase.SetSpanFrequency(chNr, InstrumentObject.ConvertToHertz(frequency, unit))
     End Sub
 
     ''' <summary>
@@ -1920,7 +1920,7 @@ Public Class Rendalor_MS4640x
         ' Get the current active channel.
         Call MyBase.GetActiveChannel(chNr)
 
-        Call MyBase.SetStartFrequency(chNr, frequency)
+        Call MyBase.SetStartFrequency(chNr, InstrumentObject.ConvertToHertz(frequency, unit))
     End Sub
 
     ''' <summary>
@@ -1934,7 +1934,7 @@ Public Class Rendalor_MS4640x
         ' Get the current active channel.
         Call MyBase.GetActiveChannel(chNr)
 
-        Call MyBase.SetStopFrequency(chNr, frequency)
+        Call MyBase.SetStopFrequency(chNr, InstrumentObject.ConvertToHertz(frequency, unit))
     End Sub
 
     ''' <summary>
@@ -2647,9 +2647,8 @@ Public Class Rendalor_MS4640x
     Public Function GetMultiSourceState(ByVal channel As Integer) As InstrumentObject.State Implements IVectorNetworkAnalyzer.GetMultiSourceState
         Dim response As String = String.Empty
         Me.SendQueryCommand(":SENS" & channel & ":OFFS?", response)
-        ' Case-sensitive test for 'ON' anywhere in the reply. A reply of '1' does not contain it
-        ' and returns Off.
-        If response.Contains("ON") Then
+        ' Either "1" or "ON" anywhere in the reply gives On; anything else gives Off.
+        If response.Contains("1") Or response.Contains("ON") Then
             Return InstrumentObject.State.On
         Else
             Return InstrumentObject.State.Off

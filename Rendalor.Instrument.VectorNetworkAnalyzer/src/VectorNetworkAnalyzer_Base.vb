@@ -1169,9 +1169,8 @@ Public Class VectorNetworkAnalyzer_Base
         Dim result As String = String.Empty
 
         SendQueryCommand(":SENS" & CInt(channel) & ":OFFS?", result)
-        ' Any reply containing "ON" reads as On. A numeric "1" does not match here and reads
-        ' as Off.
-        If result.Contains("ON") Then
+        ' Either "1" or "ON" anywhere in the reply gives On; anything else gives Off.
+        If result.Contains("1") Or result.Contains("ON") Then
             Return State.On
         Else
             Return State.Off
