@@ -76,4 +76,22 @@ Public Class VectorNetworkAnalyzerTests
             End Try
         End Using
     End Sub
+
+    ' The analyser answers the multi-source state query with 1 or 0.
+    <Fact>
+    Public Sub MultiSourceStateReadsANumericAnswer()
+        Using device As New FakeInstrument("Rendalor,MS46122B,SN1,1.0")
+            Dim factory As IInstrumentFactory = New VectorNetworkAnalyzerFactory()
+            Dim vna = Assert.IsType(Of Rendalor_MS46000x)(factory.CreateIInstrument("MS46122B", InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port))
+            vna.OpenSession(2000)
+            Try
+                device.Replies(":SENS1:OFFS?") = "1"
+                Assert.Equal(InstrumentObject.State.On, vna.GetMultiSourceState(1))
+                device.Replies(":SENS1:OFFS?") = "0"
+                Assert.Equal(InstrumentObject.State.Off, vna.GetMultiSourceState(1))
+            Finally
+                vna.CloseSession()
+            End Try
+        End Using
+    End Sub
 End Class
