@@ -854,7 +854,7 @@ Public Class Builder
             Try
                 If exceptTables.Contains(tblName) Then
                     ' An empty schema table is what goes to the destination for these tables.
-                    query = "SELECT * FROM " & tblName & " WHERE NULL=NULL"
+                    query = "SELECT * FROM [" & tblName & "] WHERE NULL=NULL"
                 Else
                     If allTests Then
                         'Copies all test specific tables

@@ -300,6 +300,19 @@ Public Class BuilderJobsTests
     End Sub
 
     <Fact>
+    Public Sub CopySQLSpecificationsToSQL_ClearsATrackingTableWhoseNameHasASpace()
+        Dim source = "WIP_Tracking" & NewName()
+        Dim dest = NewName()
+        For Each db In {source, dest}
+            Assert.True(_server.NewTransaction(db).RunInTransaction(New List(Of String) From {"CREATE TABLE [Board History] (BoardID int)", "INSERT INTO [Board History] VALUES (1)"}))
+        Next
+
+        Assert.True(WindowHeld(Function() _builder.CopySQLSpecificationsToSQL(_server.Source, source, _server.Source, dest, _user, _password, clearMeasurements:=True, allTests:=True)), String.Join(vbLf, _errors))
+
+        Assert.Empty(Rows(dest, "SELECT * FROM [Board History]"))
+    End Sub
+
+    <Fact>
     Public Sub CopySQLSpecificationsForTables_ReplacesTheListedTables()
         Dim source = Seed(withProduct:=False)
         Dim dest = NewName()
