@@ -99,4 +99,19 @@ Public Class SignalGeneratorFactoryTests
             Assert.Contains(":SOURce:DM:PATTern 2", device.Received)
         End Using
     End Sub
+
+    ' The DRO initialisation state as the generator spells it: "Closing Loops" and its numbers.
+    <Fact>
+    Public Sub DroInitializationStatusReadsClosingLoops()
+        Using device As New FakeInstrument("Rendalor,MG36221A,SN1,V1.00")
+            device.Replies("sour:rosc:lno:init:stat?") = "Closing Loops 1 2 3 4 5"
+            Dim generator = CType(SignalGeneratorFactory.Create(SignalGeneratorFactory.ModelNumber.Rendalor_MG36200x, InstrumentObject.HWInterfaceType.TcpipSocket, "127.0.0.1::" & device.Port), Rendalor_MG36200x)
+            generator.OpenSession(2000)
+            Try
+                Assert.Equal(4S, generator.GetDROInitializationStatus())
+            Finally
+                generator.CloseSession()
+            End Try
+        End Using
+    End Sub
 End Class
