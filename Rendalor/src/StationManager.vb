@@ -766,7 +766,7 @@ Public Class StationManager
         ' Assets that need calibration are hidden unless their due date is after today. This
         ' filter applies only when asset tracking is on and the mode is Normal.
         If My.Settings.AssetTracking And appMode = ApplicationModeEnum.Normal Then
-            aggStr = " AND (IsCalRequired=False OR CalDueDate > #" & Today.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture) & "#)"
+            aggStr = " AND (IsCalRequired=False OR CalDueDate > #" & ConvertDateToStringAccess(Today) & "#)"
         End If
         ' LIKE lets the "%" and "_" accepted by IsEquipmentValid act as wildcards. Doubling
         ' each quote keeps the model name inside the SQL literal.
